@@ -1,0 +1,583 @@
+Imports DevExpress.Utils.Menu
+Imports DevExpress.XtraBars
+Imports DevExpress.XtraEditors
+Imports DevExpress.XtraTreeList.Nodes
+Imports System.IO
+Imports System.Data.OleDb
+Imports AngleSharp.Text
+Imports DevExpress.Data.Helpers
+Imports DevExpress.XtraEditors.Repository
+Imports CertificateBinding
+
+Namespace CalleRa
+Partial Public Class XtraForm1
+    Inherits XtraForm
+
+    ''' <summary>
+    ''' Rebuilds the case tree for one case identifier. The call is skipped when the tree already
+    ''' shows that identifier, unless ByForce is True. All eight group nodes are filled from the
+    ''' local OLE DB tables, and each document row is marked by whether its PDF exists on disk.
+    ''' </summary>
+    Public Sub InitTree(mCaseDisplayIdentifier As String, Optional ByForce As Boolean = False)
+
+
+        Dim mNetmTikNum As String
+        Dim ItemText As String
+        Dim SittingPahseName As String
+        Dim SittingStatusName As String
+        Dim PlayName As String
+        Dim StatusString As String
+        Dim So4 As String
+
+        Dim mChildNode As TreeListNode = Nothing
+
+        Try
+
+            ' Returns before touching the tree or its Tag, so the previous case stays on screen
+            ' when no connection can be made.
+            If Not CourtDocumentHub.EnsureNetDataConnection() Then
+                Exit Sub
+            End If
+
+            ' Single quotes are doubled so the identifier can sit inside the quoted SQL literals
+            ' below. File paths further down use the raw mCaseDisplayIdentifier, not this escaped
+            ' form.
+            Dim SqlCaseIdentifier As String = Replace(mCaseDisplayIdentifier, "'", "''")
+
+            If TreeList1.Tag <> mCaseDisplayIdentifier Or ByForce = True Then
+                ' The Tag is set before any data is loaded. If a later step throws, the tree is
+                ' left partly filled, and a repeat call for the same identifier returns early
+                ' unless ByForce is passed.
+                TreeList1.Tag = mCaseDisplayIdentifier
+                LTikNum.Tag = mCaseDisplayIdentifier
+                mNetmTikNum = GetNetMTikTeur(mCaseDisplayIdentifier)
+                ' Falls back to the case identifier itself when GetNetMTikTeur gives an empty
+                ' string.
+                If mNetmTikNum = "" Then
+                    mNetmTikNum = mCaseDisplayIdentifier
+                End If
+                Dim SittDT As OleDbDataReader =
+                        CourtDocumentHub.ExecuteReaderQuery("SELECT * FROM CaseIdentification WHERE [CaseDisplayIdentifier]='" &
+                                                   SqlCaseIdentifier & "'")
+
+                If SittDT.HasRows Then
+                    SittDT.Read()
+                    If IsDBNull(SittDT.GetValue(SittDT.GetOrdinal("LastImport"))) Then
+                        StatusString = "עדכון אחרון מיום : אין נתון"
+
+                    Else
+
+                        ' Any date before 1 Jan 2000, for example 01-01-1900, gets the same "no
+                        ' data" text as a null LastImport.
+                        If (CType(SittDT.GetValue(SittDT.GetOrdinal("LastImport")), Date)) < DateSerial(2000, 1, 1) Then
+                            StatusString = "עדכון אחרון מיום : אין נתון"
+                        Else
+                            StatusString = "עדכון אחרון מיום : " & SittDT.GetValue(SittDT.GetOrdinal("LastImport"))
+                        End If
+
+
+                    End If
+                End If
+                ' Each reader is closed before the next query opens, so only one reader is ever
+                ' open at a time in this method.
+                CourtDocumentHub.CloseObject(SittDT)
+                LTikNum.Text = mNetmTikNum
+            Else
+                Exit Sub
+            End If
+
+            Try
+                If TreeList1.Nodes.Count > 0 Then
+                    Try
+                        TreeList1.BeginDelete()
+
+                        ' The loops run backwards because removing a node shifts the later indices
+                        ' down. A forward loop would skip every second child.
+                        For i As Integer = _treeNode1.Nodes.Count - 1 To 0 Step -1
+                            _treeNode1.Nodes(i).Remove()
+                        Next
+                        For i As Integer = _treeNode2.Nodes.Count - 1 To 0 Step -1
+                            _treeNode2.Nodes(i).Remove()
+                        Next
+                        For i As Integer = _treeNode3.Nodes.Count - 1 To 0 Step -1
+                            _treeNode3.Nodes(i).Remove()
+                        Next
+                        For i As Integer = _treeNode4.Nodes.Count - 1 To 0 Step -1
+                            _treeNode4.Nodes(i).Remove()
+                        Next
+                        For i As Integer = _treeNode5.Nodes.Count - 1 To 0 Step -1
+                            _treeNode5.Nodes(i).Remove()
+                        Next
+                        For i As Integer = _treeNode6.Nodes.Count - 1 To 0 Step -1
+                            _treeNode6.Nodes(i).Remove()
+                        Next
+                        For i As Integer = _treeNode7.Nodes.Count - 1 To 0 Step -1
+                            _treeNode7.Nodes(i).Remove()
+                        Next
+                        For i As Integer = _treeNode8.Nodes.Count - 1 To 0 Step -1
+                            _treeNode8.Nodes(i).Remove()
+                        Next
+                        TreeList1.EndDelete()
+                    Catch ex As Exception
+                        CourtDocumentHub.LogError(ex, "")
+                    End Try
+
+                Else
+                    ' The image list is assigned only when the tree has no nodes, which is the
+                    ' first fill.
+                    TreeList1.SelectImageList = ImageList1
+                End If
+            Catch ex As Exception
+                CourtDocumentHub.LogError(ex, "")
+            End Try
+
+            ' The order of these AppendNode calls fixes the display order of the groups. The fill
+            ' order below differs: pleadings (_treeNode3) are loaded after activities but still
+            ' appear third. Group nodes use image index 3.
+            If _treeNode1 Is Nothing Then
+                _treeNode1 = TreeList1.AppendNode(vbObject, 9)
+                _treeNode1.ImageIndex = 3
+                _treeNode1.SelectImageIndex = 3
+                _treeNode1.SetValue("name", "מועדי דיונים")
+            End If
+
+            If _treeNode2 Is Nothing Then
+                _treeNode2 = TreeList1.AppendNode(vbObject, 9)
+                _treeNode2.ImageIndex = 3
+                _treeNode2.SelectImageIndex = 3
+                _treeNode2.SetValue("name", "הצדדים בתיק")
+            End If
+
+            If _treeNode3 Is Nothing Then
+                _treeNode3 = TreeList1.AppendNode(vbObject, 9)
+                _treeNode3.ImageIndex = 3
+                _treeNode3.SelectImageIndex = 3
+                _treeNode3.SetValue("name", "כתבי טענות")
+            End If
+
+            If _treeNode4 Is Nothing Then
+                _treeNode4 = TreeList1.AppendNode(vbObject, 9)
+                _treeNode4.ImageIndex = 3
+                _treeNode4.SelectImageIndex = 3
+                _treeNode4.SetValue("name", "מסמכי התיק - לפי יום הגשה")
+            End If
+            If _treeNode5 Is Nothing Then
+                _treeNode5 = TreeList1.AppendNode(vbObject, 9)
+                _treeNode5.ImageIndex = 3
+                _treeNode5.SelectImageIndex = 3
+                _treeNode5.SetValue("name", "החלטות")
+            End If
+
+            If _treeNode6 Is Nothing Then
+                _treeNode6 = TreeList1.AppendNode(vbObject, 9)
+                _treeNode6.ImageIndex = 3
+                _treeNode6.SelectImageIndex = 3
+                _treeNode6.SetValue("name", "הליכים")
+            End If
+
+            If _treeNode7 Is Nothing Then
+                _treeNode7 = TreeList1.AppendNode(vbObject, 9)
+                _treeNode7.ImageIndex = 3
+                _treeNode7.SelectImageIndex = 3
+                _treeNode7.SetValue("name", "פעילויות")
+            End If
+            If _treeNode8 Is Nothing Then
+                _treeNode8 = TreeList1.AppendNode(vbObject, 9)
+                _treeNode8.ImageIndex = 3
+                _treeNode8.SelectImageIndex = 3
+                _treeNode8.SetValue("name", "פרוטוקולים")
+            End If
+
+            ' Newest hearing first: by date, then by time within the same date.
+            Dim ReadTable As OleDbDataReader =
+                    CourtDocumentHub.ExecuteReaderQuery("SELECT * FROM Sitting WHERE [CaseDisplayIdentifier]='" & (SqlCaseIdentifier) & "' ORDER BY SittingDate Desc, SittingTime Desc")
+
+
+            If ReadTable.HasRows Then
+
+                Do While ReadTable.Read
+
+                    ' Convert.ToInt16 throws on a null or out-of-range ID. The outer Catch then
+                    ' logs the error and stops, so every group after this point stays empty.
+                    SittingPahseName = CourtDocumentHub.LookupValueById("SittingType",
+                                                                      Convert.ToInt16(
+                                                                          ReadTable.GetValue(
+                                                                              ReadTable.GetOrdinal(
+                                                                                  "SittingTypeID"))), "SittingTypeID",
+                                                                      "Description", False)
+                    SittingStatusName = CourtDocumentHub.LookupValueById("SittingStatus",
+                                                                       Convert.ToInt16(
+                                                                           ReadTable.GetValue(
+                                                                               ReadTable.GetOrdinal(
+                                                                                   "SittingActivityStatusID"))),
+                                                                       "StatusID", "StatusDescription", False)
+
+                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode1)
+                    mChildNode.SetValue("name",
+                                        "ביום:   " & Format(ReadTable.GetValue(ReadTable.GetOrdinal("SittingDate")),
+                                                            "dd-MM-yyyy") & " בשעה : " &
+                                        ReadTable.GetValue(ReadTable.GetOrdinal("SittingTime")) & vbTab &
+                                        " בפני: " & ReadTable.GetValue(ReadTable.GetOrdinal("JudgeName")) &
+                                        vbTab & " סוג הדיון:  " & SittingPahseName & vbTab & " סטטוס הדיון: " &
+                                        SittingStatusName)
+                    mChildNode.ImageIndex = 4
+                    mChildNode.SelectImageIndex = 4
+
+                    ' Today() carries no time part, so a hearing dated today is marked "1"
+                    ' (upcoming) whatever its hour. Earlier dates get "0".
+                    If (ReadTable.GetValue(ReadTable.GetOrdinal("SittingDate")) >= Today()) Then
+                        mChildNode.SetValue("SittingPhase", "1")
+                    Else
+
+                        mChildNode.SetValue("SittingPhase", "0")
+
+                    End If
+
+                Loop
+
+            End If
+            CourtDocumentHub.CloseObject(ReadTable)
+
+
+            ' Only rows with MotionID 0 are listed, ordered by PartyID and then PartyTypeID.
+            ReadTable =
+                    CourtDocumentHub.ExecuteReaderQuery(
+                        "SELECT * FROM Data WHERE [CaseDisplayIdentifier]='" & SqlCaseIdentifier & "' AND [MotionID]=" &
+                        CStr(0) & " ORDER BY PartyID, PartyTypeID")
+            If ReadTable.HasRows Then
+
+                Do While ReadTable.Read
+                    ' LegalEntityTypeID 3 shows LastName alone. Every other type shows "FirstName
+                    ' LastName".
+                    Select Case Convert.ToInt16(ReadTable.GetValue(ReadTable.GetOrdinal("LegalEntityTypeID")))
+
+                        Case 3
+
+                            ItemText = ReadTable.GetValue(ReadTable.GetOrdinal("LastName"))
+
+                        Case Else
+
+                            ItemText = ReadTable.GetValue(ReadTable.GetOrdinal("FirstName")) & " " &
+                                       ReadTable.GetValue(ReadTable.GetOrdinal("LastName"))
+
+
+                    End Select
+
+                    ' Convert.ToString turns a null alias into "", so a missing alias adds nothing
+                    ' to the label.
+                    If Convert.ToString(ReadTable.GetValue(ReadTable.GetOrdinal("partyAlias"))) <> "" Then
+                        So4 =
+                        ReadTable.GetValue(ReadTable.GetOrdinal("partyAlias"))
+                    Else
+                        So4 = ""
+                    End If
+
+
+                    ' PartyTypeID 1 to 6 map to fixed role names. Any other value gives an empty
+                    ' role, which still shows as " () " in the label.
+                    Select Case Convert.ToInt16(ReadTable.GetValue(ReadTable.GetOrdinal("PartyTypeID")))
+
+                        Case 1
+
+                            PlayName = "צד"
+
+                        Case 2
+
+                            PlayName = "בא כח"
+
+                        Case 3
+
+                            PlayName = "מסייע"
+                        Case 4
+
+                            PlayName = "עד"
+
+                        Case 5
+
+                            PlayName = "מומחה"
+                        Case 6
+
+                            PlayName = "מחזיק"
+                        Case Else
+
+                            PlayName = ""
+
+
+                    End Select
+                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode2)
+                    ' The label breaks after the colon, e.g. "<name> : " / " (בא כח) <alias>" for
+                    ' PartyTypeID 2.
+                    mChildNode.SetValue("name", ItemText & " : " & vbCrLf & " (" & PlayName & ") " & So4)
+
+                    mChildNode.ImageIndex = 4
+                    mChildNode.SelectImageIndex = 4
+
+
+                Loop
+            End If
+
+            CourtDocumentHub.CloseObject(ReadTable)
+            'Documents
+
+            ReadTable =
+                    CourtDocumentHub.ExecuteReaderQuery(
+                        "SELECT * FROM Document WHERE [CaseDisplayIdentifier]='" & SqlCaseIdentifier &
+                        "' ORDER BY IncludedDate DESC")
+            If ReadTable.HasRows Then
+
+                Do While ReadTable.Read
+
+                    ' The document type number is looked up in rt_DocumentType by RowKey to get
+                    ' its display text.
+                    ItemText = CourtDocumentHub.LookupValueById("rt_DocumentType",
+                                                              Convert.ToInt16(
+                                                      ReadTable.GetValue(ReadTable.GetOrdinal("DocumentType"))),
+                                                              "RowKey", "Value",
+                                                              False)
+
+
+                    ' Concatenating with "" turns a null DocumentDesc into "", so a null
+                    ' description adds no " - " suffix.
+                    If "" & ReadTable.GetValue(ReadTable.GetOrdinal("DocumentDesc")) <> "" Then
+                        ItemText = ItemText & " - " & ReadTable.GetValue(ReadTable.GetOrdinal("DocumentDesc"))
+
+
+                    End If
+
+                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode4)
+                    mChildNode.SetValue("name",
+                                        ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & "-" &
+                                        Format(ReadTable.GetValue(ReadTable.GetOrdinal("IncludedDate")),
+                                               "dd-MM-yyyy") & " : " & ItemText)
+                    ' DocumentID, DocumentType and DocumentPath are set on every document node in
+                    ' all five document groups, so readers of these fields never meet an unset
+                    ' value.
+                    mChildNode.SetValue("DocumentID", ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")))
+                    mChildNode.SetValue("DocumentType",
+                                        ReadTable.GetValue(ReadTable.GetOrdinal("DocumentType")))
+
+
+                    ' A document counts as stored locally when AppDirectory\DOCS\NETM\<case
+                    ' identifier>\<DocumentID>.pdf exists. For example, case A17 with DocumentID
+                    ' 987 maps to ...\DOCS\NETM\A17\987.pdf.
+                    If File.Exists(CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
+                                   ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf") = True Then
+                        ' Stored documents use image 0, or 2 when selected, and carry their full
+                        ' path. Missing ones use image 1 and an empty DocumentPath, so an empty
+                        ' path means "not on disk".
+                        mChildNode.ImageIndex = 0
+                        mChildNode.SelectImageIndex = 2
+                        mChildNode.SetValue("DocumentPath",
+                                            CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
+                                            ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf")
+
+                    Else
+                        mChildNode.ImageIndex = 1
+                        mChildNode.SelectImageIndex = 1
+                        mChildNode.SetValue("DocumentPath", "")
+
+                    End If
+
+                Loop
+            End If
+            CourtDocumentHub.CloseObject(ReadTable)
+
+            'Decisions
+
+            ReadTable =
+                    CourtDocumentHub.ExecuteReaderQuery(
+                        "SELECT * FROM Decision WHERE [CaseDisplayIdentifier]='" & SqlCaseIdentifier &
+                        "' ORDER BY DecisionSignatureDate Desc")
+
+            If ReadTable.HasRows Then
+                Do While ReadTable.Read
+                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode5)
+                    mChildNode.SetValue("name",
+                                        ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & "-" &
+                                        Format(
+                                            ReadTable.GetValue(
+                                                ReadTable.GetOrdinal("DecisionSignatureDate")), "dd-MM-yyyy") & " : " &
+                                        ReadTable.GetValue(ReadTable.GetOrdinal("DecisionName")))
+                    mChildNode.SetValue("DocumentID", ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")))
+                    ' Decision rows carry no type column here, so DocumentType is set to "" rather
+                    ' than left unset.
+                    mChildNode.SetValue("DocumentType", "")
+                    If File.Exists(CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
+                                   ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf") = True Then
+                        mChildNode.ImageIndex = 0
+                        mChildNode.SelectImageIndex = 2
+                        mChildNode.SetValue("DocumentPath",
+                                            CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
+                                            ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf")
+
+                    Else
+                        mChildNode.ImageIndex = 1
+                        mChildNode.SelectImageIndex = 1
+                        mChildNode.SetValue("DocumentPath", "")
+
+                    End If
+
+                Loop
+            End If
+            CourtDocumentHub.CloseObject(ReadTable)
+
+
+            'Entities
+            ReadTable =
+                    CourtDocumentHub.ExecuteReaderQuery(
+                        "SELECT * FROM EntityData WHERE [CaseDisplayIdentifier]='" & (SqlCaseIdentifier) &
+                        "' ORDER BY EntityDate")
+            ' Proceedings are listed oldest first, unlike documents, decisions, activities and
+            ' protocols, which are newest first.
+            If ReadTable.HasRows Then
+                Do While ReadTable.Read
+                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode6)
+                    mChildNode.SetValue("name",
+                                        ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & "-" &
+                                        Format(ReadTable.GetValue(ReadTable.GetOrdinal("EntityDate")), "dd-MM-yyyy") &
+                                        " : " & ReadTable.GetValue(ReadTable.GetOrdinal("EntityDisplayName")))
+                    mChildNode.SetValue("DocumentID", ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")))
+                    ' Proceedings and pleadings take their type from DocumentTypeID. The documents
+                    ' group reads the DocumentType column instead.
+                    mChildNode.SetValue("DocumentType", ReadTable.GetValue(ReadTable.GetOrdinal("DocumentTypeID")))
+                    If File.Exists(CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
+                                   ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf") = True Then
+                        mChildNode.ImageIndex = 0
+                        mChildNode.SelectImageIndex = 2
+                        mChildNode.SetValue("DocumentPath",
+                                            CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
+                                            ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf")
+
+                    Else
+                        mChildNode.ImageIndex = 1
+                        mChildNode.SelectImageIndex = 1
+                        mChildNode.SetValue("DocumentPath", "")
+
+                    End If
+                Loop
+
+
+            End If
+            CourtDocumentHub.CloseObject(ReadTable)
+            'Activity
+
+            ReadTable =
+                    CourtDocumentHub.ExecuteReaderQuery(
+                        "SELECT * FROM Activity WHERE [CaseDisplayIdentifier]='" & (SqlCaseIdentifier) &
+                        "' ORDER BY SubmissionTaskTargetDate DESC")
+            If ReadTable.HasRows Then
+                Do While ReadTable.Read
+                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode7)
+                    mChildNode.SetValue("name",
+                                        ReadTable.GetValue(ReadTable.GetOrdinal("SubmissionTaskDocumentID")) & "-" &
+                                        Format(
+                                            ReadTable.GetValue(
+                                                ReadTable.GetOrdinal("SubmissionTaskTargetDate")), "dd-MM-yyyy") &
+                                        " : " & ReadTable.GetValue(ReadTable.GetOrdinal("SubmissionTaskDesc")))
+                    ' Activities are keyed by SubmissionTaskDocumentID. The same value builds the
+                    ' label, the DocumentID and the PDF file name.
+                    mChildNode.SetValue("DocumentID",
+                                        ReadTable.GetValue(ReadTable.GetOrdinal("SubmissionTaskDocumentID")))
+                    mChildNode.SetValue("DocumentType", "")
+                    If File.Exists(CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
+                                   ReadTable.GetValue(ReadTable.GetOrdinal("SubmissionTaskDocumentID")) & ".pdf") = _
+                            True Then
+                        mChildNode.ImageIndex = 0
+                        mChildNode.SelectImageIndex = 2
+                        mChildNode.SetValue("DocumentPath",
+                                            CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
+                                            ReadTable.GetValue(ReadTable.GetOrdinal("SubmissionTaskDocumentID")) & ".pdf")
+
+                    Else
+                        mChildNode.ImageIndex = 1
+                        mChildNode.SelectImageIndex = 1
+                        mChildNode.SetValue("DocumentPath", "")
+
+                    End If
+
+                Loop
+
+            End If
+            CourtDocumentHub.CloseObject(ReadTable)
+
+            'Litigation Paper
+            ReadTable =
+                    CourtDocumentHub.ExecuteReaderQuery(
+                        "SELECT * FROM Plea WHERE [CaseDisplayIdentifier]='" &
+                        (SqlCaseIdentifier) &
+                        "' ORDER BY DocumentIncludedDate")
+            ' Pleadings are ordered by DocumentIncludedDate ascending, so the oldest pleading
+            ' comes first.
+            If ReadTable.HasRows Then
+                Do While ReadTable.Read
+                    ' Pleadings go under the third group node even though they are loaded after
+                    ' activities.
+                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode3)
+                    mChildNode.SetValue("name",
+                                        ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & "-" &
+                                        Format(ReadTable.GetValue(ReadTable.GetOrdinal("DocumentIncludedDate")),
+                                               "dd-MM-yyyy") & " : " & ReadTable.GetValue(ReadTable.GetOrdinal("DocumentDesc")))
+                    mChildNode.SetValue("DocumentID", ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")))
+                    mChildNode.SetValue("DocumentType", ReadTable.GetValue(ReadTable.GetOrdinal("DocumentTypeID")))
+
+                    If File.Exists(CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
+                                   ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf") = True Then
+                        mChildNode.ImageIndex = 0
+                        mChildNode.SelectImageIndex = 2
+                        mChildNode.SetValue("DocumentPath",
+                                            CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
+                                            ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf")
+
+                    Else
+                        mChildNode.ImageIndex = 1
+                        mChildNode.SelectImageIndex = 1
+                        mChildNode.SetValue("DocumentPath", "")
+
+                    End If
+                Loop
+
+            End If
+            CourtDocumentHub.CloseObject(ReadTable)
+
+            'Protocols
+            ReadTable =
+                    CourtDocumentHub.ExecuteReaderQuery(
+                        "SELECT * FROM Protocol WHERE [CaseDisplayIdentifier]='" & SqlCaseIdentifier &
+                        "' ORDER BY ChangeDate Desc")
+            If ReadTable.HasRows Then
+                Do While ReadTable.Read
+                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode8)
+                    ' The protocol label shows ChangeDate and LastEditor, not a description.
+                    mChildNode.SetValue("name",
+                                        ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & "-" &
+                                        Format(
+                                            ReadTable.GetValue(
+                                                ReadTable.GetOrdinal("ChangeDate")), "dd-MM-yyyy") & " : " &
+                                        ReadTable.GetValue(ReadTable.GetOrdinal("LastEditor")))
+                    mChildNode.SetValue("DocumentID", ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")))
+                    mChildNode.SetValue("DocumentType", "")
+                    If File.Exists(CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
+                                   ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf") = True Then
+                        mChildNode.ImageIndex = 0
+                        mChildNode.SelectImageIndex = 2
+                        mChildNode.SetValue("DocumentPath",
+                                            CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
+                                            ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf")
+
+                    Else
+                        mChildNode.ImageIndex = 1
+                        mChildNode.SelectImageIndex = 1
+                        mChildNode.SetValue("DocumentPath", "")
+
+                    End If
+                Loop
+            End If
+            CourtDocumentHub.CloseObject(ReadTable)
+
+        Catch ex As Exception
+            CourtDocumentHub.LogError(ex, "")
+        End Try
+    End Sub
+
+End Class
+End Namespace
