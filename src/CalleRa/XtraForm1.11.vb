@@ -259,8 +259,8 @@ Partial Public Class XtraForm1
     End Sub
 
     Private Sub ShowChildForm(sender As Object, e As EventArgs) Handles Button1.Click
-        frmDocsSetting.ShowDialog()
-        frmDocsSetting = Nothing
+        GetCertificate.ShowDialog()
+        GetCertificate = Nothing
 
     End Sub
     Private Sub SetRowNumber(sender As Object, e As DevExpress.XtraGrid.Views.Base.CustomColumnDataEventArgs) Handles GridView1.CustomUnboundColumnData
@@ -469,10 +469,10 @@ Partial Public Class XtraForm1
                 Directory.CreateDirectory(CourtDocumentHub.AppDirectory & "\DOCS\NETM\CRMDOCS\BAK")
             End If
 
-            Dim di As New IO.DirectoryInfo(CourtDocumentHub.AppDirectory & "\DOCS\NETM\CRMDOCS")
+            Dim di As New System.IO.DirectoryInfo(CourtDocumentHub.AppDirectory & "\DOCS\NETM\CRMDOCS")
 
-            Dim aryFi As IO.FileInfo() = di.GetFiles("*.txt")
-            Dim fi As IO.FileInfo
+            Dim aryFi As System.IO.FileInfo() = di.GetFiles("*.txt")
+            Dim fi As System.IO.FileInfo
             Dim s As String
             Dim line As String
             Dim newfilename As String

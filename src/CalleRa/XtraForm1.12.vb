@@ -282,8 +282,8 @@ Partial Public Class XtraForm1
     Private Sub ShowDialogAndReset(sender As Object, e As EventArgs) Handles btnProgramer.Click
 
 
-        ProgramerGuide.ShowDialog()
-        ProgramerGuide = Nothing
+        frmTools.ShowDialog()
+        frmTools = Nothing
 
     End Sub
 
@@ -594,8 +594,8 @@ Partial Public Class XtraForm1
 
     Private Sub ShowSecondaryForm(sender As Object, e As EventArgs)
 
-        SecondaryForm.ShowDialog()
-        SecondaryForm = Nothing
+        DocsPad.ShowDialog()
+        DocsPad = Nothing
 
     End Sub
 

@@ -72,6 +72,17 @@ Partial Public Class XtraForm1
         End Try
     End Sub
 
+    Private Sub HandleGetDocumentCompleted(ByVal sender As Object, ByVal e As GetDocumentCompletedEventArgs)
+        Dim dp As DocParam = CType(e.UserState, DocParam)
+        If e.Error Is Nothing AndAlso Not e.Cancelled Then
+            dp.FileContent = e.Result
+            ProccessDocumentXML(dp.FileContent, dp.XmlFilesPath, dp.mRequestID, dp.mImportID, dp.mCaseDisplayIdentifier, dp.retDocID, dp.IsOverwrite, dp.TblID, dp.TikDocsDir, dp.DocErr, bgWorker, Nothing)
+        Else
+            CourtDocumentHub.LogError(e.Error, "HandleGetDocumentCompleted : " & dp.retDocID)
+        End If
+        UntrackDocument(CType(sender, DocumentSI))
+    End Sub
+
     ''' <summary>
     ''' IsPassed only says whether the request was sent; the document itself arrives later through
     ''' HandleGetDocumentCompleted. Without an active certificate nothing is sent.

@@ -72,12 +72,6 @@ Partial Public Class XtraForm1
     ''' needs a lock or must pass through the worker's UI-thread events.
     ''' </summary>
     Private _pendingDocuments As System.Collections.Generic.List(Of CalleRa.Document.DocumentSI)
-
-    ''' <summary>
-    ''' Win32 call that returns nonzero on success and zero on failure. Ansi changes nothing here
-    ''' because no parameter is a string.
-    ''' </summary>
-    Private Declare Ansi Function SetProcessWorkingSetSize Lib "kernel32.dll" (ByVal process As IntPtr, ByVal minimumWorkingSetSize As Integer, ByVal maximumWorkingSetSize As Integer) As Integer
 End Class
 
 End Namespace

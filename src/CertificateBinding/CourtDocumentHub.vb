@@ -185,6 +185,38 @@ Module CourtDocumentHub
             _SmartCardPassword = Value
         End Set
     End Property
+    Private _SuidGroupName As String
+    Public Property SuidGroupName As String
+        Get
+            Return _SuidGroupName
+        End Get
+        Set(ByVal Value As String)
+            _SuidGroupName = Value
+        End Set
+    End Property
+    Private _ClientName As String
+    Public Property ClientName As String
+        Get
+            Return _ClientName
+        End Get
+        Set(ByVal Value As String)
+            _ClientName = Value
+        End Set
+    End Property
+    Private _SmartCardSerial As String
+    Public Property SmartCardSerial As String
+        Get
+            Return _SmartCardSerial
+        End Get
+        Set(ByVal Value As String)
+            _SmartCardSerial = Value
+        End Set
+    End Property
+    Public ReadOnly Property HasInternetAccess As Boolean
+        Get
+            Return System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable()
+        End Get
+    End Property
     Private _ExtraLabel As String
     Public Property ExtraLabel As String
         Get
@@ -2246,6 +2278,15 @@ EkfErr:
         Public Const SystemTablesServiceUrl As String = "https://secure.court.gov.il/NGCS.SoftwareCompaniesInterfaces.SI/SystemTableSI.asmx<.SystemTables_SystemTableSI>"
         Public Const ProtocolListServiceUrl As String = "https://secure.court.gov.il/NGCS.SoftwareCompaniesInterfaces.SI/ProtocolListSI.asmx<.ProtocolList_ProtocolListSI>"
     End Class
+
+    Public Enum VariableDatatypes
+        LOGICAL = 1
+        ENUMERATOR = 3
+        [INTEGER] = 4
+        [DOUBLE] = 7
+        DATETIME = 8
+        FILE = 9
+    End Enum
 
     Public Enum OptionIndex
         First = 0

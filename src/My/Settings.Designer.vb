@@ -235,7 +235,7 @@ Namespace My
     End Class
 End Namespace
 
-Namespace CertificateBinding
+Namespace My
     
     <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _

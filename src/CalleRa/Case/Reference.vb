@@ -135,4 +135,5 @@ Namespace CalleRa.[Case]
             End Get
         End Property
     End Class
+    Public Delegate Sub CreateCaseCompletedEventHandler(ByVal sender As Object, ByVal e As CreateCaseCompletedEventArgs)
 End Namespace

@@ -195,4 +195,6 @@ Namespace CalleRa.CaseSubmission
             End Get
         End Property
     End Class
+    Public Delegate Sub GetCaseSubmissionCompletedEventHandler(ByVal sender As Object, ByVal e As GetCaseSubmissionCompletedEventArgs)
+    Public Delegate Sub SubmitDocInSubmissionTaskCompletedEventHandler(ByVal sender As Object, ByVal e As SubmitDocInSubmissionTaskCompletedEventArgs)
 End Namespace

@@ -167,4 +167,6 @@ Namespace CalleRa.Decision
         End Property
     End Class
     
+    Public Delegate Sub GetDecisionListCompletedEventHandler(ByVal sender As Object, ByVal e As GetDecisionListCompletedEventArgs)
+    Public Delegate Sub GetProcessListCompletedEventHandler(ByVal sender As Object, ByVal e As GetProcessListCompletedEventArgs)
 End Namespace

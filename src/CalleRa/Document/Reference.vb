@@ -153,4 +153,5 @@ Namespace CalleRa.Document
         End Property
     End Class
     
+    Public Delegate Sub GetDocumentCompletedEventHandler(ByVal sender As Object, ByVal e As GetDocumentCompletedEventArgs)
 End Namespace

@@ -215,4 +215,6 @@ Namespace CalleRa.Financial
         End Property
     End Class
     
+    Public Delegate Sub CalcMotionFeeCompletedEventHandler(ByVal sender As Object, ByVal e As CalcMotionFeeCompletedEventArgs)
+    Public Delegate Sub CalcOpenCaseFeeCompletedEventHandler(ByVal sender As Object, ByVal e As CalcOpenCaseFeeCompletedEventArgs)
 End Namespace

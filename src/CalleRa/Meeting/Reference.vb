@@ -150,4 +150,5 @@ Namespace CalleRa.Meeting
         End Property
     End Class
     
+    Public Delegate Sub GetSittingsByCaseIDCompletedEventHandler(ByVal sender As Object, ByVal e As GetSittingsByCaseIDCompletedEventArgs)
 End Namespace

@@ -139,4 +139,5 @@ Namespace CalleRa.Motion
             End Get
         End Property
     End Class
+    Public Delegate Sub CreateNewMotionCompletedEventHandler(ByVal sender As Object, ByVal e As CreateNewMotionCompletedEventArgs)
 End Namespace

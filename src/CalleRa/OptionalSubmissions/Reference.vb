@@ -196,4 +196,6 @@ Namespace CalleRa.OptionalSubmissions
             End Get
         End Property
     End Class
+    Public Delegate Sub GetOptionalSubmissionsCompletedEventHandler(ByVal sender As Object, ByVal e As GetOptionalSubmissionsCompletedEventArgs)
+    Public Delegate Sub CreateOptionalSubmissionsCompletedEventHandler(ByVal sender As Object, ByVal e As CreateOptionalSubmissionsCompletedEventArgs)
 End Namespace

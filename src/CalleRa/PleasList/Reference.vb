@@ -133,4 +133,5 @@ Namespace CalleRa.PleasList
             End Get
         End Property
     End Class
+    Public Delegate Sub GetPleaListCompletedEventHandler(ByVal sender As Object, ByVal e As GetPleaListCompletedEventArgs)
 End Namespace

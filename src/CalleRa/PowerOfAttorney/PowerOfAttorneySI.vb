@@ -211,4 +211,6 @@ Namespace CalleRa.PowerOfAttorney
             End Get
         End Property
     End Class
+    Public Delegate Sub CreatePowerOfAttorneyCompletedEventHandler(ByVal sender As Object, ByVal e As CreatePowerOfAttorneyCompletedEventArgs)
+    Public Delegate Sub CreatePowerOfAttorneyForBatchCompletedEventHandler(ByVal sender As Object, ByVal e As CreatePowerOfAttorneyForBatchCompletedEventArgs)
 End Namespace

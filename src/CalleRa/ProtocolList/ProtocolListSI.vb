@@ -135,4 +135,5 @@ Namespace CalleRa.ProtocolList
             End Get
         End Property
     End Class
+    Public Delegate Sub GetProtocolListCompletedEventHandler(ByVal sender As Object, ByVal e As GetProtocolListCompletedEventArgs)
 End Namespace

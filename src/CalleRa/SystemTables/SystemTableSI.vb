@@ -137,4 +137,5 @@ Namespace CalleRa.SystemTables
             End Get
         End Property
     End Class
+    Public Delegate Sub GetSystemTableCompletedEventHandler(ByVal sender As Object, ByVal e As GetSystemTableCompletedEventArgs)
 End Namespace
