@@ -19,14 +19,6 @@ Namespace DevExpress.DataAccess.Sql
 
         Public Property Sql As String = ""
 
-        Public Sub New()
-        End Sub
-
-        Public Sub New(name As String, sql As String)
-            Me.Name = name
-            Me.Sql = sql
-        End Sub
-
         Friend Overrides Function GetSql() As String
             Return Sql
         End Function
@@ -47,13 +39,6 @@ Namespace DevExpress.DataAccess.Sql
 
         Public ReadOnly Property Tables As New List(Of Table)
         Public ReadOnly Property Columns As New List(Of AllColumns)
-
-        Public Sub New()
-        End Sub
-
-        Public Sub New(name As String)
-            Me.Name = name
-        End Sub
 
         Friend Overrides Function GetSql() As String
             Dim t = If(Tables.Count > 0, Tables(0), Columns.Select(Function(c) c.Table).FirstOrDefault(Function(x) x IsNot Nothing))
@@ -89,10 +74,6 @@ Namespace DevExpress.DataAccess.Sql
 
         Public Sub New(container As IContainer)
             If container IsNot Nothing Then container.Add(Me)
-        End Sub
-
-        Public Sub New(connectionName As String)
-            Me.ConnectionName = connectionName
         End Sub
 
         ''' <summary>Runs every query; each result goes into the table named after its query (kept, so bound grids follow).</summary>

@@ -15,8 +15,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
         [Default]
         Inplace
         EditForm
-        EditFormInplace
-        EditFormInplaceHideCurrentRow
     End Enum
 
     Public Class GridOptionsBehavior
@@ -97,14 +95,13 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
         Private Const Invalid As Integer = Integer.MinValue
         Private _dgv As GridHost
-        Private _srcView As DataView      ' the data source's own view (list-source order)
-        Private _list As IList            ' what the grid shows: a DataView of our own, or the source list
+        Private _source As DataView       ' the data source's own view: list-source order
+        Private _view As DataView         ' what the grid shows (sorted by the grid): row-handle order
         Private _focused As Integer = Invalid
         Private _binding As Boolean
         Private _columnsDirty As Boolean
-        Private _dirty As Object          ' the row (DataRow or list item) edited since it was entered
-        Private _sourceIndex As Dictionary(Of DataRow, Integer)
-        Private _handles As Dictionary(Of DataRow, Integer)
+        Private _dirty As DataRow         ' the row edited since it was entered
+        Private _sourceIndex, _handles As Dictionary(Of DataRow, Integer)
         Private _lookup As ComboBox
         Private _lookupRow, _lookupCol As Integer
 
@@ -126,17 +123,12 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Event DoubleClick As EventHandler
         Public Event FocusedRowChanged(sender As Object, e As FocusedRowChangedEventArgs)
         Public Event CustomUnboundColumnData(sender As Object, e As CustomColumnDataEventArgs)
-        ''' <summary>Raised once an edited row is committed: when the user leaves it, or the grid, or by UpdateCurrentRow.</summary>
+        ''' <summary>Raised once an edited row is committed: when the user leaves it or the grid, or by UpdateCurrentRow.</summary>
         Public Event RowUpdated(sender As Object, e As RowObjectEventArgs)
 
         Public Sub New()
             Columns = New GridColumnCollection(Me)
             OptionsSelection.Owner = Me
-        End Sub
-
-        Public Sub New(container As IContainer)
-            Me.New()
-            If container IsNot Nothing Then container.Add(Me)
         End Sub
 
         ' ---- binding ----
@@ -147,13 +139,13 @@ Namespace DevExpress.XtraGrid.Views.Grid
             AddHandler _dgv.CellFormatting, AddressOf OnCellFormatting
             AddHandler _dgv.CellPainting, AddressOf OnCellPainting
             AddHandler _dgv.CellMouseClick, AddressOf OnCellMouseClick
-            AddHandler _dgv.CellMouseDoubleClick, AddressOf OnCellMouseDoubleClick
+            AddHandler _dgv.CellMouseDoubleClick, Sub(s, e) If e.RowIndex >= 0 Then RaiseEvent DoubleClick(Me, e)
             AddHandler _dgv.CurrentCellChanged, AddressOf OnCurrentCellChanged
-            AddHandler _dgv.CellValueChanged, AddressOf OnCellValueChanged
-            AddHandler _dgv.CurrentCellDirtyStateChanged, AddressOf OnDirtyStateChanged
+            AddHandler _dgv.CellValueChanged, Sub(s, e) If Not _binding AndAlso IsValidRowHandle(e.RowIndex) Then _dirty = _view(e.RowIndex).Row
+            AddHandler _dgv.CurrentCellDirtyStateChanged, Sub() If _dgv.IsCurrentCellDirty AndAlso TypeOf _dgv.CurrentCell Is DataGridViewCheckBoxCell Then _dgv.CommitEdit(DataGridViewDataErrorContexts.Commit)
             AddHandler _dgv.CellBeginEdit, AddressOf OnCellBeginEdit
             AddHandler _dgv.HeaderRightClick, AddressOf OnHeaderRightClick
-            AddHandler _dgv.Leave, Sub() If Not _lookupFocused() Then UpdateCurrentRow()
+            AddHandler _dgv.Leave, Sub() If _lookup Is Nothing OrElse Not _lookup.Visible Then UpdateCurrentRow()
             AddHandler _dgv.Scroll, Sub() HideLookup()
             AddHandler _dgv.DataError, Sub(s, e) e.ThrowException = False
             AddHandler _dgv.HandleCreated, Sub() ApplyColumns()
@@ -170,69 +162,48 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Friend Sub Bind()
             If _dgv Is Nothing OrElse _initializing OrElse GridControl.Initializing Then Return
             HideLookup()
-            Dim src = Resolve(GridControl.DataSource, GridControl.DataMember)
-            If _list IsNot Nothing AndAlso TypeOf _list Is DataView Then RemoveHandler DirectCast(_list, DataView).ListChanged, AddressOf OnListChanged
-            If _srcView IsNot Nothing Then RemoveHandler _srcView.ListChanged, AddressOf OnListChanged
-            _srcView = TryCast(src, DataView)
+            If _view IsNot Nothing Then RemoveHandler _view.ListChanged, AddressOf OnListChanged
+            If _source IsNot Nothing Then RemoveHandler _source.ListChanged, AddressOf OnListChanged
+            _source = Resolve(GridControl.DataSource, GridControl.DataMember)
+            _view = Nothing
             _dirty = Nothing
-            If _srcView IsNot Nothing Then
-                Dim own As New DataView(_srcView.Table, _srcView.RowFilter, InitialSort(_srcView), _srcView.RowStateFilter)
-                AddHandler own.ListChanged, AddressOf OnListChanged
-                AddHandler _srcView.ListChanged, AddressOf OnListChanged
-                _list = own
-            Else
-                _list = TryCast(src, IList)
+            If _source IsNot Nothing Then
+                _view = New DataView(_source.Table, _source.RowFilter, InitialSort(), _source.RowStateFilter)
+                AddHandler _view.ListChanged, AddressOf OnListChanged
+                AddHandler _source.ListChanged, AddressOf OnListChanged
             End If
             ClearCaches()
             _binding = True
-            Try
-                _dgv.DataSource = Nothing
-                BuildColumns()
-                _dgv.DataSource = _list
-            Finally
-                _binding = False
-            End Try
-            Dim h = If(_dgv.CurrentCell IsNot Nothing, _dgv.CurrentCell.RowIndex, If(DataRowCount > 0, 0, Invalid))
-            ChangeFocus(h)
+            _dgv.DataSource = Nothing
+            BuildColumns()
+            _dgv.DataSource = _view
+            _binding = False
+            ChangeFocus(If(_dgv.CurrentCell IsNot Nothing, _dgv.CurrentCell.RowIndex, If(DataRowCount > 0, 0, Invalid)))
         End Sub
 
-        Private Function InitialSort(src As DataView) As String
-            Dim parts As New List(Of String)
-            For Each s In SortInfo
-                If s.Column IsNot Nothing AndAlso s.SortOrder <> DevExpress.Data.ColumnSortOrder.None AndAlso src.Table.Columns.Contains(s.Column.FieldName) Then
-                    parts.Add("[" & s.Column.FieldName & "]" & If(s.SortOrder = DevExpress.Data.ColumnSortOrder.Descending, " DESC", " ASC"))
-                End If
-            Next
-            Return If(parts.Count > 0, String.Join(", ", parts), src.Sort)
+        Private Function InitialSort() As String
+            Dim parts = SortInfo.Where(Function(s) s.Column IsNot Nothing AndAlso s.SortOrder = DevExpress.Data.ColumnSortOrder.Ascending AndAlso _source.Table.Columns.Contains(s.Column.FieldName)).Select(Function(s) "[" & s.Column.FieldName & "] ASC").ToList()
+            Return If(parts.Count > 0, String.Join(", ", parts), _source.Sort)
         End Function
 
-        Private Shared Function Resolve(ds As Object, member As String) As Object
-            If ds Is Nothing Then Return Nothing
-            If TypeOf ds Is DevExpress.DataAccess.Sql.SqlDataSource Then
-                Dim t = DirectCast(ds, DevExpress.DataAccess.Sql.SqlDataSource).ResultTable(member)
-                Return If(t Is Nothing, Nothing, t.DefaultView)
-            End If
+        ''' <summary>The data source's view of its rows: a DataTable, DataView, DataSet table, BindingSource over one, or a SqlDataSource result.</summary>
+        Private Shared Function Resolve(ds As Object, member As String) As DataView
+            If TypeOf ds Is DevExpress.DataAccess.Sql.SqlDataSource Then ds = DirectCast(ds, DevExpress.DataAccess.Sql.SqlDataSource).ResultTable(member)
             If TypeOf ds Is DataSet Then
                 Dim s = DirectCast(ds, DataSet)
-                Dim t = If(Not String.IsNullOrEmpty(member) AndAlso s.Tables.Contains(member), s.Tables(member), If(s.Tables.Count > 0, s.Tables(0), Nothing))
-                Return If(t Is Nothing, Nothing, t.DefaultView)
+                ds = If(Not String.IsNullOrEmpty(member) AndAlso s.Tables.Contains(member), s.Tables(member), If(s.Tables.Count > 0, s.Tables(0), Nothing))
             End If
+            If TypeOf ds Is BindingSource Then ds = DirectCast(ds, BindingSource).List
             If TypeOf ds Is DataTable Then Return DirectCast(ds, DataTable).DefaultView
-            If TypeOf ds Is DataView Then Return ds
-            If TypeOf ds Is BindingSource Then Return Resolve(DirectCast(ds, BindingSource).List, "")
-            If TypeOf ds Is IListSource Then Return Resolve(DirectCast(ds, IListSource).GetList(), "")
-            Return TryCast(ds, IList)
+            Return TryCast(ds, DataView)
         End Function
 
         Public Overrides Sub RefreshData()
             If _dgv Is Nothing Then Return
-            Dim src = Resolve(GridControl.DataSource, GridControl.DataMember)
-            Dim same = If(TypeOf src Is DataView, src Is _srcView, _srcView Is Nothing AndAlso src Is _list)
-            If Not same Then
+            If Resolve(GridControl.DataSource, GridControl.DataMember) IsNot _source Then
                 Bind()
             Else
-                ClearCaches()
-                _dgv.Invalidate()
+                OnListChanged(Nothing, Nothing)
             End If
         End Sub
 
@@ -260,84 +231,75 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
         ''' <summary>Moves a column to a visible position (-1 hides it) and numbers the visible columns again.</summary>
         Friend Sub MoveColumn(col As GridColumn, index As Integer)
-            Dim order = Columns.Where(Function(c) c IsNot col AndAlso c.Visible).OrderBy(Function(c) If(c.VisibleIndex < 0, Integer.MaxValue, c.VisibleIndex)).ToList()
+            Dim order = VisibleColumns().Where(Function(c) c IsNot col).ToList()
             If index >= 0 Then order.Insert(Math.Min(index, order.Count), col) Else col.SetPosition(False, -1)
             For i = 0 To order.Count - 1
                 order(i).SetPosition(True, i)
             Next
         End Sub
 
-        Private ReadOnly Property Table As DataTable
-            Get
-                Return If(_srcView Is Nothing, Nothing, _srcView.Table)
-            End Get
-        End Property
-
-        Private Function IsBound(c As GridColumn) As Boolean
-            Return Not c.IsUnbound AndAlso Table IsNot Nothing AndAlso Table.Columns.Contains(c.FieldName)
+        Private Function VisibleColumns() As List(Of GridColumn)
+            Return Columns.Where(Function(c) c.Visible).OrderBy(Function(c) If(c.VisibleIndex < 0, Integer.MaxValue, c.VisibleIndex)).ToList()
         End Function
 
-        Private ReadOnly Property ViewEditable As Boolean
+        Private Function IsBound(c As GridColumn) As Boolean
+            Return Not c.IsUnbound AndAlso _view IsNot Nothing AndAlso _view.Table.Columns.Contains(c.FieldName)
+        End Function
+
+        Private ReadOnly Property Editable As Boolean
             Get
                 Return OptionsBehavior.Editable AndAlso Not OptionsBehavior.ReadOnly
             End Get
         End Property
 
-        Private Function CanEdit(c As GridColumn) As Boolean
-            Return ViewEditable AndAlso IsBound(c) AndAlso c.OptionsColumn.AllowEdit AndAlso Not c.OptionsColumn.ReadOnly
-        End Function
+        Private ReadOnly Property Rtl As Boolean
+            Get
+                Return GridControl.RightToLeft = RightToLeft.Yes
+            End Get
+        End Property
 
         Private Sub BuildColumns()
             _columnsDirty = False
             HideLookup()
-            Dim rtl = GridControl.RightToLeft = RightToLeft.Yes
             ' The columns are rebuilt unbound: a column added to a bound grid here makes it rebind and
             ' repaint at once with the old scroll offset, which fails.
-            Dim bound = _binding
-            Dim ds = _dgv.DataSource
-            Dim focus = _focused
+            Dim wasBinding = _binding, ds = _dgv.DataSource, focus = _focused
             _binding = True
             Try
                 _dgv.HorizontalScrollingOffset = 0
             Catch ex As ArgumentException
             End Try
             If ds IsNot Nothing Then _dgv.DataSource = Nothing
-            _dgv.ReadOnly = Not ViewEditable
+            _dgv.ReadOnly = Not Editable
             _dgv.Columns.Clear()
             _dgv.AutoSizeColumnsMode = If(OptionsView.ColumnAutoWidth, DataGridViewAutoSizeColumnsMode.Fill, DataGridViewAutoSizeColumnsMode.None)
-            Dim shown = Columns.Where(Function(c) c.Visible).OrderBy(Function(c) If(c.VisibleIndex < 0, Integer.MaxValue, c.VisibleIndex)).ToList()
+            Dim shown = VisibleColumns()
             ' The grid here does not mirror itself for right-to-left, so the columns are added from the right.
-            If rtl Then shown.Reverse()
+            If Rtl Then shown.Reverse()
             For Each c In shown
-                Dim isField = IsBound(c)
-                Dim dc As DataGridViewColumn
-                If isField AndAlso c.ColumnEdit Is Nothing AndAlso Table.Columns(c.FieldName).DataType Is GetType(Boolean) Then
-                    dc = New DataGridViewCheckBoxColumn()
-                Else
-                    dc = New DataGridViewTextBoxColumn()
-                End If
-                If isField Then dc.DataPropertyName = Table.Columns(c.FieldName).ColumnName
+                Dim field = If(IsBound(c), _view.Table.Columns(c.FieldName), Nothing)
+                Dim dc As DataGridViewColumn = If(field IsNot Nothing AndAlso c.ColumnEdit Is Nothing AndAlso field.DataType Is GetType(Boolean), New DataGridViewCheckBoxColumn(), New DataGridViewTextBoxColumn())
+                If field IsNot Nothing Then dc.DataPropertyName = field.ColumnName
                 dc.Name = If(c.Name <> "", c.Name, c.FieldName)
                 dc.HeaderText = If(c.Caption <> "", c.Caption, c.FieldName)
                 dc.Tag = c
                 dc.MinimumWidth = Math.Max(2, c.MinWidth)
                 dc.Width = Math.Max(dc.MinimumWidth, c.Width)
                 dc.FillWeight = Math.Max(1, c.Width)
-                dc.SortMode = If(isField AndAlso TypeOf _list Is DataView AndAlso c.OptionsColumn.AllowSort <> DefaultBoolean.False, DataGridViewColumnSortMode.Automatic, DataGridViewColumnSortMode.NotSortable)
+                dc.SortMode = If(field IsNot Nothing AndAlso c.OptionsColumn.AllowSort <> DefaultBoolean.False, DataGridViewColumnSortMode.Automatic, DataGridViewColumnSortMode.NotSortable)
                 _dgv.Columns.Add(dc)
-                dc.ReadOnly = Not CanEdit(c)
+                dc.ReadOnly = Not (Editable AndAlso field IsNot Nothing AndAlso c.OptionsColumn.AllowEdit AndAlso Not c.OptionsColumn.ReadOnly)
             Next
             If ds IsNot Nothing Then _dgv.DataSource = ds
-            If IsValidRowHandle(focus) AndAlso focus < _dgv.Rows.Count AndAlso _dgv.Columns.Count > 0 Then _dgv.CurrentCell = _dgv.Rows(focus).Cells(If(rtl, _dgv.Columns.Count - 1, 0))
-            _binding = bound
+            If IsValidRowHandle(focus) AndAlso focus < _dgv.Rows.Count AndAlso _dgv.Columns.Count > 0 Then _dgv.CurrentCell = _dgv.Rows(focus).Cells(If(Rtl, _dgv.Columns.Count - 1, 0))
+            _binding = wasBinding
             ApplySelectionMode()
             ScrollToStart()
         End Sub
 
         ''' <summary>Right to left, the first columns are on the right: show that end when the columns are wider than the grid.</summary>
         Private Sub ScrollToStart()
-            If GridControl.RightToLeft <> RightToLeft.Yes OrElse Not _dgv.IsHandleCreated Then Return
-            _dgv.BeginInvoke(New MethodInvoker(AddressOf ScrollNow))
+            If Rtl AndAlso _dgv.IsHandleCreated Then _dgv.BeginInvoke(New MethodInvoker(AddressOf ScrollNow))
         End Sub
 
         Private Sub ScrollNow()
@@ -353,42 +315,34 @@ Namespace DevExpress.XtraGrid.Views.Grid
         End Sub
 
         Private Function ColumnAt(index As Integer) As GridColumn
-            If index < 0 OrElse index >= _dgv.Columns.Count Then Return Nothing
-            Return TryCast(_dgv.Columns(index).Tag, GridColumn)
+            Return If(index >= 0 AndAlso index < _dgv.Columns.Count, TryCast(_dgv.Columns(index).Tag, GridColumn), Nothing)
         End Function
 
         Private Sub OnCellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs)
             Dim c = ColumnAt(e.ColumnIndex)
             If c Is Nothing OrElse e.RowIndex < 0 Then Return
-            Dim rtl = GridControl.RightToLeft = RightToLeft.Yes
-            Select Case c.AppearanceCell.TextOptions.HAlignment
-                Case HorzAlignment.Center : e.CellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-                Case HorzAlignment.Far : e.CellStyle.Alignment = If(rtl, DataGridViewContentAlignment.MiddleLeft, DataGridViewContentAlignment.MiddleRight)
-                Case Else : If rtl Then e.CellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
-            End Select
-            If TypeOf c.ColumnEdit Is RepositoryItemImageComboBox Then
-                e.Value = ""
-                e.FormattingApplied = True
-                Return
+            If c.AppearanceCell.TextOptions.HAlignment = HorzAlignment.Center Then
+                e.CellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+            ElseIf Rtl Then
+                e.CellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
             End If
             Dim lk = TryCast(c.ColumnEdit, RepositoryItemLookUpEdit)
-            If lk Is Nothing AndAlso Not c.IsUnbound Then Return
+            Dim image = TypeOf c.ColumnEdit Is RepositoryItemImageComboBox
+            If lk Is Nothing AndAlso Not c.IsUnbound AndAlso Not image Then Return
             Dim value = If(c.IsUnbound, UnboundValue(c, e.RowIndex), e.Value)
             If lk IsNot Nothing Then value = LookupText(lk, value)
-            e.Value = If(value Is Nothing OrElse TypeOf value Is DBNull, "", value.ToString())
+            ' Image combo cells are drawn by OnCellPainting.
+            e.Value = If(value Is Nothing OrElse TypeOf value Is DBNull OrElse image, "", value.ToString())
             e.FormattingApplied = True
         End Sub
 
         Private Sub OnCellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs)
             Dim c = ColumnAt(e.ColumnIndex)
-            If c Is Nothing OrElse e.RowIndex < 0 Then Return
-            Dim ic = TryCast(c.ColumnEdit, RepositoryItemImageComboBox)
+            Dim ic = If(c Is Nothing OrElse e.RowIndex < 0, Nothing, TryCast(c.ColumnEdit, RepositoryItemImageComboBox))
             If ic Is Nothing Then Return
             e.PaintBackground(e.CellBounds, (e.State And DataGridViewElementStates.Selected) <> 0)
             Dim img = ic.ImageFor(GetRowCellValue(e.RowIndex, c))
-            If img IsNot Nothing Then
-                e.Graphics.DrawImage(img, e.CellBounds.X + (e.CellBounds.Width - img.Width) \ 2, e.CellBounds.Y + (e.CellBounds.Height - img.Height) \ 2, img.Width, img.Height)
-            End If
+            If img IsNot Nothing Then e.Graphics.DrawImage(img, e.CellBounds.X + (e.CellBounds.Width - img.Width) \ 2, e.CellBounds.Y + (e.CellBounds.Height - img.Height) \ 2, img.Width, img.Height)
             e.Handled = True
         End Sub
 
@@ -396,7 +350,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
         Public ReadOnly Property DataRowCount As Integer
             Get
-                Return If(_list Is Nothing, 0, _list.Count)
+                Return If(_view Is Nothing, 0, _view.Count)
             End Get
         End Property
 
@@ -410,119 +364,79 @@ Namespace DevExpress.XtraGrid.Views.Grid
             Return rowHandle >= 0 AndAlso rowHandle < DataRowCount
         End Function
 
-        ''' <summary>The row object (a DataRowView for table sources) at a row handle.</summary>
+        ''' <summary>The row (a DataRowView) at a row handle.</summary>
         Public Function GetRow(rowHandle As Integer) As Object
-            Return If(IsValidRowHandle(rowHandle), _list(rowHandle), Nothing)
+            Return If(IsValidRowHandle(rowHandle), _view(rowHandle), Nothing)
         End Function
 
         Public Function GetDataRow(rowHandle As Integer) As DataRow
-            Dim rv = TryCast(GetRow(rowHandle), DataRowView)
-            Return If(rv Is Nothing, Nothing, rv.Row)
+            Return If(IsValidRowHandle(rowHandle), _view(rowHandle).Row, Nothing)
         End Function
 
         ''' <summary>The row handle of the data source's row at listSourceRowIndex.</summary>
         Public Function GetRowHandle(listSourceRowIndex As Integer) As Integer
-            If _srcView Is Nothing Then Return If(IsValidRowHandle(listSourceRowIndex), listSourceRowIndex, Invalid)
-            If listSourceRowIndex < 0 OrElse listSourceRowIndex >= _srcView.Count Then Return Invalid
-            If _handles Is Nothing Then
-                _handles = New Dictionary(Of DataRow, Integer)
-                Dim own = DirectCast(_list, DataView)
-                For i = 0 To own.Count - 1
-                    _handles(own(i).Row) = i
-                Next
-            End If
+            If _source Is Nothing OrElse listSourceRowIndex < 0 OrElse listSourceRowIndex >= _source.Count Then Return Invalid
+            If _handles Is Nothing Then _handles = IndexRows(_view)
             Dim h As Integer
-            Return If(_handles.TryGetValue(_srcView(listSourceRowIndex).Row, h), h, Invalid)
+            Return If(_handles.TryGetValue(_source(listSourceRowIndex).Row, h), h, Invalid)
         End Function
 
-        Private Function SourceIndexOf(item As Object) As Integer
-            If _srcView Is Nothing Then Return If(_list Is Nothing, -1, _list.IndexOf(item))
-            Dim rv = TryCast(item, DataRowView)
-            If rv Is Nothing Then Return -1
-            If _sourceIndex Is Nothing Then
-                _sourceIndex = New Dictionary(Of DataRow, Integer)
-                For i = 0 To _srcView.Count - 1
-                    _sourceIndex(_srcView(i).Row) = i
-                Next
-            End If
+        Private Shared Function IndexRows(v As DataView) As Dictionary(Of DataRow, Integer)
+            Dim d As New Dictionary(Of DataRow, Integer)
+            For i = 0 To v.Count - 1
+                d(v(i).Row) = i
+            Next
+            Return d
+        End Function
+
+        Private Function RaiseUnbound(c As GridColumn, rv As DataRowView, value As Object, isGet As Boolean) As Object
+            If _sourceIndex Is Nothing Then _sourceIndex = IndexRows(_source)
             Dim idx As Integer
-            Return If(_sourceIndex.TryGetValue(rv.Row, idx), idx, -1)
-        End Function
-
-        Private Shared Function FieldValue(item As Object, field As String) As Object
-            If item Is Nothing OrElse String.IsNullOrEmpty(field) Then Return Nothing
-            Dim rv = TryCast(item, DataRowView)
-            If rv IsNot Nothing Then Return If(rv.Row.Table.Columns.Contains(field), rv(field), Nothing)
-            Dim p = TypeDescriptor.GetProperties(item).Find(field, True)
-            Return If(p Is Nothing, Nothing, p.GetValue(item))
-        End Function
-
-        Private Function UnboundValue(c As GridColumn, rowHandle As Integer) As Object
-            Dim item = GetRow(rowHandle)
-            If item Is Nothing Then Return Nothing
-            Dim e As New CustomColumnDataEventArgs(c, SourceIndexOf(item), item, Nothing, True)
+            Dim e As New CustomColumnDataEventArgs(c, If(_sourceIndex.TryGetValue(rv.Row, idx), idx, -1), rv, value, isGet)
             RaiseEvent CustomUnboundColumnData(Me, e)
             Return e.Value
         End Function
 
+        Private Function UnboundValue(c As GridColumn, rowHandle As Integer) As Object
+            Return If(IsValidRowHandle(rowHandle), RaiseUnbound(c, _view(rowHandle), Nothing, True), Nothing)
+        End Function
+
+        Private Shared Function FieldValue(rv As DataRowView, field As String) As Object
+            Return If(rv IsNot Nothing AndAlso rv.Row.Table.Columns.Contains(field), rv(field), Nothing)
+        End Function
+
         Public Function GetRowCellValue(rowHandle As Integer, fieldName As String) As Object
             Dim c = Columns(fieldName)
-            If c IsNot Nothing Then Return GetRowCellValue(rowHandle, c)
-            Return FieldValue(GetRow(rowHandle), fieldName)
+            Return If(c IsNot Nothing, GetRowCellValue(rowHandle, c), FieldValue(GetRow(rowHandle), fieldName))
         End Function
 
         Public Function GetRowCellValue(rowHandle As Integer, column As GridColumn) As Object
             If column Is Nothing Then Return Nothing
-            If column.IsUnbound Then Return UnboundValue(column, rowHandle)
-            Return FieldValue(GetRow(rowHandle), column.FieldName)
+            Return If(column.IsUnbound, UnboundValue(column, rowHandle), FieldValue(GetRow(rowHandle), column.FieldName))
         End Function
 
         Public Function GetFocusedRowCellValue(fieldName As String) As Object
             Return GetRowCellValue(FocusedRowHandle, fieldName)
         End Function
 
-        Public Function GetFocusedRowCellValue(column As GridColumn) As Object
-            Return GetRowCellValue(FocusedRowHandle, column)
-        End Function
-
         ''' <summary>The value of a field of the data source's row at listSourceRowIndex.</summary>
         Public Function GetListSourceRowCellValue(listSourceRowIndex As Integer, fieldName As String) As Object
-            Dim list As IList = If(_srcView, _list)
-            If list Is Nothing OrElse listSourceRowIndex < 0 OrElse listSourceRowIndex >= list.Count Then Return Nothing
-            Dim item = list(listSourceRowIndex)
+            If _source Is Nothing OrElse listSourceRowIndex < 0 OrElse listSourceRowIndex >= _source.Count Then Return Nothing
+            Dim rv = _source(listSourceRowIndex)
             Dim c = Columns(fieldName)
-            If c IsNot Nothing AndAlso c.IsUnbound Then
-                Dim e As New CustomColumnDataEventArgs(c, listSourceRowIndex, item, Nothing, True)
-                RaiseEvent CustomUnboundColumnData(Me, e)
-                Return e.Value
-            End If
-            Return FieldValue(item, If(c Is Nothing, fieldName, c.FieldName))
+            If c IsNot Nothing AndAlso c.IsUnbound Then Return RaiseUnbound(c, rv, Nothing, True)
+            Return FieldValue(rv, If(c Is Nothing, fieldName, c.FieldName))
         End Function
 
         Public Sub SetRowCellValue(rowHandle As Integer, fieldName As String, value As Object)
-            SetRowCellValue(rowHandle, Columns(fieldName), value, fieldName)
-        End Sub
-
-        Public Sub SetRowCellValue(rowHandle As Integer, column As GridColumn, value As Object)
-            SetRowCellValue(rowHandle, column, value, Nothing)
-        End Sub
-
-        Private Sub SetRowCellValue(rowHandle As Integer, column As GridColumn, value As Object, fieldName As String)
-            Dim item = GetRow(rowHandle)
-            If item Is Nothing Then Return
-            If column IsNot Nothing AndAlso column.IsUnbound Then
-                RaiseEvent CustomUnboundColumnData(Me, New CustomColumnDataEventArgs(column, SourceIndexOf(item), item, value, False))
+            If Not IsValidRowHandle(rowHandle) Then Return
+            Dim c = Columns(fieldName)
+            If c IsNot Nothing AndAlso c.IsUnbound Then
+                RaiseUnbound(c, _view(rowHandle), value, False)
             Else
-                Dim field = If(column IsNot Nothing, column.FieldName, fieldName)
-                Dim rv = TryCast(item, DataRowView)
-                If rv IsNot Nothing Then
-                    rv.Row(field) = If(value, DBNull.Value)
-                Else
-                    Dim p = TypeDescriptor.GetProperties(item).Find(field, True)
-                    If p IsNot Nothing Then p.SetValue(item, value)
-                End If
+                _view(rowHandle).Row(If(c Is Nothing, fieldName, c.FieldName)) = If(value, DBNull.Value)
             End If
-            _dgv.InvalidateRow(rowHandle)
+            _dgv.Invalidate()
         End Sub
 
         ' ---- focus and selection ----
@@ -533,9 +447,8 @@ Namespace DevExpress.XtraGrid.Views.Grid
             End Get
             Set(value As Integer)
                 If Not IsValidRowHandle(value) Then Return
-                If _dgv IsNot Nothing AndAlso value < _dgv.Rows.Count AndAlso _dgv.Columns.Count > 0 Then
-                    Dim col = If(_dgv.CurrentCell IsNot Nothing, _dgv.CurrentCell.ColumnIndex, _dgv.Columns.Cast(Of DataGridViewColumn).OrderBy(Function(c) c.DisplayIndex).First().Index)
-                    _dgv.CurrentCell = _dgv.Rows(value).Cells(col)
+                If value < _dgv.Rows.Count AndAlso _dgv.Columns.Count > 0 Then
+                    _dgv.CurrentCell = _dgv.Rows(value).Cells(If(_dgv.CurrentCell IsNot Nothing, _dgv.CurrentCell.ColumnIndex, If(Rtl, _dgv.Columns.Count - 1, 0)))
                 End If
                 ChangeFocus(value)
             End Set
@@ -559,23 +472,18 @@ Namespace DevExpress.XtraGrid.Views.Grid
         End Sub
 
         Public Function GetSelectedRows() As Integer()
-            Dim rows As New List(Of Integer)
-            If _dgv IsNot Nothing Then
-                For Each r As DataGridViewRow In _dgv.SelectedRows
-                    If IsValidRowHandle(r.Index) Then rows.Add(r.Index)
-                Next
-            End If
+            Dim rows = _dgv.SelectedRows.Cast(Of DataGridViewRow).Select(Function(r) r.Index).Where(AddressOf IsValidRowHandle).ToList()
             If rows.Count = 0 AndAlso Not OptionsSelection.MultiSelect AndAlso IsValidRowHandle(_focused) Then rows.Add(_focused)
             rows.Sort()
             Return rows.ToArray()
         End Function
 
         Public Sub SelectRow(rowHandle As Integer)
-            If _dgv IsNot Nothing AndAlso rowHandle >= 0 AndAlso rowHandle < _dgv.Rows.Count Then _dgv.Rows(rowHandle).Selected = True
+            If rowHandle >= 0 AndAlso rowHandle < _dgv.Rows.Count Then _dgv.Rows(rowHandle).Selected = True
         End Sub
 
         Public Sub ClearSelection()
-            If _dgv IsNot Nothing Then _dgv.ClearSelection()
+            _dgv.ClearSelection()
         End Sub
 
         ' ---- mouse ----
@@ -584,52 +492,39 @@ Namespace DevExpress.XtraGrid.Views.Grid
             If e.RowIndex < 0 Then Return
             Dim r = _dgv.GetCellDisplayRectangle(Math.Max(e.ColumnIndex, 0), e.RowIndex, False)
             RaiseEvent RowClick(Me, New RowClickEventArgs(e.Button, e.Clicks, r.X + e.X, r.Y + e.Y, e.RowIndex))
-            If e.Button = MouseButtons.Left AndAlso e.ColumnIndex >= 0 AndAlso InplaceEditing Then StartEdit(e.RowIndex, e.ColumnIndex)
-        End Sub
-
-        Private Sub OnCellMouseDoubleClick(sender As Object, e As DataGridViewCellMouseEventArgs)
-            If e.RowIndex >= 0 Then RaiseEvent DoubleClick(Me, e)
-        End Sub
-
-        Private Sub OnHeaderRightClick(e As DataGridViewCellMouseEventArgs)
-            If e.ColumnIndex < 0 Then Return
+            ' In-place editing: a click on an editable cell starts its editor (check boxes toggle by themselves).
+            If e.Button <> MouseButtons.Left OrElse e.ColumnIndex < 0 OrElse OptionsBehavior.EditingMode = GridEditingMode.EditForm Then Return
             Dim dc = _dgv.Columns(e.ColumnIndex)
-            Dim own = TryCast(_list, DataView)
-            Dim can = dc.SortMode <> DataGridViewColumnSortMode.NotSortable AndAlso own IsNot Nothing
+            If dc.ReadOnly OrElse TypeOf dc Is DataGridViewCheckBoxColumn Then Return
+            If TypeOf ColumnAt(e.ColumnIndex).ColumnEdit Is RepositoryItemLookUpEdit Then
+                ShowLookup(e.RowIndex, e.ColumnIndex)
+            ElseIf _dgv.CurrentCell IsNot Nothing AndAlso _dgv.CurrentCell.RowIndex = e.RowIndex AndAlso _dgv.CurrentCell.ColumnIndex = e.ColumnIndex Then
+                _dgv.BeginEdit(True)
+            End If
+        End Sub
+
+        ''' <summary>The column header menu: sort ascending, descending, clear sorting (texts from GridLocalizer.Active).</summary>
+        Private Sub OnHeaderRightClick(e As DataGridViewCellMouseEventArgs)
+            If e.ColumnIndex < 0 OrElse _view Is Nothing Then Return
+            Dim dc = _dgv.Columns(e.ColumnIndex)
+            Dim can = dc.SortMode <> DataGridViewColumnSortMode.NotSortable
             Dim loc = GridLocalizer.Active
             Dim menu As New ContextMenuStrip With {.RightToLeft = GridControl.RightToLeft}
             menu.Items.Add(New ToolStripMenuItem(loc.GetLocalizedString(GridStringId.MenuColumnSortAscending), Nothing, Sub() SortBy(dc, " ASC")) With {.Enabled = can})
             menu.Items.Add(New ToolStripMenuItem(loc.GetLocalizedString(GridStringId.MenuColumnSortDescending), Nothing, Sub() SortBy(dc, " DESC")) With {.Enabled = can})
-            menu.Items.Add(New ToolStripMenuItem(loc.GetLocalizedString(GridStringId.MenuColumnClearSorting), Nothing, Sub() SortBy(Nothing, "")) With {.Enabled = own IsNot Nothing AndAlso own.Sort <> ""})
+            menu.Items.Add(New ToolStripMenuItem(loc.GetLocalizedString(GridStringId.MenuColumnClearSorting), Nothing, Sub() SortBy(Nothing, "")) With {.Enabled = _view.Sort <> ""})
             Dim r = _dgv.GetCellDisplayRectangle(e.ColumnIndex, -1, False)
             menu.Show(_dgv, New Point(r.X + e.X, r.Y + e.Y))
         End Sub
 
         Private Sub SortBy(dc As DataGridViewColumn, direction As String)
-            Dim own = DirectCast(_list, DataView)
-            own.Sort = If(dc Is Nothing, "", "[" & dc.DataPropertyName & "]" & direction)
+            _view.Sort = If(dc Is Nothing, "", "[" & dc.DataPropertyName & "]" & direction)
             For Each c As DataGridViewColumn In _dgv.Columns
                 c.HeaderCell.SortGlyphDirection = If(c Is dc, If(direction = " ASC", SortOrder.Ascending, SortOrder.Descending), SortOrder.None)
             Next
         End Sub
 
         ' ---- editing ----
-
-        Private ReadOnly Property InplaceEditing As Boolean
-            Get
-                Return OptionsBehavior.EditingMode = GridEditingMode.Default OrElse OptionsBehavior.EditingMode = GridEditingMode.Inplace
-            End Get
-        End Property
-
-        Private Sub StartEdit(row As Integer, col As Integer)
-            Dim dc = _dgv.Columns(col)
-            If dc.ReadOnly OrElse TypeOf dc Is DataGridViewCheckBoxColumn Then Return
-            If TypeOf ColumnAt(col).ColumnEdit Is RepositoryItemLookUpEdit Then
-                ShowLookup(row, col)
-            ElseIf _dgv.CurrentCell IsNot Nothing AndAlso _dgv.CurrentCell.RowIndex = row AndAlso _dgv.CurrentCell.ColumnIndex = col Then
-                _dgv.BeginEdit(True)
-            End If
-        End Sub
 
         Private Sub OnCellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs)
             Dim c = ColumnAt(e.ColumnIndex)
@@ -639,19 +534,9 @@ Namespace DevExpress.XtraGrid.Views.Grid
             End If
         End Sub
 
-        Private Sub OnDirtyStateChanged(sender As Object, e As EventArgs)
-            If _dgv.IsCurrentCellDirty AndAlso TypeOf _dgv.CurrentCell Is DataGridViewCheckBoxCell Then _dgv.CommitEdit(DataGridViewDataErrorContexts.Commit)
-        End Sub
-
-        Private Sub OnCellValueChanged(sender As Object, e As DataGridViewCellEventArgs)
-            If _binding OrElse Not IsValidRowHandle(e.RowIndex) Then Return
-            Dim rv = TryCast(_list(e.RowIndex), DataRowView)
-            _dirty = If(rv IsNot Nothing, CObj(rv.Row), _list(e.RowIndex))
-        End Sub
-
         ''' <summary>Ends the cell editor (the value goes into the row).</summary>
         Public Sub CloseEditor()
-            If _dgv IsNot Nothing AndAlso _dgv.IsCurrentCellInEditMode Then _dgv.EndEdit()
+            If _dgv.IsCurrentCellInEditMode Then _dgv.EndEdit()
         End Sub
 
         ''' <summary>Commits the edited row and raises RowUpdated for it; True when no error occurred.</summary>
@@ -661,21 +546,13 @@ Namespace DevExpress.XtraGrid.Views.Grid
                 If _dirty Is Nothing Then Return True
                 Dim row = _dirty
                 _dirty = Nothing
-                Dim dataRow = TryCast(row, DataRow)
-                Dim h = -1
-                If dataRow IsNot Nothing Then
-                    Dim own = DirectCast(_list, DataView)
-                    For i = 0 To own.Count - 1
-                        If own(i).Row Is dataRow Then
-                            If own(i).IsEdit Then own(i).EndEdit()
-                            h = i
-                            Exit For
-                        End If
-                    Next
-                Else
-                    h = _list.IndexOf(row)
-                End If
-                If h >= 0 Then RaiseEvent RowUpdated(Me, New RowObjectEventArgs(h, _list(h)))
+                For h = 0 To DataRowCount - 1
+                    If _view(h).Row Is row Then
+                        If _view(h).IsEdit Then _view(h).EndEdit()
+                        RaiseEvent RowUpdated(Me, New RowObjectEventArgs(h, _view(h)))
+                        Exit For
+                    End If
+                Next
                 Return True
             Catch ex As Exception
                 Return False
@@ -708,43 +585,38 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
         ''' <summary>DisplayMember of the lookup row whose ValueMember equals the value; the value itself when none does.</summary>
         Private Shared Function LookupText(lk As RepositoryItemLookUpEdit, value As Object) As Object
-            For Each entry In LookupEntries(lk)
-                If SameValue(entry.Value, value) Then Return entry.Text
-            Next
-            Return value
+            Dim entry = LookupEntries(lk).FirstOrDefault(Function(x) SameValue(x.Value, value))
+            Return If(entry Is Nothing, value, entry.Text)
         End Function
 
+        Private Function LookupBox(c As GridColumn, value As Object) As ComboBox
+            Dim cb As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 250, .RightToLeft = GridControl.RightToLeft}
+            For Each entry In LookupEntries(DirectCast(c.ColumnEdit, RepositoryItemLookUpEdit))
+                cb.Items.Add(entry)
+                If SameValue(entry.Value, value) Then cb.SelectedItem = entry
+            Next
+            Return cb
+        End Function
+
+        ''' <summary>Edits a lookup cell through a drop-down list of the lookup's display texts placed over the cell.</summary>
         Private Sub ShowLookup(row As Integer, col As Integer)
             Dim c = ColumnAt(col)
             If c Is Nothing OrElse _dgv.Columns(col).ReadOnly Then Return
-            If _lookup Is Nothing Then
-                _lookup = New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Visible = False}
-                _dgv.Controls.Add(_lookup)
-                AddHandler _lookup.SelectionChangeCommitted, AddressOf OnLookupCommitted
-                AddHandler _lookup.DropDownClosed, AddressOf OnLookupCommitted
-                AddHandler _lookup.Leave, Sub() HideLookup()
-            End If
-            _lookup.Items.Clear()
-            Dim current = GetRowCellValue(row, c)
-            For Each entry In LookupEntries(DirectCast(c.ColumnEdit, RepositoryItemLookUpEdit))
-                _lookup.Items.Add(entry)
-                If SameValue(entry.Value, current) Then _lookup.SelectedItem = entry
-            Next
+            If _lookup IsNot Nothing Then _lookup.Dispose()
+            _lookup = LookupBox(c, GetRowCellValue(row, c))
             _lookupRow = row
             _lookupCol = col
-            _lookup.RightToLeft = GridControl.RightToLeft
+            _dgv.Controls.Add(_lookup)
+            AddHandler _lookup.SelectionChangeCommitted, AddressOf OnLookupCommitted
+            AddHandler _lookup.DropDownClosed, AddressOf OnLookupCommitted
+            AddHandler _lookup.Leave, Sub() HideLookup()
             _lookup.Bounds = _dgv.GetCellDisplayRectangle(col, row, False)
-            _lookup.Visible = True
             _lookup.Focus()
             _lookup.DroppedDown = True
         End Sub
 
-        Private Function _lookupFocused() As Boolean
-            Return _lookup IsNot Nothing AndAlso _lookup.Visible
-        End Function
-
         Private Sub OnLookupCommitted(sender As Object, e As EventArgs)
-            If Not _lookup.Visible Then Return
+            If _lookup Is Nothing OrElse Not _lookup.Visible Then Return
             Dim entry = TryCast(_lookup.SelectedItem, LookupEntry)
             Dim row = _lookupRow, col = _lookupCol
             HideLookup()
@@ -769,12 +641,11 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
         Private Sub ShowEditForm()
             Dim rv = TryCast(GetRow(FocusedRowHandle), DataRowView)
-            If rv Is Nothing Then Return
-            Dim cols = Columns.Where(Function(c) c.Visible AndAlso IsBound(c) AndAlso c.OptionsColumn.AllowEdit AndAlso Not c.OptionsColumn.ReadOnly).OrderBy(Function(c) c.VisibleIndex).ToList()
-            If cols.Count = 0 Then Return
+            Dim cols = VisibleColumns().Where(Function(c) IsBound(c) AndAlso c.OptionsColumn.AllowEdit AndAlso Not c.OptionsColumn.ReadOnly).ToList()
+            If rv Is Nothing OrElse cols.Count = 0 Then Return
             Using f As New Form With {.FormBorderStyle = FormBorderStyle.FixedDialog, .StartPosition = FormStartPosition.CenterParent, .MinimizeBox = False,
                                       .MaximizeBox = False, .ShowInTaskbar = False, .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink,
-                                      .RightToLeft = GridControl.RightToLeft, .RightToLeftLayout = GridControl.RightToLeft = RightToLeft.Yes}
+                                      .RightToLeft = GridControl.RightToLeft, .RightToLeftLayout = Rtl}
                 Dim grid As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True, .Dock = DockStyle.Fill, .Padding = New Padding(8)}
                 Dim editors As New List(Of Control)
                 For Each c In cols
@@ -782,18 +653,13 @@ Namespace DevExpress.XtraGrid.Views.Grid
                     Dim value = rv(c.FieldName)
                     Dim ed As Control
                     If TypeOf c.ColumnEdit Is RepositoryItemLookUpEdit Then
-                        Dim cb As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 250}
-                        For Each entry In LookupEntries(DirectCast(c.ColumnEdit, RepositoryItemLookUpEdit))
-                            cb.Items.Add(entry)
-                            If SameValue(entry.Value, value) Then cb.SelectedItem = entry
-                        Next
-                        ed = cb
-                    ElseIf Table.Columns(c.FieldName).DataType Is GetType(Boolean) Then
+                        ed = LookupBox(c, value)
+                    ElseIf _view.Table.Columns(c.FieldName).DataType Is GetType(Boolean) Then
                         ed = New CheckBox With {.Checked = TypeOf value Is Boolean AndAlso CBool(value), .AutoSize = True}
                     Else
                         ed = New TextBox With {.Text = If(TypeOf value Is DBNull, "", Convert.ToString(value)), .Width = 250}
                     End If
-                    ed.Tag = c
+                    ed.Tag = c.FieldName
                     editors.Add(ed)
                     grid.Controls.Add(ed)
                 Next
@@ -808,17 +674,15 @@ Namespace DevExpress.XtraGrid.Views.Grid
                 f.CancelButton = cancel
                 If f.ShowDialog(GridControl.FindForm()) <> DialogResult.OK Then Return
                 For Each ed In editors
-                    Dim c = DirectCast(ed.Tag, GridColumn)
+                    Dim field = CStr(ed.Tag)
                     Try
                         If TypeOf ed Is ComboBox Then
                             Dim entry = TryCast(DirectCast(ed, ComboBox).SelectedItem, LookupEntry)
-                            If entry IsNot Nothing Then rv.Row(c.FieldName) = entry.Value
+                            If entry IsNot Nothing Then rv.Row(field) = entry.Value
                         ElseIf TypeOf ed Is CheckBox Then
-                            rv.Row(c.FieldName) = DirectCast(ed, CheckBox).Checked
-                        ElseIf ed.Text = "" Then
-                            rv.Row(c.FieldName) = DBNull.Value
+                            rv.Row(field) = DirectCast(ed, CheckBox).Checked
                         Else
-                            rv.Row(c.FieldName) = Convert.ChangeType(ed.Text, Table.Columns(c.FieldName).DataType, Globalization.CultureInfo.CurrentCulture)
+                            rv.Row(field) = If(ed.Text = "", DBNull.Value, Convert.ChangeType(ed.Text, _view.Table.Columns(field).DataType, Globalization.CultureInfo.CurrentCulture))
                         End If
                     Catch ex As Exception
                         ' A value that does not convert to the column's type leaves the field as it was.

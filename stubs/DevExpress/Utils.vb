@@ -14,15 +14,11 @@ Namespace DevExpress.Utils
         [Default]
         Near
         Center
-        Far
     End Enum
 
     Public Enum Locations
         [Default]
-        Left
-        Top
         Right
-        Bottom
     End Enum
 
     Public Class TextOptions
@@ -31,9 +27,6 @@ Namespace DevExpress.Utils
 
     Public Class AppearanceOptions
         Public Property UseBackColor As Boolean
-        Public Property UseForeColor As Boolean
-        Public Property UseFont As Boolean
-        Public Property UseTextOptions As Boolean
     End Class
 
     ''' <summary>Colours and font change of a cell, node or menu item.</summary>
@@ -78,12 +71,6 @@ Namespace DevExpress.Utils
     Public Class ImageCollectionImages
         Private ReadOnly _images As New List(Of Image)
         Private ReadOnly _keys As New Dictionary(Of Integer, String)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _images.Count
-            End Get
-        End Property
 
         Default Public ReadOnly Property Item(index As Integer) As Image
             Get
@@ -152,15 +139,7 @@ Namespace DevExpress.Utils.Menu
     ''' <summary>A menu entry with a caption and a click handler.</summary>
     Public Class DXMenuItem
         Public Property Caption As String
-        Public Property Enabled As Boolean = True
         Public Event Click As EventHandler
-
-        Public Sub New()
-        End Sub
-
-        Public Sub New(caption As String)
-            Me.Caption = caption
-        End Sub
 
         Public Sub New(caption As String, click As EventHandler)
             Me.Caption = caption
@@ -168,7 +147,7 @@ Namespace DevExpress.Utils.Menu
         End Sub
 
         Friend Function ToToolStripItem() As ToolStripMenuItem
-            Dim mi As New ToolStripMenuItem(Caption) With {.Enabled = Enabled}
+            Dim mi As New ToolStripMenuItem(Caption)
             AddHandler mi.Click, Sub() RaiseEvent Click(Me, EventArgs.Empty)
             Return mi
         End Function
@@ -230,27 +209,17 @@ Namespace DevExpress.Data
     Public Enum UnboundColumnType
         Bound
         [Integer]
-        [Decimal]
-        DateTime
         [String]
-        [Boolean]
         [Object]
     End Enum
 
     Public Enum ColumnSortOrder
         None
         Ascending
-        Descending
     End Enum
 
     Public Enum SummaryItemType
-        Sum
-        Min
-        Max
         Count
-        Average
-        Custom
-        None
     End Enum
 
 End Namespace

@@ -9,17 +9,11 @@ Namespace DevExpress.XtraBars
     Public Enum BarButtonStyle
         [Default]
         Check
-        DropDown
-        CheckDropDown
     End Enum
 
     Public Enum BarDockStyle
         None
-        Left
         Top
-        Right
-        Bottom
-        Standalone
     End Enum
 
     Public Class BarItemImageOptions
@@ -52,8 +46,6 @@ Namespace DevExpress.XtraBars
         Public Property Caption As String = ""
         Public Property Id As Integer
         Public Property Name As String = ""
-        Public Property Enabled As Boolean = True
-        Public Property Manager As BarManager
         Public ReadOnly Property ImageOptions As New BarItemImageOptions
         Public ReadOnly Property ItemInMenuAppearance As New BarItemAppearances
 
@@ -76,7 +68,7 @@ Namespace DevExpress.XtraBars
         Public Property Down As Boolean
 
         Protected Overrides Sub OnClick()
-            If ButtonStyle = BarButtonStyle.Check OrElse ButtonStyle = BarButtonStyle.CheckDropDown Then Down = Not Down
+            If ButtonStyle = BarButtonStyle.Check Then Down = Not Down
         End Sub
     End Class
 
@@ -92,15 +84,9 @@ Namespace DevExpress.XtraBars
 
     Public Class LinkPersistInfo
         Public ReadOnly Property Item As BarItem
-        Public Property BeginGroup As Boolean
 
         Public Sub New(item As BarItem)
             Me.Item = item
-        End Sub
-
-        Public Sub New(item As BarItem, beginGroup As Boolean)
-            Me.Item = item
-            Me.BeginGroup = beginGroup
         End Sub
     End Class
 
@@ -152,9 +138,6 @@ Namespace DevExpress.XtraBars
         End Sub
 
         Public Sub EndInit() Implements ISupportInitialize.EndInit
-            For Each it In Items
-                it.Manager = Me
-            Next
         End Sub
     End Class
 
@@ -187,15 +170,14 @@ Namespace DevExpress.XtraBars.Ribbon
 
         ''' <summary>Shows the menu at a point in screen coordinates.</summary>
         Public Sub ShowPopup(screenPoint As Point)
-            HidePopup()
+            If _menu IsNot Nothing Then _menu.Dispose()
             _menu = New ContextMenuStrip
             Dim owner = If(Manager IsNot Nothing, Manager.Form, Nothing)
             If owner IsNot Nothing Then _menu.RightToLeft = owner.RightToLeft
             For Each link In LinksPersistInfo
                 Dim item = link.Item
                 If item Is Nothing Then Continue For
-                If link.BeginGroup AndAlso _menu.Items.Count > 0 Then _menu.Items.Add(New ToolStripSeparator)
-                Dim mi As New ToolStripMenuItem(item.Caption, If(item.ImageOptions.Image, item.ImageOptions.LargeImage)) With {.Enabled = item.Enabled}
+                Dim mi As New ToolStripMenuItem(item.Caption, If(item.ImageOptions.Image, item.ImageOptions.LargeImage))
                 Dim bb = TryCast(item, BarButtonItem)
                 If bb IsNot Nothing AndAlso bb.ButtonStyle = BarButtonStyle.Check Then mi.Checked = bb.Down
                 Dim look = item.ItemInMenuAppearance.Normal
@@ -204,13 +186,6 @@ Namespace DevExpress.XtraBars.Ribbon
                 _menu.Items.Add(mi)
             Next
             _menu.Show(screenPoint)
-        End Sub
-
-        Public Sub HidePopup()
-            If _menu IsNot Nothing Then
-                _menu.Close()
-                _menu = Nothing
-            End If
         End Sub
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
@@ -227,8 +202,6 @@ Namespace DevExpress.XtraBars.Navigation
     Public Enum ScrollBarMode
         [Default]
         Touch
-        Hidden
-        Auto
     End Enum
 
     Public Enum AccordionControlViewType

@@ -13,19 +13,7 @@ Namespace DevExpress.XtraEditors
 
     Public Enum ImageLocation
         [Default]
-        TopCenter
-        TopLeft
-        TopRight
-        MiddleCenter
-        MiddleLeft
-        MiddleRight
-        BottomCenter
-        BottomLeft
-        BottomRight
-        AboveText
         BelowText
-        LeftCenter
-        RightCenter
     End Enum
 
     Public Class SimpleButtonImageOptions
@@ -69,20 +57,11 @@ Namespace DevExpress.XtraEditors
             UseVisualStyleBackColor = True
         End Sub
 
-        ''' <summary>Image above or below the text when there is room for both, else before it.</summary>
+        ''' <summary>Image below the text when asked and there is room for both, else before it.</summary>
         Friend Sub ApplyImageLocation()
             If ImageOptions Is Nothing Then Return
             Dim roomy = Image Is Nothing OrElse Height >= Image.Height + Font.Height + 8
-            Select Case ImageOptions.Location
-                Case ImageLocation.BelowText, ImageLocation.BottomCenter
-                    TextImageRelation = If(roomy, TextImageRelation.TextAboveImage, TextImageRelation.ImageBeforeText)
-                Case ImageLocation.AboveText, ImageLocation.TopCenter
-                    TextImageRelation = If(roomy, TextImageRelation.ImageAboveText, TextImageRelation.ImageBeforeText)
-                Case ImageLocation.RightCenter, ImageLocation.MiddleRight
-                    TextImageRelation = TextImageRelation.TextBeforeImage
-                Case Else
-                    TextImageRelation = TextImageRelation.ImageBeforeText
-            End Select
+            TextImageRelation = If(ImageOptions.Location = ImageLocation.BelowText AndAlso roomy, TextImageRelation.TextAboveImage, TextImageRelation.ImageBeforeText)
         End Sub
 
         Protected Overrides Sub OnSizeChanged(e As EventArgs)
@@ -226,36 +205,17 @@ End Namespace
 Namespace DevExpress.XtraEditors.Controls
 
     Public Enum ButtonPredefines
-        Glyph
-        Close
-        Right
-        Left
-        Up
-        Down
-        Ok
-        Plus
-        Minus
-        Undo
-        Redo
-        Search
-        Clear
-        Delete
         Combo
-        Ellipsis
-        DropDown
     End Enum
 
     Public Enum TextEditStyles
         Standard
-        DisableTextEditor
         HideTextEditor
     End Enum
 
+    ''' <summary>Inert: the editors here draw their own buttons.</summary>
     Public Class EditorButton
         Public Property Kind As ButtonPredefines
-
-        Public Sub New()
-        End Sub
 
         Public Sub New(kind As ButtonPredefines)
             Me.Kind = kind
@@ -275,7 +235,6 @@ Namespace DevExpress.XtraEditors.Controls
     Public Class ImageComboBoxItem
         Public Property Value As Object
         Public Property ImageIndex As Integer = -1
-        Public Property Description As String = ""
     End Class
 
     Public Class ImageComboBoxItemCollection

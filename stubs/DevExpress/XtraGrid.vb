@@ -40,9 +40,6 @@ Namespace DevExpress.XtraGrid
     End Class
 
     Public Class GridSummaryItem
-        Public Property SummaryType As SummaryItemType
-        Public Property FieldName As String
-        Public Property DisplayFormat As String
     End Class
 
     ''' <summary>Inert: rows are not grouped.</summary>
@@ -50,9 +47,6 @@ Namespace DevExpress.XtraGrid
         Inherits GridSummaryItem
 
         Public Sub New(summaryType As SummaryItemType, fieldName As String, showInColumn As GridColumn, displayFormat As String)
-            Me.SummaryType = summaryType
-            Me.FieldName = fieldName
-            Me.DisplayFormat = displayFormat
         End Sub
     End Class
 
@@ -71,7 +65,6 @@ Namespace DevExpress.XtraGrid
         Inherits Control
         Implements ISupportInitialize
 
-        Public Const InvalidRowHandle As Integer = Integer.MinValue
         Friend ReadOnly Grid As New GridHost
         Private _dataSource As Object
         Private _dataMember As String = ""
@@ -409,11 +402,7 @@ Namespace DevExpress.XtraGrid.Columns
 
         ''' <summary>Adds a visible column for the field at the end.</summary>
         Public Function AddVisible(fieldName As String) As GridColumn
-            Return AddVisible(fieldName, fieldName)
-        End Function
-
-        Public Function AddVisible(fieldName As String, caption As String) As GridColumn
-            Dim c As New GridColumn With {.Name = "col" & fieldName, .FieldName = fieldName, .Caption = caption}
+            Dim c As New GridColumn With {.Name = "col" & fieldName, .FieldName = fieldName, .Caption = fieldName}
             Add(c)
             c.Visible = True
             Return c
@@ -457,15 +446,13 @@ End Namespace
 Namespace DevExpress.XtraGrid.Views.Base
 
     Public Enum ScrollVisibility
-        Never
-        Always
         Auto
+        Always
     End Enum
 
     Public Enum ShowFilterPanelMode
         [Default]
         ShowAlways
-        Never
     End Enum
 
     ''' <summary>A view shown by a GridControl.</summary>

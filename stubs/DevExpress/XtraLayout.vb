@@ -7,7 +7,6 @@ Imports DevExpress.XtraLayout.Utils
 Namespace DevExpress.XtraLayout.Utils
     Public Enum LayoutMode
         Regular
-        Flow
         Table
     End Enum
 End Namespace
@@ -38,13 +37,6 @@ Namespace DevExpress.XtraLayout
         Public Property SizeType As SizeType = SizeType.Percent
         Public Property Height As Double = 100
 
-        Public Sub New()
-        End Sub
-
-        Public Sub New(group As LayoutControlGroup, height As Double, sizeType As SizeType)
-            Me.Height = height
-            Me.SizeType = sizeType
-        End Sub
     End Class
 
     Public Class ColumnDefinitions

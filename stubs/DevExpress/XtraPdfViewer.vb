@@ -5,11 +5,8 @@
 Namespace DevExpress.XtraPdfViewer
 
     Public Enum PdfZoomMode
-        Custom
         ActualSize
         FitToWidth
-        FitToVisible
-        PageLevel
     End Enum
 
     ''' <summary>Shows a PDF document's pages one under the other.</summary>
@@ -100,13 +97,7 @@ Namespace DevExpress.XtraPdfViewer
             Dim avail = Math.Max(50, _pages.ClientSize.Width - 2 * PageGap - If(_pages.VerticalScroll.Visible, 0, SystemInformation.VerticalScrollBarWidth))
             For Each pb As PictureBox In _pages.Controls
                 Dim sz = pb.Image.Size
-                Select Case _zoom
-                    Case PdfZoomMode.FitToWidth
-                        sz = New Size(avail, CInt(sz.Height * avail / sz.Width))
-                    Case PdfZoomMode.FitToVisible, PdfZoomMode.PageLevel
-                        Dim scale = Math.Min(avail / sz.Width, Math.Max(50, _pages.ClientSize.Height - 2 * PageGap) / sz.Height)
-                        sz = New Size(CInt(sz.Width * scale), CInt(sz.Height * scale))
-                End Select
+                If _zoom = PdfZoomMode.FitToWidth Then sz = New Size(avail, CInt(sz.Height * avail / sz.Width))
                 pb.Bounds = New Rectangle(Math.Max(PageGap, (_pages.ClientSize.Width - sz.Width) \ 2) + _pages.AutoScrollPosition.X, y, sz.Width, sz.Height)
                 y += sz.Height + PageGap
             Next

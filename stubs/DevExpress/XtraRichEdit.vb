@@ -5,19 +5,11 @@
 Namespace DevExpress.XtraPrinting
 
     Public Enum PdfJpegImageQuality
-        Lowest
-        Low
-        Medium
-        High
         Highest
     End Enum
 
     Public Class PdfDocumentOptions
         Public Property Author As String = ""
-        Public Property Title As String = ""
-        Public Property Subject As String = ""
-        Public Property Keywords As String = ""
-        Public Property Application As String = ""
     End Class
 
     ''' <summary>Export settings; LibreOffice's own defaults are used for the conversion itself.</summary>
@@ -32,19 +24,11 @@ End Namespace
 Namespace DevExpress.XtraRichEdit
 
     Public Enum DocumentFormat
-        Undefined
-        PlainText
-        Rtf
-        Html
         OpenXml
-        Doc
-        OpenDocument
     End Enum
 
     ''' <summary>Loads a word-processing document and exports or prints it as PDF.</summary>
     Public Class RichEditDocumentServer
-        Implements IDisposable
-
         Private _path As String
 
         Public Sub LoadDocument(fileName As String, format As DocumentFormat)
@@ -53,18 +37,10 @@ Namespace DevExpress.XtraRichEdit
             _path = file
         End Sub
 
-        Public Sub LoadDocument(fileName As String)
-            LoadDocument(fileName, DocumentFormat.Undefined)
-        End Sub
-
         ''' <summary>Writes the document as PDF into the stream.</summary>
         Public Sub ExportToPdf(stream As IO.Stream, options As DevExpress.XtraPrinting.PdfExportOptions)
             Dim bytes = ConvertToPdf()
             stream.Write(bytes, 0, bytes.Length)
-        End Sub
-
-        Public Sub ExportToPdf(stream As IO.Stream)
-            ExportToPdf(stream, Nothing)
         End Sub
 
         ''' <summary>Prints the document (as PDF) on the printer.</summary>
@@ -96,9 +72,6 @@ Namespace DevExpress.XtraRichEdit
             End Try
         End Function
 
-        Public Sub Dispose() Implements IDisposable.Dispose
-            _path = Nothing
-        End Sub
     End Class
 
 End Namespace

@@ -10,7 +10,6 @@ Namespace DevExpress.XtraTreeList.Columns
 
     Public Class TreeListOptionsColumn
         Public Property [ReadOnly] As Boolean
-        Public Property AllowEdit As Boolean = True
     End Class
 
     Public Class TreeListColumn
@@ -21,14 +20,7 @@ Namespace DevExpress.XtraTreeList.Columns
         Public Property FieldName As String = ""
         Public Property Visible As Boolean
         Public Property VisibleIndex As Integer = -1
-        Public Property Width As Integer = 100
         Public ReadOnly Property OptionsColumn As New TreeListOptionsColumn
-        Public ReadOnly Property AbsoluteIndex As Integer
-            Get
-                Return If(Owner Is Nothing, -1, Owner.IndexOf(Me))
-            End Get
-        End Property
-        Friend Owner As TreeListColumnCollection
     End Class
 
     Public Class TreeListColumnCollection
@@ -46,60 +38,41 @@ Namespace DevExpress.XtraTreeList.Columns
                 Add(c)
             Next
         End Sub
-
-        Protected Overrides Sub InsertItem(index As Integer, item As TreeListColumn)
-            MyBase.InsertItem(index, item)
-            item.Owner = Me
-        End Sub
     End Class
 
 End Namespace
 
 Namespace DevExpress.XtraTreeList.Nodes
 
+    ''' <summary>The child nodes of a node (or the top-level nodes); they are kept in step with the TreeView's nodes.</summary>
     Public Class TreeListNodes
-        Implements IEnumerable(Of TreeListNode)
+        Inherits ObjectModel.Collection(Of TreeListNode)
 
-        Friend ReadOnly List As New List(Of TreeListNode)
-        Friend ReadOnly Owner As TreeList
         Friend ReadOnly Parent As TreeListNode
+        Private ReadOnly _viewNodes As Func(Of TreeNodeCollection)
 
-        Friend Sub New(owner As TreeList, parent As TreeListNode)
-            Me.Owner = owner
+        Friend Sub New(parent As TreeListNode, viewNodes As Func(Of TreeNodeCollection))
             Me.Parent = parent
+            _viewNodes = viewNodes
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
+        Protected Overrides Sub InsertItem(index As Integer, item As TreeListNode)
+            MyBase.InsertItem(index, item)
+            item.Collection = Me
+            _viewNodes().Insert(index, item.ViewNode)
+        End Sub
 
-        Default Public ReadOnly Property Item(index As Integer) As TreeListNode
-            Get
-                Return List(index)
-            End Get
-        End Property
+        Protected Overrides Sub RemoveItem(index As Integer)
+            Me(index).Collection = Nothing
+            Me(index).ViewNode.Remove()
+            MyBase.RemoveItem(index)
+        End Sub
 
-        Friend ReadOnly Property ViewNodes As TreeNodeCollection
-            Get
-                Return If(Parent Is Nothing, Owner.View.Nodes, Parent.ViewNode.Nodes)
-            End Get
-        End Property
-
-        Public Sub Clear()
-            For i = List.Count - 1 To 0 Step -1
-                List(i).Remove()
+        Protected Overrides Sub ClearItems()
+            For i = Count - 1 To 0 Step -1
+                RemoveItem(i)
             Next
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator(Of TreeListNode) Implements IEnumerable(Of TreeListNode).GetEnumerator
-            Return List.GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.GetEnumerator()
-        End Function
     End Class
 
     ''' <summary>A node: one value per column of its tree list, child nodes and images.</summary>
@@ -114,12 +87,11 @@ Namespace DevExpress.XtraTreeList.Nodes
         Public ReadOnly Property Id As Integer
         Public ReadOnly Property TreeList As TreeList
         Public ReadOnly Property Nodes As TreeListNodes
-        Public Property Tag As Object
 
         Friend Sub New(owner As TreeList, id As Integer)
             TreeList = owner
             Me.Id = id
-            Nodes = New TreeListNodes(owner, Me)
+            Nodes = New TreeListNodes(Me, Function() ViewNode.Nodes)
             ViewNode.Tag = Me
         End Sub
 
@@ -127,15 +99,6 @@ Namespace DevExpress.XtraTreeList.Nodes
             Get
                 Return If(Collection Is Nothing, Nothing, Collection.Parent)
             End Get
-        End Property
-
-        Public Property Expanded As Boolean
-            Get
-                Return ViewNode.IsExpanded
-            End Get
-            Set(value As Boolean)
-                If value Then ViewNode.Expand() Else ViewNode.Collapse()
-            End Set
         End Property
 
         Public Property ImageIndex As Integer
@@ -203,10 +166,7 @@ Namespace DevExpress.XtraTreeList.Nodes
         End Function
 
         Public Sub Remove()
-            If Collection Is Nothing Then Return
-            Collection.List.Remove(Me)
-            ViewNode.Remove()
-            Collection = Nothing
+            If Collection IsNot Nothing Then Collection.Remove(Me)
         End Sub
     End Class
 
@@ -257,7 +217,7 @@ Namespace DevExpress.XtraTreeList
         Public Event GetCustomNodeCellStyle(sender As Object, e As GetCustomNodeCellStyleEventArgs)
 
         Public Sub New()
-            Nodes = New TreeListNodes(Me, Nothing)
+            Nodes = New TreeListNodes(Nothing, Function() View.Nodes)
             Controls.Add(View)
             Controls.Add(_header)
             AddHandler View.AfterSelect, AddressOf OnAfterSelect
@@ -329,15 +289,13 @@ Namespace DevExpress.XtraTreeList
                 Next
             End If
             Dim target = If(parentNode Is Nothing, Nodes, parentNode.Nodes)
-            node.Collection = target
-            target.List.Add(node)
-            target.ViewNodes.Add(node.ViewNode)
+            target.Add(node)
             UpdateImages(node)
             UpdateText(node)
             Return node
         End Function
 
-        Public Function FindNodeByID(id As Integer) As TreeListNode
+        Private Function FindNodeByID(id As Integer) As TreeListNode
             Dim stack As New Stack(Of TreeListNode)(Nodes)
             While stack.Count > 0
                 Dim n = stack.Pop()
@@ -366,14 +324,6 @@ Namespace DevExpress.XtraTreeList
         Public Sub ClearNodes()
             Nodes.Clear()
             ChangeFocus(Nothing)
-        End Sub
-
-        Public Sub BeginUpdate()
-            View.BeginUpdate()
-        End Sub
-
-        Public Sub EndUpdate()
-            View.EndUpdate()
         End Sub
 
         Public Sub BeginDelete()
@@ -432,7 +382,7 @@ Namespace DevExpress.XtraTreeList
 
         Protected Overrides Sub OnHandleCreated(e As EventArgs)
             MyBase.OnHandleCreated(e)
-            _header.Text = String.Join("  |  ", VisibleColumns().Select(Function(c) c.Caption))
+            _header.Text = String.Join("  |  ", VisibleColumns().Select(Function(c) c.Caption).Where(Function(t) t <> ""))
             _header.Visible = _header.Text <> ""
         End Sub
 
@@ -440,7 +390,7 @@ Namespace DevExpress.XtraTreeList
         End Sub
 
         Public Sub EndInit() Implements ISupportInitialize.EndInit
-            _header.Text = String.Join("  |  ", VisibleColumns().Select(Function(c) c.Caption))
+            _header.Text = String.Join("  |  ", VisibleColumns().Select(Function(c) c.Caption).Where(Function(t) t <> ""))
             _header.Visible = _header.Text <> ""
         End Sub
     End Class
