@@ -26,7 +26,11 @@ Public Class LoginForm
         Dim myDataReader As OleDb.OleDbDataReader
         Try
             Dim lReturn As Integer
-            lReturn = InternetGetConnectedState(INTERNET_CONNECTION_CONFIGURED, 0)
+            If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+                lReturn = InternetGetConnectedState(INTERNET_CONNECTION_CONFIGURED, 0)
+            Else
+                lReturn = If(CourtDocumentHub.HasInternetAccess, 1, 0)
+            End If
             If lReturn = 0 Then
                 ' No connection at all
                 MessageBox.Show("אין קישוריות להרשאות משתמש באינטרנט, ניתן רק לצפות בנתונים קיימים")

@@ -74,8 +74,8 @@ Module CourtDocumentHub
 
             If Args.Length > 1 Then
                 ' A Windows Forms process has no console; AllocConsole gives it one, so command
-                ' output is visible.
-                AllocConsole()
+                ' output is visible. Off Windows the console is already there.
+                If Environment.OSVersion.Platform = PlatformID.Win32NT Then AllocConsole()
                 DocumentCommands.RunCommand(Args)
             Else
                 Application.EnableVisualStyles()
@@ -214,7 +214,8 @@ Module CourtDocumentHub
     End Property
     Public ReadOnly Property HasInternetAccess As Boolean
         Get
-            Return System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable()
+            ' Mono counts loopback as a network; only an interface other than loopback that is up counts.
+            Return System.Net.NetworkInformation.NetworkInterface.GetAllNetworkInterfaces().Any(Function(n) n.NetworkInterfaceType <> System.Net.NetworkInformation.NetworkInterfaceType.Loopback AndAlso n.OperationalStatus = System.Net.NetworkInformation.OperationalStatus.Up)
         End Get
     End Property
     Private _ExtraLabel As String

@@ -413,7 +413,7 @@ Namespace CertificateBinding
                 Next
                 Dim wordDocument As DocumentFormat.OpenXml.Packaging.WordprocessingDocument = WordprocessingDocument.Open(documentPath, True)
                 Dim documentRoot As OpenXmlElement = wordDocument.MainDocumentPart.Document
-                For Each field As Wordprocessing.SimpleField In documentRoot.Descendants(Of SimpleField)()
+                For Each field As Wordprocessing.SimpleField In documentRoot.Descendants(Of SimpleField)().ToList()
                     Dim fieldName As String = GetMergeFieldName(field)
                     If Not String.IsNullOrEmpty(fieldName) Then
                         ' A field is replaced only when its value is non-empty, so an empty or

@@ -17,9 +17,9 @@ Module LegacyDocConverter
                     If oFile.Extension.ToLower = ".doc" Then
                         ' A .doc whose .docx already exists is skipped and not counted, so the
                         ' result counts only new conversions.
-                        If Not IO.File.Exists(oFile.FullName.ToLower.Replace(".doc", ".docx")) Then
+                        If Not IO.File.Exists(IO.Path.ChangeExtension(oFile.FullName, ".docx")) Then
                             Dim temp As Object = oFile.FullName
-                            Dim temp1 As Object = oFile.FullName.ToLower.Replace(".doc", ".docx")
+                            Dim temp1 As Object = IO.Path.ChangeExtension(oFile.FullName, ".docx")
                             doc = oApp.Documents.Open(temp)
                             ' Upgrades the document out of compatibility mode before it is saved
                             ' as .docx.
@@ -76,11 +76,10 @@ Module LegacyDocConverter
             Try
                 Dim oFile As New IO.FileInfo(sourcePath)
                 If oFile.Extension.ToLower = ".doc" Then
-                    ' An existing .docx, or a source that is not .doc, still returns True without
-                    ' converting.
-                    If Not IO.File.Exists(oFile.FullName.ToLower.Replace(".doc", ".docx")) Then
+                    ' A source that is not .doc still returns True without converting.
+                    If Not IO.File.Exists(targetPath) Then
                         Dim temp As Object = oFile.FullName
-                        Dim temp1 As Object = oFile.FullName.ToLower.Replace(".doc", ".docx")
+                        Dim temp1 As Object = targetPath
                         doc = oApp.Documents.Open(temp)
                         doc.Convert()
                         doc.SaveAs(temp1, oFormat)
