@@ -163,12 +163,12 @@ Namespace CertificateBinding
                             flatSection.Keys.Add(newKey)
                         End If
                     Next
+                    Dim fieldsSection As New MadMilkman.Ini.IniSection(outputIni, "FieldsMerge")
+                    outputIni.Sections.Add(fieldsSection)
                     If IO.File.Exists(targetIniPath) Then IO.File.Delete(targetIniPath)
                     outputIni.Save(targetIniPath)
                     wordDocument.Close()
                 End Using
-                Dim fieldsSection As New MadMilkman.Ini.IniSection(outputIni, "FieldsMerge")
-                outputIni.Sections.Add(fieldsSection)
                 Return True
             Catch ex As Exception
                 CourtDocumentHub.LogError(ex, "")
