@@ -14,7 +14,11 @@ Partial Public Class XtraForm1
 
     Private Sub OpenPdfExternally(sender As Object, e As EventArgs) Handles btnOpen.Click
         Try
-            System.Diagnostics.Process.Start(PdfViewer1.DocumentFilePath)
+            If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+                System.Diagnostics.Process.Start(PdfViewer1.DocumentFilePath)
+            Else
+                System.Diagnostics.Process.Start("xdg-open", """" & PdfViewer1.DocumentFilePath & """")
+            End If
         Catch ex As Exception
             CourtDocumentHub.LogError(ex, "")
         End Try
@@ -207,7 +211,7 @@ Partial Public Class XtraForm1
         End If
         File.Move(folderPath & "\" & newfile, newpath)
     End Sub
-    Private Sub BrowseAndImport(sender As Object, e As EventArgs)
+    Private Sub BrowseAndImport(sender As Object, e As EventArgs) Handles BarButtonItem3.ItemClick
         Try
 
             Using openFileDialog1 As New OpenFileDialog()
@@ -232,7 +236,7 @@ Partial Public Class XtraForm1
                     GetJson(filename)
                     ' The grid is refilled only after GetJson returns, so new and updated cases
                     ' appear only once the whole file is processed.
-                    SqlDataSource1.Fill()
+                    LoadCaseGrid()
                     GridControl1.RefreshDataSource()
                     GridView1.RefreshData()
                     Try
@@ -258,7 +262,7 @@ Partial Public Class XtraForm1
         Me.Close()
     End Sub
 
-    Private Sub ShowChildForm(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub ShowChildForm(sender As Object, e As EventArgs) Handles Button1.Click, BarButtonItem5.ItemClick
         GetCertificate.ShowDialog()
         GetCertificate = Nothing
 
@@ -459,7 +463,7 @@ Partial Public Class XtraForm1
     ''' Each .txt file in CRMDOCS is renamed to .OLD, each of its lines is saved as a case
     ''' identification with empty data, and the file is then moved to BAK with a time suffix.
     ''' </summary>
-    Private Sub ArchiveCrmDocuments()
+    Private Sub ArchiveCrmDocuments() Handles BarButtonItem9.ItemClick
         Try
             If Not Directory.Exists(CourtDocumentHub.AppDirectory & "\DOCS\NETM\CRMDOCS") Then
                 MessageBox.Show("אין ספרייה מתאימה" & vbCrLf & CourtDocumentHub.AppDirectory & "\DOCS\NETM\CRMDOCS")
@@ -495,7 +499,7 @@ Partial Public Class XtraForm1
                         While reader.Peek <> -1
 
                             line = reader.ReadLine()
-                            If CourtDocumentHub.SaveCaseIdentification(line, "") = -1 Then
+                            If CourtDocumentHub.SaveCaseIdentification(line, JObject.Parse("{""CaseName"":"""",""CaseTypeShortName"":"""",""CourtName"":"""",""CaseStatusName"":""""}")) = -1 Then
                             End If
                         End While
                         reader.Close()

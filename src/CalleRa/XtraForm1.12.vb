@@ -149,7 +149,7 @@ Partial Public Class XtraForm1
 
                     ' The grid is reloaded after every attempt, including when the user answers No
                     ' or a delete fails.
-                    SqlDataSource1.Fill()
+                    LoadCaseGrid()
                     GridControl1.RefreshDataSource()
                     GridView1.RefreshData()
                 Catch ex As Exception
@@ -259,7 +259,7 @@ Partial Public Class XtraForm1
 
             End If
 
-            SqlDataSource1.Fill()
+            LoadCaseGrid()
             GridControl1.RefreshDataSource()
             GridView1.RefreshData()
         Catch ex As Exception
@@ -432,7 +432,7 @@ Partial Public Class XtraForm1
     ''' <summary>
     ''' Deletes the activities that have no submission task document.
     ''' </summary>
-    Private Function ReconcileActivities() As Boolean
+    Private Function ReconcileActivities() As Boolean Handles BarButtonItem6.ItemClick
 
         Dim Read1 As OleDbDataReader
         Dim Exist As Boolean = False
@@ -592,11 +592,46 @@ Partial Public Class XtraForm1
         End If
     End Sub
 
-    Private Sub ShowSecondaryForm(sender As Object, e As EventArgs)
+    Private Sub ShowSecondaryForm(sender As Object, e As EventArgs) Handles btnDocsPad.Click
 
         DocsPad.ShowDialog()
         DocsPad = Nothing
 
+    End Sub
+
+    Private Sub ShowDocumentsBoard(sender As Object, e As EventArgs) Handles BarButtonItem1.ItemClick
+        XtraForm2.ShowDialog()
+        XtraForm2 = Nothing
+    End Sub
+
+    Private Sub ShowHearingsBoard(sender As Object, e As EventArgs) Handles BarButtonItem2.ItemClick
+        XtraForm3.ShowDialog()
+        XtraForm3 = Nothing
+    End Sub
+
+    Private Sub ShowNewCaseForm(sender As Object, e As EventArgs) Handles BarButtonItem4.ItemClick
+        XtraForm4.ShowDialog()
+        XtraForm4 = Nothing
+    End Sub
+
+    Private Sub SignChosenFile(sender As Object, e As EventArgs) Handles BarButtonItem7.ItemClick
+        Using openFileDialog1 As New OpenFileDialog()
+            If openFileDialog1.ShowDialog() = DialogResult.OK Then MessageBox.Show(DocumentSigner.SignFile(openFileDialog1.FileName, ""))
+        End Using
+    End Sub
+
+    Private Sub ShowHelp(sender As Object, e As EventArgs) Handles btnHelp.Click, BarButtonItem8.ItemClick
+        Try
+            Dim sUrl As String
+            sUrl = "http://www.publisher.example/Help/UCalleRa.Pdf"
+            If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+                Process.Start(sUrl)
+            Else
+                Process.Start("xdg-open", sUrl)
+            End If
+        Catch ex As Exception
+            CourtDocumentHub.LogError(ex, "")
+        End Try
     End Sub
 
     ''' <summary>

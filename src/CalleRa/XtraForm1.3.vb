@@ -336,7 +336,7 @@ Partial Public Class XtraForm1
         Return table
     End Function
 
-    Private Sub LoadCaseGrid()
+    Private Sub LoadCaseGrid() Handles btnRefresh.Click
         If Not CourtDocumentHub.EnsureNetDataConnection() Then
             MessageBox.Show("אין קישוריות לבסיס הנתונים")
             Return
@@ -391,6 +391,27 @@ Partial Public Class XtraForm1
             CourtDocumentHub.LogError(ex, "")
         End Try
 
+    End Sub
+
+    Private Sub SaveCaseRow(sender As Object, e As DevExpress.XtraGrid.Views.Base.RowObjectEventArgs) Handles GridView1.RowUpdated
+        Try
+            _oleDbCommand.Parameters("@CaseStatusName").Value = GridView1.GetRowCellValue(e.RowHandle, "CaseStatusName")
+            _oleDbCommand.Parameters("@StopImport").Value = GridView1.GetRowCellValue(e.RowHandle, "StopImport")
+            _oleDbCommand.Parameters("@CaseDisplayIdentifier").Value = GridView1.GetRowCellValue(e.RowHandle, "CaseDisplayIdentifier")
+            _oleDbAdapter.Update(_caseDataSet, "CaseIdentification")
+        Catch ex As Exception
+            CourtDocumentHub.LogError(ex, "")
+        End Try
+    End Sub
+
+    Private Sub SavePeriodSetting(sender As Object, e As EventArgs) Handles ChkPeriod.CheckedChanged
+        tmrRounds.Enabled = ChkPeriod.Checked
+        SaveSetting(UCase("Bingo32"), "General", "DoPeriod", ChkPeriod.Checked.ToString)
+    End Sub
+
+    Private Sub SaveDontShowCloseSetting(sender As Object, e As EventArgs) Handles chkDontShowClose.CheckedChanged
+        SaveSetting(UCase("Bingo32"), "General", "DontShowClose", chkDontShowClose.Checked.ToString)
+        LoadCaseGrid()
     End Sub
 
     ''' <summary>

@@ -53,7 +53,7 @@ Partial Public Class XtraForm1
 
     End Function
 
-    Private Sub ColorSittingPhaseCell(sender As Object, e As GetCustomNodeCellStyleEventArgs)
+    Private Sub ColorSittingPhaseCell(sender As Object, e As GetCustomNodeCellStyleEventArgs) Handles TreeList1.GetCustomNodeCellStyle
         If e.Column.FieldName = "SittingPhase" Then
             If Convert.ToInt32(e.Node.GetValue("SittingPhase")) = 1 Then
                 e.Appearance.ForeColor = Color.Blue
