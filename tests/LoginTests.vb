@@ -139,6 +139,24 @@ Public Class LoginTests
     End Sub
 
     <Fact>
+    Public Sub HelpOpensTheHelpAddressThroughTheShell()
+        Dim log = Path.Combine(Path.GetTempPath(), "launch-" & Guid.NewGuid().ToString("N") & ".log")
+        Environment.SetEnvironmentVariable("LAUNCH_LOG", log)
+        Try
+            Using form = ShownLogin("", "")
+                form.Button5.PerformClick()
+                For i = 1 To 50
+                    If File.Exists(log) Then Exit For
+                    Threading.Thread.Sleep(100)
+                Next
+                Assert.Contains("xdg-open http://www.publisher.example/Help/UCalleRa.Pdf", File.ReadAllText(log))
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("LAUNCH_LOG", Nothing)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ExitClosesTheLoginWindow()
         Dim form = ShownLogin("", "")
         form.Button3.PerformClick()

@@ -364,7 +364,11 @@ Public Class LoginForm
         Try
             Dim sUrl As String
             sUrl = "http://www.publisher.example/Help/UCalleRa.Pdf"
-            Process.Start(sUrl)
+            If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+                Process.Start(sUrl)
+            Else
+                Process.Start("xdg-open", sUrl)
+            End If
         Catch ex As Exception
             CourtDocumentHub.LogError(ex, "")
         End Try
