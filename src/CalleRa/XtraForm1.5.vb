@@ -358,10 +358,10 @@ Partial Public Class XtraForm1
 
 
                     ' A document counts as stored locally when AppDirectory\DOCS\NETM\<case
-                    ' identifier>\<DocumentID>.pdf exists. For example, case A17 with DocumentID
-                    ' 987 maps to ...\DOCS\NETM\A17\987.pdf.
+                    ' identifier>\<DocumentID>.Pdf exists. For example, case A17 with DocumentID
+                    ' 987 maps to ...\DOCS\NETM\A17\987.Pdf.
                     If File.Exists(CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
-                                   ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf") = True Then
+                                   ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".Pdf") = True Then
                         ' Stored documents use image 0, or 2 when selected, and carry their full
                         ' path. Missing ones use image 1 and an empty DocumentPath, so an empty
                         ' path means "not on disk".
@@ -369,7 +369,7 @@ Partial Public Class XtraForm1
                         mChildNode.SelectImageIndex = 2
                         mChildNode.SetValue("DocumentPath",
                                             CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
-                                            ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf")
+                                            ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".Pdf")
 
                     Else
                         mChildNode.ImageIndex = 1
@@ -403,12 +403,12 @@ Partial Public Class XtraForm1
                     ' than left unset.
                     mChildNode.SetValue("DocumentType", "")
                     If File.Exists(CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
-                                   ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf") = True Then
+                                   ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".Pdf") = True Then
                         mChildNode.ImageIndex = 0
                         mChildNode.SelectImageIndex = 2
                         mChildNode.SetValue("DocumentPath",
                                             CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
-                                            ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf")
+                                            ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".Pdf")
 
                     Else
                         mChildNode.ImageIndex = 1
@@ -441,12 +441,12 @@ Partial Public Class XtraForm1
                     ' group reads the DocumentType column instead.
                     mChildNode.SetValue("DocumentType", ReadTable.GetValue(ReadTable.GetOrdinal("DocumentTypeID")))
                     If File.Exists(CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
-                                   ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf") = True Then
+                                   ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".Pdf") = True Then
                         mChildNode.ImageIndex = 0
                         mChildNode.SelectImageIndex = 2
                         mChildNode.SetValue("DocumentPath",
                                             CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
-                                            ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf")
+                                            ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".Pdf")
 
                     Else
                         mChildNode.ImageIndex = 1
@@ -480,13 +480,13 @@ Partial Public Class XtraForm1
                                         ReadTable.GetValue(ReadTable.GetOrdinal("SubmissionTaskDocumentID")))
                     mChildNode.SetValue("DocumentType", "")
                     If File.Exists(CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
-                                   ReadTable.GetValue(ReadTable.GetOrdinal("SubmissionTaskDocumentID")) & ".pdf") = _
+                                   ReadTable.GetValue(ReadTable.GetOrdinal("SubmissionTaskDocumentID")) & ".Pdf") = _
                             True Then
                         mChildNode.ImageIndex = 0
                         mChildNode.SelectImageIndex = 2
                         mChildNode.SetValue("DocumentPath",
                                             CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
-                                            ReadTable.GetValue(ReadTable.GetOrdinal("SubmissionTaskDocumentID")) & ".pdf")
+                                            ReadTable.GetValue(ReadTable.GetOrdinal("SubmissionTaskDocumentID")) & ".Pdf")
 
                     Else
                         mChildNode.ImageIndex = 1
@@ -521,12 +521,12 @@ Partial Public Class XtraForm1
                     mChildNode.SetValue("DocumentType", ReadTable.GetValue(ReadTable.GetOrdinal("DocumentTypeID")))
 
                     If File.Exists(CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
-                                   ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf") = True Then
+                                   ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".Pdf") = True Then
                         mChildNode.ImageIndex = 0
                         mChildNode.SelectImageIndex = 2
                         mChildNode.SetValue("DocumentPath",
                                             CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
-                                            ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf")
+                                            ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".Pdf")
 
                     Else
                         mChildNode.ImageIndex = 1
@@ -557,12 +557,12 @@ Partial Public Class XtraForm1
                     mChildNode.SetValue("DocumentID", ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")))
                     mChildNode.SetValue("DocumentType", "")
                     If File.Exists(CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
-                                   ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf") = True Then
+                                   ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".Pdf") = True Then
                         mChildNode.ImageIndex = 0
                         mChildNode.SelectImageIndex = 2
                         mChildNode.SetValue("DocumentPath",
                                             CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\" &
-                                            ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".pdf")
+                                            ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & ".Pdf")
 
                     Else
                         mChildNode.ImageIndex = 1

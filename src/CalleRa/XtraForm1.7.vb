@@ -458,5 +458,56 @@ Partial Public Class XtraForm1
 
 	End Function
 
+	''' <summary>
+	''' Shows bgWorker's progress reports: 0 case folder, 1 document id, 2 "n / m", 3 case done,
+	''' 4 case id, 5 session accepted, 6 status text, 7 "current-max", 8 document registration
+	''' result, 9 "document - text", 10 certificate error, 11 certificate loaded, 12 session refused.
+	''' </summary>
+	Private Sub ShowImportProgress(sender As Object, e As System.ComponentModel.ProgressChangedEventArgs) Handles bgWorker.ProgressChanged
+		Dim text As String = CStr(e.UserState)
+		Select Case e.ProgressPercentage
+			Case 0
+				LTikDir.Text = text
+			Case 1
+				LProcess.Visible = True
+				LProcess.Text = "מוריד מסמך : " & text
+			Case 2
+				LProgress.Text = text
+			Case 3
+				LEntityatWork.Text = "עדכון התיק הסתיים : " & Date.Now
+				LProcess.Visible = False
+			Case 4
+				LEntityatWork.Text = "מעדכן תיק : " & text
+			Case 5
+				LMsg.Text = "נט המשפט אישר את הגישה לתיק"
+			Case 6, 9, 10, 12
+				LMsg.Text = text
+			Case 7
+				Dim parts() As String = Split(text, "-")
+				ProgressBar2.Maximum = CInt(parts(1))
+				ProgressBar2.Value = CInt(parts(0))
+			Case 8
+				LProcess.Text = "רישום מסמך : " & text
+			Case 11
+				LMsg.Text = "התעודה נטענה"
+		End Select
+	End Sub
+
+	''' <summary>
+	''' Tells that the case update ended, was stopped or failed, then reloads the case list and the
+	''' case tree on screen so the imported rows and documents show.
+	''' </summary>
+	Private Sub EndImport(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgWorker.RunWorkerCompleted
+		If e.Error IsNot Nothing Then
+			LMsg.Text = "העדכון נכשל : " & e.Error.Message
+		ElseIf e.Cancelled Then
+			LMsg.Text = "העדכון נעצר על ידי המשתמש"
+		Else
+			LProgress.Text = String.Format("{0:0.0} שניות", e.Result)
+		End If
+		LoadCaseGrid()
+		If TreeList1.Tag IsNot Nothing Then InitTree(TreeList1.Tag, True)
+	End Sub
+
 End Class
 End Namespace

@@ -1659,7 +1659,7 @@ Module CourtDocumentHub
 
                             FullFileName = PhisicalPath & "\" & DocumentFileName
                             Using fs1 As System.IO.FileStream = New System.IO.FileStream(FullFileName,
-                                                                                     System.IO.FileMode.OpenOrCreate,
+                                                                                     System.IO.FileMode.Create,
                                                                                      System.IO.FileAccess.Write,
                                                                                      System.IO.FileShare.Write)
                                 Dim writer As BinaryWriter
