@@ -41,7 +41,7 @@ Public Class ImportTests
         SaveSetting("BINGO32", "General", "GlobPassword", "1234")
         SaveSetting("BINGO32", "General", "GlobSerialNumber", serial)
         SaveSetting("BINGO32", "General", "CertificateFileName", Path.Combine(card, "card-300000001.pfx"))
-        For Each c In {CaseA, CaseB}
+        For Each c In {CaseA, CaseB, Unknown}
             Sql("INSERT INTO CaseIdentification (CaseDisplayIdentifier, TikDocsDir) VALUES (?, ?)", c, "\Cases\" & c & "\")
         Next
         Main = New XtraForm1
@@ -52,6 +52,11 @@ Public Class ImportTests
     Public Sub Dispose() Implements IDisposable.Dispose
         Main.Dispose()
         Court.Kill()
+        ' The certificate file stays with these tests.
+        SaveSetting("BINGO32", "General", "CertificateFileName", "")
+        CourtDocumentHub.DataSourceName = ""
+        CertificateHelper.ActiveCertificate = Nothing
+        CourtDocumentHub.IsConfigLoaded = False
     End Sub
 
     <Fact>
@@ -78,6 +83,52 @@ Public Class ImportTests
         Assert.Equal(2, docs.Select(Function(n) n.GetValue("DocumentPath")).Distinct().Count())
         Main.TreeList1.FocusedNode = docs(0)
         Assert.Equal(docs(0).GetValue("DocumentPath"), Main.PdfViewer1.DocumentFilePath)
+    End Sub
+
+    <Fact>
+    Public Sub CaseTheCourtDoesNotKnowGetsItsErrorDateAndMessage()
+        Focus(Unknown)
+        WithDialogs(Sub() Main.Button8.PerformClick())
+
+        Assert.False(IsDBNull(Sql("SELECT ErrDate FROM CaseIdentification WHERE CaseDisplayIdentifier=?", Unknown)))
+        Assert.StartsWith("Activity-1 - unknown case", Sql("SELECT ErrMessage FROM CaseIdentification WHERE CaseDisplayIdentifier=?", Unknown))
+        Assert.True(IsDBNull(Sql("SELECT LastImport FROM CaseIdentification WHERE CaseDisplayIdentifier=?", Unknown)))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateAllWalksEveryCaseAndTellsOfMissingDocuments()
+        ' Case B lists a third document that the court does not have.
+        File.AppendAllText(Path.Combine(Dir, "court", CaseB, "GetDecisionList.xml"), "<Decision><DecisionID>2991</DecisionID><DocumentID>299</DocumentID></Decision>")
+        Focus(CaseA)
+        WithDialogs(Sub() Main.Button9.PerformClick())
+
+        Assert.Empty(Shown)
+        Assert.False(IsDBNull(Sql("SELECT LastImport FROM CaseIdentification WHERE CaseDisplayIdentifier=?", CaseA)))
+        Assert.Equal("Decision-Docs-299-2 - unknown document 299", Sql("SELECT ErrMessage FROM CaseIdentification WHERE CaseDisplayIdentifier=?", CaseB))
+        Assert.Equal(2, CInt(Sql("SELECT COUNT(*) FROM [Document] WHERE CaseDisplayIdentifier=?", CaseB)))
+        Assert.False(IsDBNull(Sql("SELECT ErrDate FROM CaseIdentification WHERE CaseDisplayIdentifier=?", Unknown)))
+    End Sub
+
+    <Fact>
+    Public Sub StopEndsTheUpdateAfterTheRunningCase()
+        Focus(CaseA)
+        AddHandler Main.bgWorker.ProgressChanged, Sub() If Main.Button5.Enabled Then Main.Button5.PerformClick()
+        WithDialogs(Sub() Main.Button9.PerformClick())
+
+        Assert.Equal({"התהליך נעצר באופן יזום על ידי המשתמש"}, Shown)
+        Assert.True(IsDBNull(Sql("SELECT LastImport FROM CaseIdentification WHERE CaseDisplayIdentifier=?", CaseB)))
+        Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM [Data] WHERE CaseDisplayIdentifier=?", CaseB)))
+    End Sub
+
+    <Fact>
+    Public Sub ScheduledRoundUpdatesEveryCaseFromTheFirst()
+        SaveSetting("BINGO32", "General", "RoundStartAt", "")
+        Focus(CaseB)
+        WithDialogs(Sub() Invoke(Main, "RunScheduledImport", Main.tmrRounds, EventArgs.Empty))
+
+        For Each c In {CaseA, CaseB}
+            Assert.False(IsDBNull(Sql("SELECT LastImport FROM CaseIdentification WHERE CaseDisplayIdentifier=?", c)), c)
+        Next
     End Sub
 
     Private Sub Focus(c As String)

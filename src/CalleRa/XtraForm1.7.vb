@@ -204,6 +204,7 @@ Partial Public Class XtraForm1
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Decision" & "-" & LastExcMessage
 					Else
 						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Decision", IsOverwrite, worker, e)
+						strDocs = ""
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Decision")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
@@ -244,6 +245,7 @@ Partial Public Class XtraForm1
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Data" & "-" & LastExcMessage
 					Else
 						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Data", IsOverwrite, worker, e)
+						strDocs = ""
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Data")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
@@ -282,6 +284,7 @@ Partial Public Class XtraForm1
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Plea" & "-" & LastExcMessage
 					Else
 						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Plea", IsOverwrite, worker, e)
+						strDocs = ""
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Plea")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
@@ -320,6 +323,7 @@ Partial Public Class XtraForm1
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "EntityData" & "-" & LastExcMessage
 					Else
 						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "EntityData", IsOverwrite, worker, e)
+						strDocs = ""
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "EntityData")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
@@ -388,6 +392,7 @@ Partial Public Class XtraForm1
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Protocol" & "-" & LastExcMessage
 					Else
 						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Protocol", IsOverwrite, worker, e)
+						strDocs = ""
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Protocol")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then

@@ -63,6 +63,7 @@ Partial Public Class XtraForm1
                     End Try
                     If iStatusCode Then
                         ProccessDocumentXML(DocParams.FileContent, DocParams.XmlFilesPath, DocParams.mRequestID, DocParams.mImportID, DocParams.mCaseDisplayIdentifier, DocParams.retDocID, DocParams.IsOverwrite, DocParams.TblID, DocParams.TikDocsDir, DocParams.DocErr, worker, e)
+                        ret = DocParams.DocErr
                     End If
                 Else
                     Try

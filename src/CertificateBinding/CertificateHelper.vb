@@ -42,6 +42,8 @@ Namespace CertificateBinding
         End Function
         Public Function TryInitializeCertificate(ByRef errorMessage As String) As Boolean
             Try
+                ' A certificate file, when one is set, takes precedence as in GetXMLDataFile3.
+                If LoadCertificateFile(CourtDocumentHub.DataSourceName) Then Return True
 
                 ' The Boolean result is ignored and ActiveCertificate is checked directly. On
                 ' failure, errorMessage holds whatever SelectCertificateFromStore set.
