@@ -27,15 +27,15 @@ Public Class ImportTests
         port.Stop()
         Court = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" {2}", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CourtServices.exe"), Path.Combine(Dir, "court"), address.Split(":"c)(2))) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Court.StandardOutput.ReadLine()
-        ' Mono reads application settings from the entry assembly's .config, and the test host has
-        ' none, so the service URLs are pointed at the stand-in here as App.exe.config does.
+        ' Mono reads application settings from the entry assembly's .config, which the test host
+        ' lacks, so the service URLs are pointed at the stand-in here as App.exe.config does.
         For Each p As Global.System.Configuration.SettingsProperty In My.MySettings.Default.Properties
             If p.Name.StartsWith("CalleRa_") Then My.MySettings.Default(p.Name) = Regex.Replace(My.MySettings.Default(p.Name), "^\w+://[^/]+", address)
         Next
         ' The state LoginForm leaves after its check, and the card settings LoadAppSettings reads.
         CourtDocumentHub.CurrentStep = 3
         Dim card = Path.Combine(Path.GetTempPath(), "callera-import-card")
-        Dim make = Process.Start(New ProcessStartInfo(Path.GetFullPath(Path.Combine(StartTests.AppExe, "..", "..", "..", "..", "..", "stubs", "smartcard", "make-card.sh")), "300000001 " & card) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim make = Process.Start(New ProcessStartInfo(Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "smartcard", "make-card.sh")), "300000001 " & card) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Dim serial = Regex.Match(make.StandardOutput.ReadToEnd(), "Serial:\s*(\w+)").Groups(1).Value
         SaveSetting("BINGO32", "General", "GlobUserID", "300000001")
         SaveSetting("BINGO32", "General", "GlobPassword", "1234")
@@ -179,7 +179,7 @@ Public Class ImportTests
         Dim page = "BT /F1 24 Tf 40 100 Td (" & text & ") Tj ET"
         Dim objects = {"<</Type/Catalog/Pages 2 0 R>>", "<</Type/Pages/Kids[3 0 R]/Count 1>>",
             "<</Type/Page/Parent 2 0 R/MediaBox[0 0 400 200]/Contents 4 0 R/Resources<</Font<</F1 5 0 R>>>>>>",
-            "<</Length " & page.Length & ">>stream" & vbLf & page & vbLf & "endstream", "<</Type/Font/Subtype/Type1/BaseFont/Helvetica>>"}
+            "<</Length " & page.Length & ">>stream" & vbLf & page & vbLf & "endstream" & vbLf, "<</Type/Font/Subtype/Type1/BaseFont/Helvetica>>"}
         Dim sb As New StringBuilder("%PDF-1.4" & vbLf), xref As New StringBuilder
         For i = 0 To objects.Length - 1
             xref.Append(sb.Length.ToString("0000000000") & " 00000 n " & vbLf)

@@ -480,11 +480,12 @@ Partial Public Class XtraForm1
 				LProgress.Text = text
 			Case 3
 				LEntityatWork.Text = "עדכון התיק הסתיים : " & Date.Now
+				LMsg.Text = ""
 				LProcess.Visible = False
 			Case 4
 				LEntityatWork.Text = "מעדכן תיק : " & text
 			Case 5
-				LMsg.Text = "נט המשפט אישר את הגישה לתיק"
+				LMsg.Text = "התקבלה תשובה מנט המשפט"
 			Case 6, 9, 10, 12
 				LMsg.Text = text
 			Case 7
