@@ -69,7 +69,7 @@ Public Class ImportTests
         Focus(CaseA)
         WithDialogs(Sub() Main.Button8.PerformClick())
 
-        For Each t In {"Data", "Decision", "Plea", "Sitting", "Document"}
+        For Each t In {"Activity", "Data", "Decision", "Plea", "Sitting", "Document"}
             Assert.True(CInt(Sql("SELECT COUNT(*) FROM [" & t & "] WHERE CaseDisplayIdentifier=?", CaseA)) > 0, t)
         Next
         Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM [Document] WHERE CaseDisplayIdentifier=?", CaseB)))
@@ -162,6 +162,8 @@ Public Class ImportTests
         File.WriteAllText(Path.Combine(folder, "GetCaseParties.xml"), String.Format(
             "<Data><CasePartyID>{0}1</CasePartyID><MotionID>0</MotionID><PartyID>1</PartyID><PartyTypeID>1</PartyTypeID><LastName>כהן</LastName></Data>" &
             "<Data><CasePartyID>{0}2</CasePartyID><MotionID>0</MotionID><PartyID>2</PartyID><PartyTypeID>1</PartyTypeID><LastName>לוי</LastName></Data>", first))
+        File.WriteAllText(Path.Combine(folder, "GetCaseSubmission.xml"), String.Format(
+            "<Activity><SubmissionTaskID>{0}</SubmissionTaskID><SubmissionTaskDesc>תגובה</SubmissionTaskDesc><SubmissionTaskTargetDate>2018-07-01T00:00:00</SubmissionTaskTargetDate><Document><SubmissionTaskDocumentID>{1}</SubmissionTaskDocumentID><SubmissionDocumentDesc>תגובה</SubmissionDocumentDesc><CasePartiesInCase>1</CasePartiesInCase></Document></Activity>", first * 1000, first))
         File.WriteAllText(Path.Combine(folder, "GetPleaList.xml"), String.Format(
             "<Plea><DocumentID>{0}</DocumentID><DocumentDesc>כתב תביעה</DocumentDesc><DocumentTypeID>1</DocumentTypeID><DocumentIncludedDate>2018-05-10T09:00:00</DocumentIncludedDate></Plea>", first))
         File.WriteAllText(Path.Combine(folder, "GetDecisionList.xml"), String.Format(
