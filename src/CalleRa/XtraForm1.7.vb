@@ -204,6 +204,7 @@ Partial Public Class XtraForm1
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Decision" & "-" & LastExcMessage
 					Else
 						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Decision", IsOverwrite, worker, e)
+						strDocs = ""
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Decision")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
@@ -244,6 +245,7 @@ Partial Public Class XtraForm1
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Data" & "-" & LastExcMessage
 					Else
 						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Data", IsOverwrite, worker, e)
+						strDocs = ""
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Data")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
@@ -282,6 +284,7 @@ Partial Public Class XtraForm1
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Plea" & "-" & LastExcMessage
 					Else
 						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Plea", IsOverwrite, worker, e)
+						strDocs = ""
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Plea")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
@@ -320,6 +323,7 @@ Partial Public Class XtraForm1
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "EntityData" & "-" & LastExcMessage
 					Else
 						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "EntityData", IsOverwrite, worker, e)
+						strDocs = ""
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "EntityData")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
@@ -388,6 +392,7 @@ Partial Public Class XtraForm1
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Protocol" & "-" & LastExcMessage
 					Else
 						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Protocol", IsOverwrite, worker, e)
+						strDocs = ""
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Protocol")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
@@ -457,6 +462,58 @@ Partial Public Class XtraForm1
 		End If
 
 	End Function
+
+	''' <summary>
+	''' Shows bgWorker's progress reports: 0 case folder, 1 document id, 2 "n / m", 3 case done,
+	''' 4 case id, 5 session accepted, 6 status text, 7 "current-max", 8 document registration
+	''' result, 9 "document - text", 10 certificate error, 11 certificate loaded, 12 session refused.
+	''' </summary>
+	Private Sub ShowImportProgress(sender As Object, e As System.ComponentModel.ProgressChangedEventArgs) Handles bgWorker.ProgressChanged
+		Dim text As String = CStr(e.UserState)
+		Select Case e.ProgressPercentage
+			Case 0
+				LTikDir.Text = text
+			Case 1
+				LProcess.Visible = True
+				LProcess.Text = "מוריד מסמך : " & text
+			Case 2
+				LProgress.Text = text
+			Case 3
+				LEntityatWork.Text = "עדכון התיק הסתיים : " & Date.Now
+				LMsg.Text = ""
+				LProcess.Visible = False
+			Case 4
+				LEntityatWork.Text = "מעדכן תיק : " & text
+			Case 5
+				LMsg.Text = "התקבלה תשובה מנט המשפט"
+			Case 6, 9, 10, 12
+				LMsg.Text = text
+			Case 7
+				Dim parts() As String = Split(text, "-")
+				ProgressBar2.Maximum = CInt(parts(1))
+				ProgressBar2.Value = CInt(parts(0))
+			Case 8
+				LProcess.Text = "רישום מסמך : " & text
+			Case 11
+				LMsg.Text = "התעודה נטענה"
+		End Select
+	End Sub
+
+	''' <summary>
+	''' Tells that the case update ended, was stopped or failed, then reloads the case list and the
+	''' case tree on screen so the imported rows and documents show.
+	''' </summary>
+	Private Sub EndImport(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgWorker.RunWorkerCompleted
+		If e.Error IsNot Nothing Then
+			LMsg.Text = "העדכון נכשל : " & e.Error.Message
+		ElseIf e.Cancelled Then
+			LMsg.Text = "העדכון נעצר על ידי המשתמש"
+		Else
+			LProgress.Text = String.Format("{0:0.0} שניות", e.Result)
+		End If
+		LoadCaseGrid()
+		If TreeList1.Tag IsNot Nothing Then InitTree(TreeList1.Tag, True)
+	End Sub
 
 End Class
 End Namespace
