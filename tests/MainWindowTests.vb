@@ -22,7 +22,7 @@ Public Class MainWindowTests
             "INSERT INTO Document (CaseDisplayIdentifier, DocumentID, DocumentType, IncludedDate) VALUES ('" & WithDocs & "', 11, 1, '2020-06-02')",
             "INSERT INTO Sitting (CaseDisplayIdentifier, SittingDate, SittingTime, SittingTypeID, SittingActivityStatusID) VALUES ('" & WithDocs & "', '2030-05-01', '09:30', 1, 1)")
         Directory.CreateDirectory(Path.Combine(Dir, "DOCS", "NETM", WithDocs))
-        File.WriteAllBytes(Path.Combine(Dir, "DOCS", "NETM", WithDocs, "11.pdf"), Encoding.ASCII.GetBytes("%PDF-1.4" & vbLf & "1 0 obj<</Type/Catalog/Pages 2 0 R>>endobj 2 0 obj<</Type/Pages/Kids[3 0 R]/Count 1>>endobj 3 0 obj<</Type/Page/Parent 2 0 R/MediaBox[0 0 200 200]>>endobj" & vbLf & "trailer<</Root 1 0 R>>" & vbLf & "%%EOF"))
+        File.WriteAllBytes(Path.Combine(Dir, "DOCS", "NETM", WithDocs, "11.Pdf"), Encoding.ASCII.GetBytes("%PDF-1.4" & vbLf & "1 0 obj<</Type/Catalog/Pages 2 0 R>>endobj 2 0 obj<</Type/Pages/Kids[3 0 R]/Count 1>>endobj 3 0 obj<</Type/Page/Parent 2 0 R/MediaBox[0 0 200 200]>>endobj" & vbLf & "trailer<</Root 1 0 R>>" & vbLf & "%%EOF"))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -90,6 +90,14 @@ Public Class MainWindowTests
     End Function
 
     <Fact>
+    Public Sub ClosingTheMainWindowClosesItsConnection()
+        Dim f = ShowMain()
+        f.Close()
+        Assert.True(f.IsDisposed)
+        Assert.NotEqual(System.Data.ConnectionState.Open, CourtDocumentHub.NetDataConnection.State)
+    End Sub
+
+    <Fact>
     Public Sub RefreshReloadsTheList()
         Dim f = ShowMain()
         Assert.Equal({Open, Closed, WithDocs}, Listed(f))
@@ -116,7 +124,7 @@ Public Class MainWindowTests
         Assert.Single(groups(0).Nodes)
         Dim doc = groups(3).Nodes.Single()
         f.TreeList1.FocusedNode = doc
-        Assert.Equal(Path.Combine(Dir, "DOCS", "NETM", WithDocs, "11.pdf"), f.PdfViewer1.DocumentFilePath.Replace("\", "/"))
+        Assert.Equal(Path.Combine(Dir, "DOCS", "NETM", WithDocs, "11.Pdf"), f.PdfViewer1.DocumentFilePath.Replace("\", "/"))
     End Sub
 
     <Fact>
@@ -186,7 +194,7 @@ Public Class MainWindowTests
         Try
             Dim f = ShowMain()
             f.btnHelp.PerformClick()
-            f.PdfViewer1.LoadDocument(Path.Combine(Dir, "DOCS", "NETM", WithDocs, "11.pdf"))
+            f.PdfViewer1.LoadDocument(Path.Combine(Dir, "DOCS", "NETM", WithDocs, "11.Pdf"))
             f.btnOpen.PerformClick()
             For i = 1 To 50
                 If File.Exists(log) AndAlso File.ReadAllLines(log).Length >= 2 Then Exit For
@@ -194,7 +202,7 @@ Public Class MainWindowTests
             Next
             Dim text = File.ReadAllText(log)
             Assert.Contains("xdg-open http://www.publisher.example/Help/UCalleRa.Pdf", text)
-            Assert.Contains("xdg-open " & Path.Combine(Dir, "DOCS", "NETM", WithDocs, "11.pdf"), text)
+            Assert.Contains("xdg-open " & Path.Combine(Dir, "DOCS", "NETM", WithDocs, "11.Pdf"), text)
         Finally
             Environment.SetEnvironmentVariable("LAUNCH_LOG", Nothing)
         End Try
@@ -251,7 +259,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub SignatureSignsTheChosenFileAndShowsTheResult()
         Dim f = ShowMain()
-        WithDialogs(Sub() Windows(Sub() f.BarButtonItem7.PerformClick(), Path.Combine(Dir, "DOCS", "NETM", WithDocs, "11.pdf")))
+        WithDialogs(Sub() Windows(Sub() f.BarButtonItem7.PerformClick(), Path.Combine(Dir, "DOCS", "NETM", WithDocs, "11.Pdf")))
         Assert.NotEmpty(Shown)
     End Sub
 End Class

@@ -102,9 +102,9 @@ Partial Public Class XtraForm1
         End Try
     End Sub
 
-    Private Sub OnFormClosing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
-        ' The shared connection is closed before Application.Exit, which ends the whole
-        ' application, not only this form.
+    Private Sub OnFormClosing(sender As Object, e As EventArgs) Handles Me.Closed
+        ' The shared connection is closed before Application.Exit, which ends the whole application,
+        ' not only this form; it runs once the form has closed, so Exit does not close it again.
         CourtDocumentHub.CloseObject(CourtDocumentHub.NetDataConnection)
         Application.Exit()
     End Sub
