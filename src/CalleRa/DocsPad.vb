@@ -479,7 +479,7 @@ Public Class DocsPad
     Private DBAdapter2 As OleDb.OleDbDataAdapter = New OleDb.OleDbDataAdapter
     Private DATASET2 As DataSet = New DataSet()
     Private oleUpdateCmd As OleDb.OleDbCommand
-    Private Sub GridView1_RowUpdated(sender As Object, e As DevExpress.XtraGrid.Views.Base.RowObjectEventArgs)
+    Private Sub GridView1_RowUpdated(sender As Object, e As DevExpress.XtraGrid.Views.Base.RowObjectEventArgs) Handles GridView1.RowUpdated
         Try
             GridView1.CloseEditor()
             If GridView1.UpdateCurrentRow Then
@@ -530,7 +530,11 @@ Public Class DocsPad
                 docFullName = CourtDocumentHub.AppDirectory & CStr(GridView1.GetRowCellValue(RowSelected, "FullName"))
                 If IO.File.Exists(docFullName) Then
                     Try
-                        System.Diagnostics.Process.Start(docFullName)
+                        If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+                            System.Diagnostics.Process.Start(docFullName)
+                        Else
+                            System.Diagnostics.Process.Start("xdg-open", """" & docFullName & """")
+                        End If
                     Catch ex As Exception
                         CourtDocumentHub.LogError(ex, "")
                     End Try

@@ -336,7 +336,7 @@ Partial Public Class XtraForm1
         Return table
     End Function
 
-    Private Sub LoadCaseGrid()
+    Friend Sub LoadCaseGrid()
         If Not CourtDocumentHub.EnsureNetDataConnection() Then
             MessageBox.Show("אין קישוריות לבסיס הנתונים")
             Return

@@ -7,7 +7,7 @@ Public Class XtraForm2
     Dim da As New OleDb.OleDbDataAdapter
     Dim ds As New DataSet
     Dim cmdTupul As OleDb.OleDbCommand
-    Private Sub DateEdit1_EditValueChanged(sender As Object, e As EventArgs)
+    Private Sub DateEdit1_EditValueChanged(sender As Object, e As EventArgs) Handles DateEdit1.EditValueChanged
         refreshData()
     End Sub
     Private Sub XtraForm2_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -104,9 +104,9 @@ Public Class XtraForm2
                 cCase = GridView1.GetRowCellValue(selectedRow, "CaseDisplayIdentifier")
                 cDocument = GridView1.GetRowCellValue(selectedRow, "DocumentID")
                 Try
-                    If IO.File.Exists(CourtDocumentHub.AppDirectory & "\Docs\NetM\" & cCase & "\" & cDocument & ".Pdf") Then
+                    If IO.File.Exists(CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & cCase & "\" & cDocument & ".Pdf") Then
                         PdfViewer1.ZoomMode = DevExpress.XtraPdfViewer.PdfZoomMode.FitToWidth
-                        PdfViewer1.LoadDocument(CourtDocumentHub.AppDirectory & "\Docs\NetM\" & cCase & "\" & cDocument & ".Pdf")
+                        PdfViewer1.LoadDocument(CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & cCase & "\" & cDocument & ".Pdf")
                     Else
                         ' Clearing the viewer keeps the previous row's document from staying on
                         ' screen.
@@ -137,7 +137,11 @@ Public Class XtraForm2
         Try
             ' This opens the file in the shell's default PDF handler. With no document loaded, the
             ' error is logged.
-            System.Diagnostics.Process.Start(PdfViewer1.DocumentFilePath)
+            If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+                System.Diagnostics.Process.Start(PdfViewer1.DocumentFilePath)
+            Else
+                System.Diagnostics.Process.Start("xdg-open", """" & PdfViewer1.DocumentFilePath & """")
+            End If
         Catch ex As Exception
             CourtDocumentHub.LogError(ex, "")
         End Try

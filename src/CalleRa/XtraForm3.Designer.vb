@@ -135,6 +135,7 @@ Partial Class XtraForm3
         'colCounter
         '
         Me.colCounter.Caption = "סידורי"
+        Me.colCounter.FieldName = "colCounter"
         Me.colCounter.Name = "colCounter"
         Me.colCounter.OptionsColumn.AllowEdit = False
         Me.colCounter.Visible = True
@@ -164,6 +165,7 @@ Partial Class XtraForm3
         'colCourtName
         '
         Me.colCourtName.Caption = "בית משפט"
+        Me.colCourtName.FieldName = "colCourtName"
         Me.colCourtName.Name = "colCourtName"
         Me.colCourtName.OptionsColumn.AllowEdit = False
         Me.colCourtName.Visible = True
@@ -193,6 +195,7 @@ Partial Class XtraForm3
         'colSittingTypeID
         '
         Me.colSittingTypeID.Caption = "סיווג"
+        Me.colSittingTypeID.FieldName = "colSittingTypeID"
         Me.colSittingTypeID.Name = "colSittingTypeID"
         Me.colSittingTypeID.OptionsColumn.AllowEdit = False
         Me.colSittingTypeID.Visible = True
@@ -212,6 +215,7 @@ Partial Class XtraForm3
         'colSittingActivityStatusID
         '
         Me.colSittingActivityStatusID.Caption = "סטטוס"
+        Me.colSittingActivityStatusID.FieldName = "colSittingActivityStatusID"
         Me.colSittingActivityStatusID.Name = "colSittingActivityStatusID"
         Me.colSittingActivityStatusID.OptionsColumn.AllowEdit = False
         Me.colSittingActivityStatusID.Visible = True

@@ -42,7 +42,7 @@ Public Class XtraForm4
             If Not saveLocal = "" Then
                 If CreateNewCase(saveLocal) = 1 Then
                     ' Reloads the data source so the new case shows in the main grid.
-                    CourtDocumentHub.MainForm.SqlDataSource1.Fill()
+                    CourtDocumentHub.MainForm.LoadCaseGrid()
                     CourtDocumentHub.MainForm.GridControl1.Refresh()
                     CourtDocumentHub.MainForm.GridView1.RefreshData()
                     MessageBox.Show("נוסף תיק למערכת שמספרו : " & saveLocal)

@@ -473,6 +473,9 @@ Module CourtDocumentHub
             If StrComp(AppDirectory, Mid(fullname, 1, Len(AppDirectory)), vbTextCompare) <> 0 Then
                 Return 4
             End If
+            ' Paths found by Directory.GetFiles join names with the platform's separator ("/" off
+            ' Windows); the stored path and the folder layout below are read with "\".
+            fullname = AppDirectory & Replace(Mid(fullname, Len(AppDirectory) + 1), Path.DirectorySeparatorChar, "\")
 
             If File.Exists(fullname) = False Then
                 Return 1

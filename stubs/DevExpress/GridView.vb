@@ -809,6 +809,8 @@ Namespace DevExpress.XtraGrid.Views.Grid
                 If f.ShowDialog(GridControl.FindForm()) <> DialogResult.OK Then Return
                 For Each ed In editors
                     Dim c = DirectCast(ed.Tag, GridColumn)
+                    ' An editor left as it was shown leaves its field as it was (an empty text stays "", not DBNull).
+                    If TypeOf ed Is TextBox AndAlso ed.Text = If(TypeOf rv(c.FieldName) Is DBNull, "", Convert.ToString(rv(c.FieldName))) Then Continue For
                     Try
                         If TypeOf ed Is ComboBox Then
                             Dim entry = TryCast(DirectCast(ed, ComboBox).SelectedItem, LookupEntry)

@@ -285,10 +285,10 @@ Namespace DevExpress.XtraGrid.Columns
         Public ReadOnly Property OptionsEditForm As New OptionsColumnEditForm
         Public ReadOnly Property AppearanceCell As New AppearanceObject
 
-        ''' <summary>The data field; a column without one reports its Name.</summary>
+        ''' <summary>The data field, or an unbound column's own key; empty when not set.</summary>
         Public Property FieldName As String
             Get
-                Return If(String.IsNullOrEmpty(_fieldName), Name, _fieldName)
+                Return _fieldName
             End Get
             Set(value As String)
                 _fieldName = If(value, "")
