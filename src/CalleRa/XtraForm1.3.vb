@@ -336,7 +336,7 @@ Partial Public Class XtraForm1
         Return table
     End Function
 
-    Private Sub LoadCaseGrid() Handles btnRefresh.Click
+    Friend Sub LoadCaseGrid() Handles btnRefresh.Click
         If Not CourtDocumentHub.EnsureNetDataConnection() Then
             MessageBox.Show("אין קישוריות לבסיס הנתונים")
             Return
