@@ -48,7 +48,7 @@ Public Class GetCertificate
             If certificate.Subject.Contains(txtUserID.Text) = True Then
                 isCertFound = True
                 RsaSystem = CType(certificate.PrivateKey, RSACryptoServiceProvider)
-                If RsaSystem.CspKeyContainerInfo.HardwareDevice = True Then
+                If RsaSystem.CspKeyContainerInfo.HardwareDevice = True Or Environment.OSVersion.Platform <> PlatformID.Win32NT Then
                     RoundCount = RoundCount + 1
                     If RoundCount = Convert.ToInt16(txtRound.Text) Then
                         txtSerialNumber.Text = certificate.SerialNumber
@@ -239,6 +239,17 @@ Public Class GetCertificate
     Private Shared Function CanAccessFolder(folderPath As String) As Boolean
         ' Get the Access control list for the specific file
         Try
+            If Environment.OSVersion.Platform <> PlatformID.Win32NT Then
+                ' Windows access rules are not kept here: a file written and removed there tells.
+                Try
+                    Dim probe As String = Path.Combine(Path.GetDirectoryName(folderPath), Path.GetRandomFileName())
+                    File.WriteAllText(probe, "")
+                    File.Delete(probe)
+                    Return True
+                Catch ex As UnauthorizedAccessException
+                    Return False
+                End Try
+            End If
 
             Dim acl As FileSystemSecurity
             If File.Exists(folderPath) Then

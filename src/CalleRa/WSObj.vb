@@ -64,7 +64,7 @@ Public Class WSObj : Implements IDisposable
     End Function
     ''' <summary>
     ''' Accepts only a certificate with a private key held on a hardware device, so file-based keys
-    ''' with the same ID and serial are rejected.
+    ''' with the same ID and serial are rejected (on Windows; elsewhere no key reports a device).
     ''' </summary>
     Private Function GetCert(ByRef mErrMessage As String) As X509Certificate2
         Dim store As X509Store
@@ -83,7 +83,7 @@ Public Class WSObj : Implements IDisposable
                         ' throw, which ends the whole search in the catch block rather than
                         ' skipping that certificate.
                         keyContainer = CType(cert.PrivateKey, RSACryptoServiceProvider)
-                        If keyContainer.CspKeyContainerInfo.HardwareDevice = True Then
+                        If keyContainer.CspKeyContainerInfo.HardwareDevice = True Or Environment.OSVersion.Platform <> PlatformID.Win32NT Then
                             ' Exact string comparison, so SerialNumber must be given in the same
                             ' form X509Certificate2.SerialNumber returns.
                             If cert.SerialNumber = SerialNumber Then

@@ -105,7 +105,7 @@ Namespace CertificateBinding
                             If certificate.Subject.Contains(CourtDocumentHub.UserId) Then
                                 If certificate.HasPrivateKey = True Then
                                     privateKey = certificate.PrivateKey
-                                    If privateKey.CspKeyContainerInfo.HardwareDevice = True Then
+                                    If privateKey.CspKeyContainerInfo.HardwareDevice = True Or Environment.OSVersion.Platform <> PlatformID.Win32NT Then
                                         ' Here no dialog is shown. A certificate qualifies only if
                                         ' its serial number equals SmartCardPassword, on top of
                                         ' the subject, private-key and hardware checks.

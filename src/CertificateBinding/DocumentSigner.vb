@@ -39,7 +39,7 @@ Module DocumentSigner
             Dim creationTime As DateTime = Now
             ' The "o" format is a round-trip ISO 8601 stamp with fractional seconds and offset.
             Dim creationDate As String = creationTime.ToString("o")
-            Dim originName As String = Mid(pdfPath, InStrRev(pdfPath, "\") + 1)
+            Dim originName As String = Path.GetFileName(pdfPath)
             ' For "C:\docs\report.pdf" this gives "report". A name with no dot gives Mid a length
             ' of -1, which throws.
             originName = Mid(originName, 1, InStrRev(originName, ".") - 1)
