@@ -16,7 +16,7 @@ Public Class frmTools
     Private Sub btnCreateDocxFromDotx_Click(sender As Object, e As EventArgs) Handles btnCreateDocxFromDotx.Click
         Dim docx As String = String.Empty
         Dim dotx As String = String.Empty
-        CertificateBinding.DocumentCommands.CreateDocumentFromTemplate(docx, dotx)
+        CertificateBinding.DocumentCommands.CreateDocumentFromTemplate(dotx, docx)
     End Sub
 
     Private Sub btnOpenMicrosoftWord_Click(sender As Object, e As EventArgs) Handles btnOpenMicrosoftWord.Click
