@@ -530,11 +530,7 @@ Public Class DocsPad
                 docFullName = CourtDocumentHub.AppDirectory & CStr(GridView1.GetRowCellValue(RowSelected, "FullName"))
                 If IO.File.Exists(docFullName) Then
                     Try
-                        If Environment.OSVersion.Platform = PlatformID.Win32NT Then
-                            System.Diagnostics.Process.Start(docFullName)
-                        Else
-                            System.Diagnostics.Process.Start("xdg-open", """" & docFullName & """")
-                        End If
+                        CourtDocumentHub.StartWithShell(docFullName)
                     Catch ex As Exception
                         CourtDocumentHub.LogError(ex, "")
                     End Try

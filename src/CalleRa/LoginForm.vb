@@ -364,11 +364,7 @@ Public Class LoginForm
         Try
             Dim sUrl As String
             sUrl = "http://www.publisher.example/Help/UCalleRa.Pdf"
-            If Environment.OSVersion.Platform = PlatformID.Win32NT Then
-                Process.Start(sUrl)
-            Else
-                Process.Start("xdg-open", sUrl)
-            End If
+            CourtDocumentHub.StartWithShell(sUrl)
         Catch ex As Exception
             CourtDocumentHub.LogError(ex, "")
         End Try

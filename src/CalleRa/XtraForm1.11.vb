@@ -14,11 +14,7 @@ Partial Public Class XtraForm1
 
     Private Sub OpenPdfExternally(sender As Object, e As EventArgs) Handles btnOpen.Click
         Try
-            If Environment.OSVersion.Platform = PlatformID.Win32NT Then
-                System.Diagnostics.Process.Start(PdfViewer1.DocumentFilePath)
-            Else
-                System.Diagnostics.Process.Start("xdg-open", """" & PdfViewer1.DocumentFilePath & """")
-            End If
+            CourtDocumentHub.StartWithShell(PdfViewer1.DocumentFilePath)
         Catch ex As Exception
             CourtDocumentHub.LogError(ex, "")
         End Try

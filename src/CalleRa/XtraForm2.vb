@@ -137,11 +137,7 @@ Public Class XtraForm2
         Try
             ' This opens the file in the shell's default PDF handler. With no document loaded, the
             ' error is logged.
-            If Environment.OSVersion.Platform = PlatformID.Win32NT Then
-                System.Diagnostics.Process.Start(PdfViewer1.DocumentFilePath)
-            Else
-                System.Diagnostics.Process.Start("xdg-open", """" & PdfViewer1.DocumentFilePath & """")
-            End If
+            CourtDocumentHub.StartWithShell(PdfViewer1.DocumentFilePath)
         Catch ex As Exception
             CourtDocumentHub.LogError(ex, "")
         End Try

@@ -1959,6 +1959,18 @@ Module CourtDocumentHub
     End Function
 
     ''' <summary>
+    ''' Opens a document or web address as the Windows shell does. Mono's Process.Start never hands
+    ''' a file or address on to xdg-open, so off Windows xdg-open is started by name.
+    ''' </summary>
+    Public Sub StartWithShell(ByVal target As String)
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+            Process.Start(target)
+        Else
+            Process.Start("xdg-open", """" & target & """")
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Appends the message to a daily log file under AppDirectory\ErrorLogs. Errors while logging
     ''' are shown in a message box instead of being raised.
     ''' </summary>
