@@ -12,7 +12,7 @@ Imports System.Text.RegularExpressions
 Public Class ImportTests
     Implements IDisposable
 
-    Const CaseA As String = "1-10-1234-05-18", CaseB As String = "1-20-555-01-19", Unknown As String = "2-52-3-123-99"
+    Const CaseA As String = "1-10-1234-05-18", CaseB As String = "1-20-555-01-19", CaseC As String = "1-30-777-02-20", Unknown As String = "2-52-3-123-99"
     Private ReadOnly Dir As String
     Private ReadOnly Court As Process
     Private ReadOnly Main As XtraForm1
@@ -51,7 +51,8 @@ Public Class ImportTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Main.Dispose()
-        Court.Kill()
+        If Not Court.HasExited Then Court.Kill()
+        SaveSetting("BINGO32", "General", "DontShowClose", "False")
         ' The certificate file stays with these tests.
         SaveSetting("BINGO32", "General", "CertificateFileName", "")
         CourtDocumentHub.DataSourceName = ""
@@ -107,6 +108,28 @@ Public Class ImportTests
         Assert.Equal("Decision-Docs-299-2 - unknown document 299", Sql("SELECT ErrMessage FROM CaseIdentification WHERE CaseDisplayIdentifier=?", CaseB))
         Assert.Equal(2, CInt(Sql("SELECT COUNT(*) FROM [Document] WHERE CaseDisplayIdentifier=?", CaseB)))
         Assert.False(IsDBNull(Sql("SELECT ErrDate FROM CaseIdentification WHERE CaseDisplayIdentifier=?", Unknown)))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateAllWithClosedCasesHiddenAsksForEachOpenCaseOnce()
+        ' The open-only list is ordered by LastImport, so an imported case moves to its end.
+        MakeCase(CaseC, 301)
+        Sql("INSERT INTO CaseIdentification (CaseDisplayIdentifier, TikDocsDir) VALUES (?, ?)", CaseC, "\Cases\" & CaseC & "\")
+        Sql("UPDATE CaseIdentification SET CaseStatusName=CASE WHEN CaseDisplayIdentifier=? THEN 'סגור' ELSE 'פתוח' END", Unknown)
+        Main.chkDontShowClose.Checked = True
+        Main.GridView1.FocusedRowHandle = 0
+        WithDialogs(Sub() Main.Button9.PerformClick())
+        Court.Kill()
+        Court.WaitForExit()
+        Dim served = Court.StandardOutput.ReadToEnd()
+
+        For Each c In {CaseA, CaseB, CaseC}
+            Assert.Equal(1, Regex.Matches(served, "GetCaseParties " & c & "/").Count)
+        Next
+        Assert.Equal(3, Main.GridView1.DataRowCount)
+        For i = 0 To 2
+            Assert.False(IsDBNull(Main.GridView1.GetRowCellValue(i, "LastImport")))
+        Next
     End Sub
 
     <Fact>

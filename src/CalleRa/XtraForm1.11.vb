@@ -453,6 +453,7 @@ Partial Public Class XtraForm1
 
         End Try
         _isRunning = False
+        LoadCaseGrid()
 
     End Sub
     ''' <summary>

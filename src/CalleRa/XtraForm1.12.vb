@@ -616,7 +616,10 @@ Partial Public Class XtraForm1
 
     Private Sub SignChosenFile(sender As Object, e As EventArgs) Handles BarButtonItem7.ItemClick
         Using openFileDialog1 As New OpenFileDialog()
-            If openFileDialog1.ShowDialog() = DialogResult.OK Then MessageBox.Show(DocumentSigner.SignFile(openFileDialog1.FileName, ""))
+            If openFileDialog1.ShowDialog() = DialogResult.OK Then
+                Dim signed As String = DocumentSigner.SignFile(openFileDialog1.FileName, "")
+                If signed <> "" Then MessageBox.Show(signed)
+            End If
         End Using
     End Sub
 

@@ -501,7 +501,8 @@ Partial Public Class XtraForm1
 
 	''' <summary>
 	''' Tells that the case update ended, was stopped or failed, then reloads the case list and the
-	''' case tree on screen so the imported rows and documents show.
+	''' case tree on screen so the imported rows and documents show. During a walk over all cases
+	''' nothing is reloaded, so the rows stay under the walk's index; the walk reloads at its end.
 	''' </summary>
 	Private Sub EndImport(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgWorker.RunWorkerCompleted
 		If e.Error IsNot Nothing Then
@@ -511,6 +512,7 @@ Partial Public Class XtraForm1
 		Else
 			LProgress.Text = String.Format("{0:0.0} שניות", e.Result)
 		End If
+		If _isRunning Then Exit Sub
 		LoadCaseGrid()
 		If TreeList1.Tag IsNot Nothing Then InitTree(TreeList1.Tag, True)
 	End Sub
