@@ -60,7 +60,8 @@ Public Class BoardTests
 
     <Fact>
     Public Sub DocumentsBoardListsTheRangeShowsThePdfAndSavesTupal()
-        For Each d In {New With {.Id = 101, .Days = -3}, New With {.Id = 102, .Days = -20}}
+        ' 101 was included at noon today, after the midnight that the default range ends on.
+        For Each d In {New With {.Id = 101, .Days = 0.5}, New With {.Id = 102, .Days = -20.0}}
             Sql(CourtDocumentHub.NetDataConnection, "INSERT INTO Document (CaseDisplayIdentifier, DocumentID, DocumentDesc, IncludedDate, Tupal) VALUES (?, ?, ?, ?, ?)", CaseId, d.Id, "החלטה", Date.Today.AddDays(d.Days), False)
         Next
         WritePdf(Path.Combine(Dir, "DOCS", "NETM", CaseId, "101.Pdf"))

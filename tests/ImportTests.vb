@@ -133,6 +133,34 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub UpdateAllInTheShownOrderStartsFromTheFocusedCase()
+        Dim grid = Main.GridControl1.Controls.OfType(Of DataGridView).First()
+        grid.Sort(grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DataPropertyName = "CaseDisplayIdentifier"), ComponentModel.ListSortDirection.Descending)
+        Focus(CaseB)
+        WithDialogs(Sub() Main.Button9.PerformClick())
+        Court.Kill()
+        Court.WaitForExit()
+        Dim served = Court.StandardOutput.ReadToEnd()
+
+        Assert.True(served.IndexOf("GetCaseParties " & CaseB & "/") < served.IndexOf("GetCaseParties " & CaseA & "/"), served)
+        Assert.DoesNotContain("GetCaseParties " & Unknown & "/", served)
+    End Sub
+
+    <Fact>
+    Public Sub APartyWithoutALastNameTakesNoneFromThePartyBefore()
+        File.WriteAllText(Path.Combine(Dir, "court", CaseA, "GetCaseParties.xml"),
+            "<Data><CasePartyID>1011</CasePartyID><MotionID>0</MotionID><PartyID>1</PartyID><PartyTypeID>1</PartyTypeID><LastName>כהן</LastName></Data>" &
+            "<Data><CasePartyID>1012</CasePartyID><MotionID>0</MotionID><PartyID>2</PartyID><PartyTypeID>1</PartyTypeID></Data>")
+        Main.ChkOverwrite.Checked = True
+        Focus(CaseA)
+        ' The first import inserts the parties, the second overwrites them.
+        For n = 1 To 2
+            WithDialogs(Sub() Main.Button8.PerformClick())
+            Assert.Equal("", Sql("SELECT LastName FROM [Data] WHERE CasePartyID=1012") & "")
+        Next
+    End Sub
+
+    <Fact>
     Public Sub StopEndsTheUpdateAfterTheRunningCase()
         Focus(CaseA)
         AddHandler Main.bgWorker.ProgressChanged, Sub() If Main.Button5.Enabled Then Main.Button5.PerformClick()

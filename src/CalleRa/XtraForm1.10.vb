@@ -382,6 +382,8 @@ Partial Public Class XtraForm1
                         CourtDocumentHub.LogError(ex, FileName & vbCrLf & TblName)
                     End Try
 
+                    ' The insert runs on the same connection, so the reader is closed first.
+                    CourtDocumentHub.CloseObject(READER)
                     Try
                         comm.ExecuteNonQuery()
 
@@ -421,7 +423,7 @@ Partial Public Class XtraForm1
                 CourtDocumentHub.LogError(ex, FileName & vbCrLf & TblName)
             End Try
 
-            ' The reader is closed again in case the insert path or an exception left it open.
+            ' The reader is closed again in case an exception left it open.
             CourtDocumentHub.CloseObject(READER)
 
             comm = Nothing

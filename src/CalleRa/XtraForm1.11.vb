@@ -351,97 +351,105 @@ Partial Public Class XtraForm1
         ChkOverwrite.Enabled = False
         CheckBox1.Enabled = False
         chkDontShowClose.Enabled = False
-        ' i is a visible row index. GetRowHandle converts it, so filtering and sorting decide
-        ' which cases run and in what order.
-        For i = Startindex To MyRowCount - 1
+        ' i is a row handle: the view numbers its data rows in the order it shows them, so
+        ' filtering and sorting decide which cases run and in what order.
+        Try
+            For i = Startindex To MyRowCount - 1
 
-            rownum = myview.GetRowHandle(i)
-            If myview.IsValidRowHandle(rownum) Then
-                myview.ClearSelection()
-                myview.FocusedRowHandle = rownum
-                myview.OptionsSelection.MultiSelect = False
-                myview.SelectRow(rownum)
-                CaseDisplayIdentifier = myview.GetRowCellValue(rownum, "CaseDisplayIdentifier").ToString
-                ' When CheckBox1 is ticked, cases whose CaseStatusName equals the closed-status
-                ' text are skipped.
-                If CheckBox1.Checked Then
-                    Dim rdCloseCases As OleDbDataReader
-                    ' Single quotes are doubled so the identifier stays inside the SQL string
-                    ' literal.
-                    rdCloseCases = CourtDocumentHub.ExecuteReaderQuery("SELECT * FROM CaseIdentification WHERE [CaseDisplayIdentifier]='" & CaseDisplayIdentifier.Replace("'", "''") & "'")
-                    If rdCloseCases.HasRows Then
-                        rdCloseCases.Read()
-                        If rdCloseCases.GetValue(rdCloseCases.GetOrdinal("CaseStatusName")).ToString = "" Then
-                            ISClose = False
-                        Else
-                            If StrComp(rdCloseCases.GetValue(rdCloseCases.GetOrdinal("CaseStatusName")), "סגור", CompareMethod.Text) = 0 Then
-                                ISClose = True
-                            Else
+                rownum = i
+                If myview.IsValidRowHandle(rownum) Then
+                    myview.ClearSelection()
+                    myview.FocusedRowHandle = rownum
+                    myview.OptionsSelection.MultiSelect = False
+                    myview.SelectRow(rownum)
+                    CaseDisplayIdentifier = myview.GetRowCellValue(rownum, "CaseDisplayIdentifier").ToString
+                    ' When CheckBox1 is ticked, cases whose CaseStatusName equals the closed-status
+                    ' text are skipped.
+                    If CheckBox1.Checked Then
+                        Dim rdCloseCases As OleDbDataReader
+                        ' Single quotes are doubled so the identifier stays inside the SQL string
+                        ' literal.
+                        rdCloseCases = CourtDocumentHub.ExecuteReaderQuery("SELECT * FROM CaseIdentification WHERE [CaseDisplayIdentifier]='" & CaseDisplayIdentifier.Replace("'", "''") & "'")
+                        If rdCloseCases.HasRows Then
+                            rdCloseCases.Read()
+                            If rdCloseCases.GetValue(rdCloseCases.GetOrdinal("CaseStatusName")).ToString = "" Then
                                 ISClose = False
+                            Else
+                                If StrComp(rdCloseCases.GetValue(rdCloseCases.GetOrdinal("CaseStatusName")), "סגור", CompareMethod.Text) = 0 Then
+                                    ISClose = True
+                                Else
+                                    ISClose = False
 
+                                End If
                             End If
                         End If
-                    End If
 
-                    CourtDocumentHub.CloseObject(rdCloseCases)
-                Else
-                    ISClose = False
-                End If
-                If Not ISClose Then
-                    Dim rdstopimport As OleDbDataReader
-                    Dim SI As Boolean
-                    rdstopimport = CourtDocumentHub.ExecuteReaderQuery("SELECT * FROM CaseIdentification WHERE [CaseDisplayIdentifier]='" & CaseDisplayIdentifier.Replace("'", "''") & "'")
-                    If rdstopimport.HasRows Then
-                        rdstopimport.Read()
-                        If IsDBNull(rdstopimport.GetValue(rdstopimport.GetOrdinal("StopImport"))) Then
-                            SI = False
-                        Else
-                            ' A true StopImport flag skips the case in the same way as a closed
-                            ' one.
-                            SI = rdstopimport.GetValue(rdstopimport.GetOrdinal("StopImport"))
+                        CourtDocumentHub.CloseObject(rdCloseCases)
+                    Else
+                        ISClose = False
+                    End If
+                    If Not ISClose Then
+                        Dim rdstopimport As OleDbDataReader
+                        Dim SI As Boolean = False
+                        rdstopimport = CourtDocumentHub.ExecuteReaderQuery("SELECT * FROM CaseIdentification WHERE [CaseDisplayIdentifier]='" & CaseDisplayIdentifier.Replace("'", "''") & "'")
+                        If rdstopimport.HasRows Then
+                            rdstopimport.Read()
+                            If IsDBNull(rdstopimport.GetValue(rdstopimport.GetOrdinal("StopImport"))) Then
+                                SI = False
+                            Else
+                                ' A true StopImport flag skips the case in the same way as a closed
+                                ' one.
+                                SI = rdstopimport.GetValue(rdstopimport.GetOrdinal("StopImport"))
+                            End If
+
                         End If
-
+                        CourtDocumentHub.CloseObject(rdstopimport)
+                        ISClose = SI
                     End If
-                    ISClose = SI
-                End If
-                If Not ISClose Then
-                    Try
-                        strParam.CaseDisplayIdentifier = CaseDisplayIdentifier
-                        strParam.OverwriteExisting = overwrite
-                        ' RunWorkerAsync throws if the worker is already busy. Waiting here keeps
-                        ' cases sequential while DoEvents keeps the form responsive and lets a
-                        ' stop request be processed.
-                        bgWorker.RunWorkerAsync(strParam)
-                        While bgWorker.IsBusy
-                            Application.DoEvents()
-                        End While
-                        ' Also waits until _pendingDocuments is cleared to Nothing, so documents
-                        ' from this case are handled before the next case starts.
-                        If _pendingDocuments IsNot Nothing Then
-                            While _pendingDocuments IsNot Nothing
+                    If Not ISClose Then
+                        Try
+                            strParam.CaseDisplayIdentifier = CaseDisplayIdentifier
+                            strParam.OverwriteExisting = overwrite
+                            ' RunWorkerAsync throws if the worker is already busy. Waiting here keeps
+                            ' cases sequential while DoEvents keeps the form responsive and lets a
+                            ' stop request be processed.
+                            bgWorker.RunWorkerAsync(strParam)
+                            While bgWorker.IsBusy
                                 Application.DoEvents()
                             End While
-                        End If
+                            ' Also waits until _pendingDocuments is cleared to Nothing, so documents
+                            ' from this case are handled before the next case starts.
+                            If _pendingDocuments IsNot Nothing Then
+                                While _pendingDocuments IsNot Nothing
+                                    Application.DoEvents()
+                                End While
+                            End If
 
-                        ReleaseMemory()
-                    Catch ex As Exception
-                        CourtDocumentHub.LogError(ex, "")
-                    End Try
+                            ReleaseMemory()
+                        Catch ex As Exception
+                            CourtDocumentHub.LogError(ex, "")
+                        End Try
 
+                    End If
                 End If
-            End If
+                chkDontShowClose.Enabled = True
+                ChkOverwrite.Enabled = True
+                CheckBox1.Enabled = True
+                If _cancelRequested Then
+
+
+                    MessageBox.Show("התהליך נעצר באופן יזום על ידי המשתמש")
+                    _cancelRequested = False
+                    Button5.Enabled = True
+                    Exit For
+                End If
+            Next i
+        Catch ex As Exception
+            CourtDocumentHub.LogError(ex, "")
             chkDontShowClose.Enabled = True
             ChkOverwrite.Enabled = True
             CheckBox1.Enabled = True
-            If _cancelRequested Then
-
-
-                MessageBox.Show("התהליך נעצר באופן יזום על ידי המשתמש")
-                _cancelRequested = False
-                Button5.Enabled = True
-                Exit For
-            End If
-        Next i
+        End Try
         strParam = Nothing
         Try
 

@@ -413,6 +413,7 @@ Partial Public Class XtraForm1
                         _Grid.FocusedRowHandle = RowSelected
                     Catch ex As Exception
                         CourtDocumentHub.LogError(ex, "")
+                        CourtDocumentHub.CloseObject(Read1)
                     End Try
                     Exit For
                 End If

@@ -149,7 +149,7 @@ Partial Public Class XtraForm1
         RequestXml &= "<RequestHeader>"
         RequestXml &= "<RequestId>1</RequestId>"
         RequestXml &= "<UserType>תז</UserType>"
-        RequestXml &= "<UserId>012345678</UserId>"
+        RequestXml &= "<UserId>" & CourtDocumentHub.UserId & "</UserId>"
         RequestXml &= "</RequestHeader>"
         RequestXml &= "<RequestData>"
         RequestXml = RequestXml & "<TableName>" & TableName & "</TableName>"
@@ -157,6 +157,11 @@ Partial Public Class XtraForm1
         RequestXml &= "</SystemTableRequest>"
         CertFile = "F:\anafa32\012345678.cer"
         Result = ws.WSGetSystemTable(CertFile, RequestXml, IsError)
+        ' IsError is set True when the call succeeded; otherwise Result holds the error text.
+        If Not IsError Then
+            MessageBox.Show(Result)
+            Exit Sub
+        End If
         ' Backslashes become forward slashes before the response is parsed as XML.
         Result = Replace(Result, "\", "/")
 
@@ -355,14 +360,12 @@ Partial Public Class XtraForm1
             If Not (System.IO.Directory.Exists(Path)) Then
                 System.IO.Directory.CreateDirectory(Path)
             End If
-            If System.IO.File.Exists(Path & "\" & Name) Then
-                ' When the name already exists, "2." plus its last three characters is appended.
-                ' Example: "doc.pdf" becomes "doc.pdf2.pdf".
+            While System.IO.File.Exists(Path & "\" & Name)
+                ' While the name already exists, "2." plus its last three characters is appended.
+                ' Example: "doc.pdf" becomes "doc.pdf2.pdf", then "doc.pdf2.pdf2.pdf".
                 Name = Name & "2." & Strings.Right(Name, 3)
-            End If
+            End While
 
-            ' CreateNew throws if the adjusted name also exists; the Catch below logs it and no
-            ' file is written.
             Dim upstream As FileStream = New FileStream(Path & "\" & Name, FileMode.CreateNew)
             upstream.Write(b, 0, b.Length)
             upstream.Close()

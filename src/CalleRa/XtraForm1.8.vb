@@ -235,7 +235,7 @@ Partial Public Class XtraForm1
         mRequest += "<RequestHeader>"
         mRequest += "<RequestId>1</RequestId>"
         mRequest += "<UserType>תז</UserType>"
-        mRequest += "<UserId>123456782</UserId>"
+        mRequest += "<UserId>" & CourtDocumentHub.UserId & "</UserId>"
         mRequest += "</RequestHeader>"
         mRequest += "<RequestData>"
         mRequest += "<TableName>" & SysTbl & "</TableName>"

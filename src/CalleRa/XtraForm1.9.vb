@@ -357,6 +357,9 @@ nxtu:
                                         CourtDocumentHub.CloseObject(OleDbDatareader1)
                                         OleDbDatareader1 = OleDbTmpCmd.ExecuteReader
                                         If Not OleDbDatareader1.HasRows Then
+                                            ' The insert runs on the same connection, so the lookup
+                                            ' reader is closed first.
+                                            CourtDocumentHub.CloseObject(OleDbDatareader1)
                                             ' Only these six parameters are set for Activity rows;
                                             ' every other column keeps its initial default. These
                                             ' names must exist in ActivityTypes, otherwise the
@@ -415,6 +418,7 @@ nxtu:
                                         CourtDocumentHub.CloseObject(OleDbDatareader1)
                                         OleDbDatareader1 = OleDbTmpCmd.ExecuteReader
                                         If Not OleDbDatareader1.HasRows Then
+                                            CourtDocumentHub.CloseObject(OleDbDatareader1)
                                             'insert the row
                                             Try
                                                 Dim fld As String = ""
@@ -439,10 +443,10 @@ nxtu:
                                                     End Try
 
                                                     ' Visual Basic's Value on an element sequence
-                                                    ' returns Nothing when the element is absent. In
-                                                    ' that case the parameter is not touched and keeps
-                                                    ' whatever the previous row or the initial default
-                                                    ' left in it.
+                                                    ' returns Nothing when the element is absent. An
+                                                    ' absent element counts as empty, so the parameter
+                                                    ' keeps nothing from the previous row.
+                                                    If v Is Nothing AndAlso fld <> "" Then v = ""
                                                     If v IsNot Nothing Then
                                                         ' The key is skipped here and assigned from
                                                         ' KeyFieldValue after the loop, so the value bound
@@ -486,6 +490,7 @@ nxtu:
                                                         MessageBox.Show(exx.Message & vbNewLine & fld)
                                                     End Try
 
+                                                    If v Is Nothing AndAlso fld <> "" Then v = ""
                                                     If v IsNot Nothing Then
                                                         If StrComp(fld, KeyFieldName, vbTextCompare) <> 0 And fld <> "" Then
                                                             CourtDocumentHub.SetParameterValue(p, Convert.ToInt16(flds(fld)), v)
@@ -591,6 +596,7 @@ nxtu:
             ' Any exception not caught per row is logged with the file and table name, and the
             ' import is reported as failed.
             CourtDocumentHub.LogError(ex, FileName & vbNewLine & TblName)
+            CourtDocumentHub.CloseObject(OleDbDatareader1)
             SaveXmlDataToDatabase3 = False
             Exit Function
         End Try

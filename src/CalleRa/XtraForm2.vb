@@ -31,9 +31,10 @@ Public Class XtraForm2
             Dim FD As Date
             Dim TD As Date
             ' An empty DateEdit converts to DateTime.MinValue. An empty "from" date therefore
-            ' means no lower bound, and an empty "to" date matches nothing.
+            ' means no lower bound, and an empty "to" date matches nothing. The range takes in
+            ' the whole "to" day, up to the next midnight.
             FD = Convert.ToDateTime(DateEdit1.EditValue)
-            TD = Convert.ToDateTime(DateEdit2.EditValue)
+            TD = Convert.ToDateTime(DateEdit2.EditValue).AddDays(1)
             Dim cmd As OleDb.OleDbCommand = New OleDb.OleDbCommand
             cmd.CommandType = CommandType.Text
             cmd.Connection = CourtDocumentHub.NetDataConnection
@@ -51,7 +52,7 @@ Public Class XtraForm2
                                         Document.PrimeID 
                                         FROM Document INNER JOIN CaseIdentification 
                                         ON Document.CaseDisplayIdentifier = CaseIdentification.CaseDisplayIdentifier
-                                        WHERE Document.IncludedDate>=? AND Document.IncludedDate<=?
+                                        WHERE Document.IncludedDate>=? AND Document.IncludedDate<?
                                         ORDER BY Document.IncludedDate Desc", vbNewLine, "")
             ' OleDb fills "?" placeholders by position and ignores the names, so the start date
             ' must be added before the end date.

@@ -105,6 +105,7 @@ Public Class XtraForm3
         Catch ex As Exception
 
             CourtDocumentHub.LogError(ex, "")
+            MessageBox.Show(ex.Message)
 
         End Try
 

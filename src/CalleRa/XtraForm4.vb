@@ -145,8 +145,8 @@ Public Class XtraForm4
     End Function
 
     ''' <summary>
-    ''' Returns 1 after the insert path, 2 when the identifier already exists, and 0 when there is
-    ''' no connection or the lookup throws.
+    ''' Returns 1 when the case is inserted, 2 when the identifier already exists, and 0 when there
+    ''' is no connection, the lookup throws or the insert fails or writes no row.
     ''' </summary>
     Private Function CreateNewCase(ByVal CaseDisplayIdentifier As String) As Integer
         Dim message As String = ""
@@ -159,6 +159,8 @@ Public Class XtraForm4
             Dim NonExistingDate As Boolean = False
             Dim a As OleDb.OleDbDataReader = CourtDocumentHub.ExecuteReaderQuery("SELECT * FROM CaseIdentification WHERE [CaseDisplayIdentifier]='" & Replace(CaseDisplayIdentifier, "'", "''") & "'")
             If a.HasRows = False Then
+                ' The insert runs on the same connection, so the lookup reader is closed first.
+                CourtDocumentHub.CloseObject(a)
                 Dim sqlcommand2 As OleDbCommand = New OleDbCommand
                 sqlcommand2.CommandType = CommandType.Text
                 sqlcommand2.Connection = CourtDocumentHub.NetDataConnection
@@ -175,9 +177,11 @@ Public Class XtraForm4
                     Dim i As Integer = sqlcommand2.ExecuteNonQuery()
                     If i <= 0 Then
                         MessageBox.Show("לא עודכנו נתונים לבסיס הנתונים")
+                        Return 0
                     End If
                 Catch msg As Exception
                     CourtDocumentHub.LogError(msg, "")
+                    Return 0
                 End Try
                 sqlcommand2 = Nothing
                 CreateNewCase = 1
