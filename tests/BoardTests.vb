@@ -172,4 +172,15 @@ Public Class BoardTests
         Assert.Equal("1|\DOCS\NETM\" & CaseId & "\101.Pdf|101.Pdf|Pdf|החלטה|00123|T|6|99",
                      Sql(CourtDocumentHub.MdocsConnection, "SELECT COUNT(*) || '|' || FullName || '|' || ShortName || '|' || DocType || '|' || Teur || '|' || CLIENT_NUM || '|' || SUG || '|' || PARTOF || '|' || Source FROM DOCS"))
     End Sub
+
+    <Fact>
+    Public Sub AddDocToListByAddInLeavesTheOfficeDatabaseFreeForOthers()
+        Dim file = Dir & "\DOCS\101.Pdf"
+        WritePdf(Path.Combine(Dir, "DOCS", "101.Pdf"))
+        CourtDocumentHub.AddDocToListByAddIn("", file, "")
+        CourtDocumentHub.AddDocToListByAddIn("", file, "")
+        Using p = Process.Start(New ProcessStartInfo("sqlite3", """" & Path.Combine(Dir, "MDOCS.mdb") & """ ""DELETE FROM DOCS""") With {.UseShellExecute = False, .RedirectStandardError = True})
+            Assert.Equal("", p.StandardError.ReadToEnd())
+        End Using
+    End Sub
 End Class

@@ -173,4 +173,21 @@ Public Class CardTests
         envelope.Save(pdf & ".sgn")
         Assert.False(DocumentSigner.VerifySignature(pdf & ".sgn"))
     End Sub
+
+    <Fact>
+    Public Sub SigningAFileOpenElsewhereWritesNoSignature()
+        Serial()
+        Dim pdf = Path.Combine(NewAppDirectory(), "report.pdf")
+        CourtDocumentHub.EnvironmentSuffix = "12345"
+        CourtDocumentHub.UserId = Id
+        CourtDocumentHub.SmartCardNumber = "1234"
+        CourtDocumentHub.SmartCardPassword = Serial()
+        File.WriteAllText(pdf, "%PDF-1.4")
+        Dim signed = "?"
+        Using File.Open(pdf, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            WithDialogs(Sub() signed = DocumentSigner.SignFile(pdf, ""))
+        End Using
+        Assert.Equal("", signed)
+        Assert.False(File.Exists(pdf & ".sgn"))
+    End Sub
 End Class

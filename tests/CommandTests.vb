@@ -81,6 +81,14 @@ Public Class CommandTests
     End Sub
 
     <Fact>
+    Public Sub ExportToPdfOpensAPdfWhosePathHasASpace()
+        Dim pdf = Path.Combine(Dir, "Case File.pdf")
+        DocumentCommands.ExportDocumentToPdf(MakeDocx("Letter.docx"), pdf, True, True, False)
+        Threading.SpinWait.SpinUntil(Function() File.Exists(LaunchLog), 10000)
+        Assert.Contains("AcroRd32.EXE " & pdf, File.ReadAllText(LaunchLog))
+    End Sub
+
+    <Fact>
     Public Sub ExportToPdfOnlyReadsTheJobBesideTheProgram()
         Dim pdf = Path.Combine(Dir, "Only.pdf")
         Dim job = "job-" & Guid.NewGuid().ToString("N") & ".ini"
@@ -112,6 +120,19 @@ Public Class CommandTests
         End Using
         Assert.True(IsPdf(pdf))
         Assert.Contains("AcroRd32.EXE " & pdf, File.ReadAllText(LaunchLog))
+    End Sub
+
+    <Fact>
+    Public Sub CopyThemePartGivesANewDocumentTheLettersTheme()
+        Dim letter = MakeDocx("Letter.docx")
+        Using doc = WordprocessingDocument.Open(letter, True)
+            doc.MainDocumentPart.AddNewPart(Of ThemePart)().Theme = New DocumentFormat.OpenXml.Drawing.Theme With {.Name = "Court"}
+        End Using
+        Dim target = Path.Combine(Dir, "Themed.docx")
+        DocumentCommands.CopyThemePart(letter, target)
+        Using doc = WordprocessingDocument.Open(target, False)
+            Assert.Equal("Court", doc.MainDocumentPart.ThemePart.Theme.Name.Value)
+        End Using
     End Sub
 
     ''' <summary>Developer panel (frmTools, Find all marks): the INI written from a template's #marks#.</summary>

@@ -568,13 +568,11 @@ Module CourtDocumentHub
                 Dim TempFileName As String = Mid(fullname, InStrRev(fullname, "\", -1, CompareMethod.Binary) + 1)
 
                 ' The part before the first dot is read as a document number, so 12345.pdf gives
-                ' 12345. A file name with no dot makes the length argument -1, Mid raises, and the
-                ' call ends with 99.
-                TempFileName = Mid(TempFileName, 1, InStr(TempFileName, ".", CompareMethod.Binary) - 1)
-                ' Up to ten numeric characters pass this test, but Convert.ToInt32 raises above
-                ' 2147483647, which also ends with 99.
+                ' 12345. A file name with no dot is read whole.
+                If InStr(TempFileName, ".", CompareMethod.Binary) > 0 Then TempFileName = Mid(TempFileName, 1, InStr(TempFileName, ".", CompareMethod.Binary) - 1)
+                ' Up to ten numeric characters pass this test.
                 If IsNumeric(TempFileName) And Len(TempFileName) <= 10 Then
-                    DocNumLoginSys = Convert.ToInt32(TempFileName)
+                    DocNumLoginSys = Convert.ToInt64(TempFileName)
                 Else
                     DocNumLoginSys = 0
                 End If
@@ -740,6 +738,7 @@ Module CourtDocumentHub
                 MDocDataAdapter1 = Nothing
             End If
             myCommand = Nothing
+            CloseObject(reader)
             reader = Nothing
 
             Return 0
@@ -1274,6 +1273,7 @@ Module CourtDocumentHub
                 Return 2
             End If
         Catch ex As Exception
+            CloseObject(rdr)
             LogError(ex)
             Return 0
         End Try
@@ -1568,9 +1568,9 @@ Module CourtDocumentHub
         Dim DocumentID1 As String = ""
 
         Try
-            Dim fs As IO.FileStream = New IO.FileStream(propertyResponseFile, IO.FileMode.Open, IO.FileAccess.Read)
-            xmldoc.Load(fs)
-            fs.Close()
+            Using fs As IO.FileStream = New IO.FileStream(propertyResponseFile, IO.FileMode.Open, IO.FileAccess.Read)
+                xmldoc.Load(fs)
+            End Using
         Catch ex As Exception
             LogError(ex, "SaveFilesFromXML - LineNo. 1517 " & propertyResponseFile)
         End Try
@@ -1616,9 +1616,10 @@ Module CourtDocumentHub
         Dim StrExtension As String = ""
         Dim StrFileURL As String = ""
         Dim StrDocumentID As String = ""
+        Dim fs As System.IO.FileStream = Nothing
 
         Try
-            Dim fs As System.IO.FileStream = New System.IO.FileStream(propertyResponseFile, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+            fs = New System.IO.FileStream(propertyResponseFile, System.IO.FileMode.Open, System.IO.FileAccess.Read)
             Dim reader As XmlReader = Nothing
             reader = XmlReader.Create(fs)
 
@@ -1703,6 +1704,7 @@ Module CourtDocumentHub
             End If
 
         Catch ex As Exception
+            CloseObject(fs)
             LogError(ex, "SaveFilesFromXML - LineNo. 1517 " & propertyResponseFile)
             Return False
         End Try
@@ -2030,12 +2032,13 @@ Module CourtDocumentHub
     ''' </summary>
     Public Function IsResponseSuccessful(ByVal FullFileName As String, ByRef ErrDesc As String) As Boolean
         Dim iCount As Integer = 0
+        Dim fs As FileStream = Nothing
         Try
             Dim rq_id As String = ""
             Dim rs_id As String = ""
             Dim rss_id As String = ""
 
-            Dim fs As New FileStream(FullFileName, FileMode.Open, FileAccess.Read)
+            fs = New FileStream(FullFileName, FileMode.Open, FileAccess.Read)
             Dim reader As XmlReader = Nothing
             reader = XmlReader.Create(fs)
 
@@ -2068,6 +2071,7 @@ Module CourtDocumentHub
             End If
             Return True
         Catch ex As Exception
+            CloseObject(fs)
             LogError(ex, "IsNotErrResponce : LineNo : 1366 " & FullFileName)
             Return False
         End Try
@@ -2086,9 +2090,9 @@ Module CourtDocumentHub
             Dim ekf As String
             Dim RetList As List(Of String) = Nothing
             Dim i As Integer = 0
-            Dim fs As New FileStream(FullFileName, FileMode.Open, FileAccess.Read)
-            ekfDoc.Load(fs)
-            fs.Close()
+            Using fs As New FileStream(FullFileName, FileMode.Open, FileAccess.Read)
+                ekfDoc.Load(fs)
+            End Using
             Dim Tagz As String
             Tagz = srchVal
             Select Case Tagz

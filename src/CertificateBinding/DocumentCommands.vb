@@ -66,6 +66,7 @@ Namespace CertificateBinding
             Next
             outputIni.Save(iniPath)
             wordDocument.Close()
+            documentPackage.Close()
         End Function
         ''' <summary>
         ''' Footers are searched first, then headers, then the body, and the first match wins
@@ -169,6 +170,7 @@ Namespace CertificateBinding
                     outputIni.Save(targetIniPath)
                     wordDocument.Close()
                 End Using
+                documentPackage.Close()
                 Return True
             Catch ex As Exception
                 CourtDocumentHub.LogError(ex, "")
@@ -287,7 +289,7 @@ Namespace CertificateBinding
                             ' Acrobat Reader is started by name first. If that start throws, the
                             ' PDF is opened with whatever program the shell associates with it.
                             startInfo.FileName = "AcroRd32.EXE"
-                            startInfo.Arguments = pdfPath
+                            startInfo.Arguments = """" & pdfPath & """"
                             startInfo.WindowStyle = ProcessWindowStyle.Normal
                             System.Diagnostics.Process.Start(startInfo)
                         End If
@@ -359,6 +361,7 @@ Namespace CertificateBinding
                 Dim templateStream As New IO.FileStream(sourcePath, IO.FileMode.Open, IO.FileAccess.Read)
                 Dim documentBuffer As New IO.MemoryStream
                 templateStream.CopyTo(documentBuffer)
+                templateStream.Close()
                 Using wordDocument As WordprocessingDocument = WordprocessingDocument.Open(documentBuffer, True)
                     wordDocument.ChangeDocumentType(WordprocessingDocumentType.Document)
                 End Using
@@ -374,7 +377,7 @@ Namespace CertificateBinding
                 If IO.File.Exists(documentPath) Then
                     Dim startInfo As New System.Diagnostics.ProcessStartInfo
                     startInfo.FileName = "WINWORD.EXE"
-                    startInfo.Arguments = documentPath
+                    startInfo.Arguments = """" & documentPath & """"
                     startInfo.WindowStyle = ProcessWindowStyle.Normal
                     System.Diagnostics.Process.Start(startInfo)
                 End If
@@ -385,12 +388,16 @@ Namespace CertificateBinding
         Public Sub CopyThemePart(ByVal sourcePath As String, ByVal targetPath As String)
             Dim sourceDocument As DocumentFormat.OpenXml.Packaging.WordprocessingDocument = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Open(sourcePath, False)
             Dim targetDocument As DocumentFormat.OpenXml.Packaging.WordprocessingDocument = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Create(targetPath, DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
-            Using targetDocument
-                Dim sourceTheme As DocumentFormat.OpenXml.Packaging.ThemePart = sourceDocument.MainDocumentPart.ThemePart
-                Dim targetTheme As DocumentFormat.OpenXml.Packaging.ThemePart = targetDocument.MainDocumentPart.ThemePart
-                Dim themeReader As IO.StreamReader = New IO.StreamReader(sourceTheme.GetStream())
-                Using themeWriter As IO.StreamWriter = New IO.StreamWriter(targetTheme.GetStream(FileMode.Create))
-                    themeWriter.Write(themeReader.ReadToEnd())
+            Using sourceDocument
+                Using targetDocument
+                    Dim sourceTheme As DocumentFormat.OpenXml.Packaging.ThemePart = sourceDocument.MainDocumentPart.ThemePart
+                    ' A created document has no parts yet: it gets an empty body and a theme part.
+                    targetDocument.AddMainDocumentPart().Document = New Wordprocessing.Document(New Wordprocessing.Body())
+                    Dim targetTheme As DocumentFormat.OpenXml.Packaging.ThemePart = targetDocument.MainDocumentPart.AddNewPart(Of DocumentFormat.OpenXml.Packaging.ThemePart)()
+                    Dim themeReader As IO.StreamReader = New IO.StreamReader(sourceTheme.GetStream())
+                    Using themeWriter As IO.StreamWriter = New IO.StreamWriter(targetTheme.GetStream(FileMode.Create))
+                        themeWriter.Write(themeReader.ReadToEnd())
+                    End Using
                 End Using
             End Using
         End Sub
@@ -481,7 +488,8 @@ Namespace CertificateBinding
                 wordDocument.MainDocumentPart.Document.Save()
                 wordDocument.Close()
                 Return True
-            Catch
+            Catch ex As Exception
+                CourtDocumentHub.LogError(ex, "")
                 Return False
             End Try
         End Function
@@ -579,6 +587,7 @@ Namespace CertificateBinding
             ' CInt.
             Dim documentBuffer As New IO.MemoryStream(CInt(templateStream.Length))
             CopyStream(templateStream, documentBuffer)
+            templateStream.Close()
 
             Dim wordDocument As WordprocessingDocument = WordprocessingDocument.Open(documentBuffer, True)
             wordDocument.ChangeDocumentType(WordprocessingDocumentType.Document)

@@ -40,13 +40,17 @@ Module DocumentSigner
             ' The "o" format is a round-trip ISO 8601 stamp with fractional seconds and offset.
             Dim creationDate As String = creationTime.ToString("o")
             Dim originName As String = Path.GetFileName(pdfPath)
-            ' For "C:\docs\report.pdf" this gives "report". A name with no dot gives Mid a length
-            ' of -1, which throws.
-            originName = Mid(originName, 1, InStrRev(originName, ".") - 1)
+            ' For "C:\docs\report.pdf" this gives "report". A name with no dot is kept whole.
+            If InStrRev(originName, ".") > 0 Then originName = Mid(originName, 1, InStrRev(originName, ".") - 1)
             Dim rootXml As String = ""
             Dim fileContent As String = ""
 
             fileContent = GetFileInBase64(pdfPath)
+            ' An unreadable file was reported by GetFileInBase64 and is not signed.
+            If fileContent Is Nothing Then
+                SignFile = ""
+                Exit Function
+            End If
             rootXml = "<Root>"
             rootXml &= "<DocumentOriginName xmlns=""""" & ">" & SecurityElement.Escape(originName) & "</DocumentOriginName>"
             rootXml &= "<DocumentExtension xmlns=""""" & ">" & "pdf" & "</DocumentExtension>"
@@ -231,12 +235,14 @@ Module DocumentSigner
             xmlDoc.Load(reader)
         End Using
 
-        ' Only the first Signature element is checked. CheckSignature with no argument uses the
-        ' RSA key from KeyInfo, so the CertBase64 certificate plays no part in verification.
+        ' Only the first Signature element is checked, against the key of the CertBase64
+        ' certificate SignFile stores beside it, not the key in KeyInfo. The certificate's chain is
+        ' not checked.
         Dim signatureNodes As XmlNodeList = xmlDoc.GetElementsByTagName("Signature")
         signedXml.LoadXml(DirectCast(signatureNodes(0), XmlElement))
+        Dim signerCertificate As New X509Certificate2(Convert.FromBase64String(xmlDoc.GetElementsByTagName("CertBase64")(0).InnerText))
 
-        If signedXml.CheckSignature() Then
+        If signedXml.CheckSignature(signerCertificate, True) Then
             Return True
         Else
             Return False

@@ -37,6 +37,8 @@ Module LegacyDocConverter
                 oApp = Nothing
                 Return iRc
             Catch ex As Exception
+                ' A document left open by a failed Convert or SaveAs is closed unsaved first.
+                If doc IsNot Nothing Then doc.Close(False)
                 If oApp IsNot Nothing Then oApp.Quit()
                 oApp = Nothing
                 ' On a failure midway, the count of files converted so far is returned.
@@ -92,6 +94,8 @@ Module LegacyDocConverter
                 oApp = Nothing
                 Return True
             Catch ex As Exception
+                ' A document left open by a failed Convert or SaveAs is closed unsaved first.
+                If doc IsNot Nothing Then doc.Close(False)
                 If oApp IsNot Nothing Then oApp.Quit()
                 oApp = Nothing
                 Return False

@@ -104,7 +104,7 @@ Namespace Microsoft.Office.Interop.Word
         End Sub
 
         ''' <summary>Nothing is held open between calls, so there is nothing to release.</summary>
-        Public Sub Close()
+        Public Sub Close(Optional ByVal SaveChanges As Object = Nothing)
         End Sub
 
         Private Shared Function Quote(ByVal value As String) As String
