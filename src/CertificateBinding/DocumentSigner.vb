@@ -235,14 +235,12 @@ Module DocumentSigner
             xmlDoc.Load(reader)
         End Using
 
-        ' Only the first Signature element is checked, against the key of the CertBase64
-        ' certificate SignFile stores beside it, not the key in KeyInfo. The certificate's chain is
-        ' not checked.
+        ' Only the first Signature element is checked. CheckSignature with no argument uses the
+        ' RSA key from KeyInfo, so the CertBase64 certificate plays no part in verification.
         Dim signatureNodes As XmlNodeList = xmlDoc.GetElementsByTagName("Signature")
         signedXml.LoadXml(DirectCast(signatureNodes(0), XmlElement))
-        Dim signerCertificate As New X509Certificate2(Convert.FromBase64String(xmlDoc.GetElementsByTagName("CertBase64")(0).InnerText))
 
-        If signedXml.CheckSignature(signerCertificate, True) Then
+        If signedXml.CheckSignature() Then
             Return True
         Else
             Return False
