@@ -40,13 +40,17 @@ Module DocumentSigner
             ' The "o" format is a round-trip ISO 8601 stamp with fractional seconds and offset.
             Dim creationDate As String = creationTime.ToString("o")
             Dim originName As String = Path.GetFileName(pdfPath)
-            ' For "C:\docs\report.pdf" this gives "report". A name with no dot gives Mid a length
-            ' of -1, which throws.
-            originName = Mid(originName, 1, InStrRev(originName, ".") - 1)
+            ' For "C:\docs\report.pdf" this gives "report". A name with no dot is kept whole.
+            If InStrRev(originName, ".") > 0 Then originName = Mid(originName, 1, InStrRev(originName, ".") - 1)
             Dim rootXml As String = ""
             Dim fileContent As String = ""
 
             fileContent = GetFileInBase64(pdfPath)
+            ' An unreadable file was reported by GetFileInBase64 and is not signed.
+            If fileContent Is Nothing Then
+                SignFile = ""
+                Exit Function
+            End If
             rootXml = "<Root>"
             rootXml &= "<DocumentOriginName xmlns=""""" & ">" & SecurityElement.Escape(originName) & "</DocumentOriginName>"
             rootXml &= "<DocumentExtension xmlns=""""" & ">" & "pdf" & "</DocumentExtension>"
