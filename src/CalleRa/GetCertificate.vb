@@ -50,7 +50,7 @@ Public Class GetCertificate
                 RsaSystem = CType(certificate.PrivateKey, RSACryptoServiceProvider)
                 If RsaSystem.CspKeyContainerInfo.HardwareDevice = True Or Environment.OSVersion.Platform <> PlatformID.Win32NT Then
                     RoundCount = RoundCount + 1
-                    If RoundCount = Convert.ToInt16(txtRound.Text) Then
+                    If RoundCount = Val(txtRound.Text) Then
                         txtSerialNumber.Text = certificate.SerialNumber
 
                         Dim csp As RSACryptoServiceProvider = CType(certificate.PrivateKey, RSACryptoServiceProvider)

@@ -278,8 +278,9 @@ Public Class LoginForm
 
 
     Private Sub LoginForm_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
-        Dim dashedPen As New Pen(Color.Gold, 2)
-        e.Graphics.DrawRectangle(dashedPen, 0, 0, Me.Width - 1, Me.Height - 1)
+        Using dashedPen As New Pen(Color.Gold, 2)
+            e.Graphics.DrawRectangle(dashedPen, 0, 0, Me.Width - 1, Me.Height - 1)
+        End Using
     End Sub
 
     Private Sub LoginForm_Load(sender As Object, e As EventArgs) Handles Me.Load

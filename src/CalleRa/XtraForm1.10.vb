@@ -21,6 +21,7 @@ Partial Public Class XtraForm1
     ''' Failed inserts and updates are logged and still return True.
     ''' </summary>
     Public Function SaveXmlDataToDatabase4(ByVal mCaseDisplayIdentifier As String, ByVal mRequestID As Long, ByVal mImportID As Long, ByVal FileName As String, ByVal TblName As String, ByVal IsOverwrite As Boolean, ByRef DocDesc As String, worker As BackgroundWorker, e As System.ComponentModel.DoWorkEventArgs) As Boolean
+        Dim FileStream As FileStream = Nothing
         Try
             worker.ReportProgress(6, "")
 
@@ -32,7 +33,6 @@ Partial Public Class XtraForm1
             Dim mPrimeColumn As String
             Dim mPrimeColumn_docs As String = ""
 
-            Dim FileStream As FileStream
             ' i starts at 0. The XML loop counts matched fields with it, and the For loops later
             ' reuse it.
             Dim i As Integer
@@ -436,6 +436,7 @@ Partial Public Class XtraForm1
 
         Catch ex As Exception
             CourtDocumentHub.LogError(ex, FileName & vbCrLf & TblName)
+            CourtDocumentHub.CloseObject(FileStream)
             Return False
         End Try
     End Function

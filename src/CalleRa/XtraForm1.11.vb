@@ -114,8 +114,8 @@ Partial Public Class XtraForm1
                                             CaseInterestName = "1"
                                         End If
                                         ' A year part that is not numeric or is beyond the Int16
-                                        ' range throws here. The empty Catch below then skips the
-                                        ' record without counting it.
+                                        ' range throws here. The Catch below then logs and skips
+                                        ' the record without counting it.
                                         If Convert.ToInt16(tmp(2)) > 1900 Then
                                             UniqueCaseIdentification = "1" & "-" & CaseInterestName & "-" & CaseDisplayIdentifier
                                         Else
@@ -167,7 +167,7 @@ Partial Public Class XtraForm1
                                         End If
                                     End If
                                 Catch ex As Exception
-
+                                    CourtDocumentHub.LogError(ex, CaseDisplayIdentifier)
                                 End Try
                             End If
                         Next

@@ -86,9 +86,9 @@ Partial Public Class XtraForm1
             If RowSelected >= 0 Then
                 CaseDisplayIdentifier = _Grid.GetRowCellValue(RowSelected, "CaseDisplayIdentifier").ToString()
 
+                Dim Read1 As OleDbDataReader = Nothing
                 Try
 
-                    Dim Read1 As OleDbDataReader
                     ' Single quotes are doubled so an identifier containing an apostrophe stays
                     ' inside the string literal.
                     Read1 = CourtDocumentHub.ExecuteReaderQuery("SELECT * FROM CaseIdentification WHERE [CaseDisplayIdentifier]='" & Replace(CaseDisplayIdentifier, "'", "''") & "'")
@@ -143,9 +143,8 @@ Partial Public Class XtraForm1
 
                         End If
 
-                        CourtDocumentHub.CloseObject(Read1)
-
                     End If
+                    CourtDocumentHub.CloseObject(Read1)
 
                     ' The grid is reloaded after every attempt, including when the user answers No
                     ' or a delete fails.
@@ -154,6 +153,7 @@ Partial Public Class XtraForm1
                     GridView1.RefreshData()
                 Catch ex As Exception
                     CourtDocumentHub.LogError(ex, "")
+                    CourtDocumentHub.CloseObject(Read1)
                 End Try
 
                 ' Only the first non-group selected row is handled on each click, because the loop
@@ -492,7 +492,7 @@ Partial Public Class XtraForm1
     End Function
     Private Function UpdateOpenCaseStatuses() As Boolean
 
-        Dim Read1 As OleDbDataReader
+        Dim Read1 As OleDbDataReader = Nothing
         Dim Sql As String
         Dim CaseDisplayIdentifier As String
         Dim CaseStatusName As String
@@ -568,6 +568,7 @@ Partial Public Class XtraForm1
 
         Catch ex As Exception
             CourtDocumentHub.LogError(ex, "")
+            CourtDocumentHub.CloseObject(Read1)
             Return False
         End Try
 
@@ -666,7 +667,7 @@ Partial Public Class XtraForm1
 
         Try
             ' e.Argument must be a CaseDocumentInfo. Any other type throws, and the Catch below
-            ' shows the message.
+            ' passes it on.
             Dim InputData As CourtDocumentHub.CaseDocumentInfo = e.Argument
             Dim X As BackgroundWorker = sender
             Dim Watch As New Stopwatch
@@ -680,9 +681,8 @@ Partial Public Class XtraForm1
             e.Result = Watch.Elapsed.TotalSeconds
 
         Catch ex As Exception
-            ' Catching here means RunWorkerCompleted sees no e.Error, and e.Result stays unset
-            ' when the import throws.
-            MessageBox.Show(ex.Message)
+            ' Thrown on, so RunWorkerCompleted sees it in e.Error and shows its message.
+            Throw
         End Try
 
     End Sub

@@ -103,6 +103,7 @@ Partial Public Class XtraForm1
                     IsPassed = True
                 Catch ex As Exception
                     CourtDocumentHub.LogError(ex, "WSGetDocumentRequestAsync : Line : 354 " & mRequest)
+                    UntrackDocument(docService)
                     IsPassed = False
                 End Try
             Else

@@ -45,9 +45,8 @@ Partial Public Class XtraForm1
             Dim SqlCaseIdentifier As String = Replace(mCaseDisplayIdentifier, "'", "''")
 
             If TreeList1.Tag <> mCaseDisplayIdentifier Or ByForce = True Then
-                ' The Tag is set before any data is loaded. If a later step throws, the tree is
-                ' left partly filled, and a repeat call for the same identifier returns early
-                ' unless ByForce is passed.
+                ' The Tag is set before any data is loaded. If a later step throws, the Catch
+                ' below clears it, so a repeat call for the same identifier fills the tree again.
                 TreeList1.Tag = mCaseDisplayIdentifier
                 LTikNum.Tag = mCaseDisplayIdentifier
                 mNetmTikNum = GetNetMTikTeur(mCaseDisplayIdentifier)
@@ -576,6 +575,7 @@ Partial Public Class XtraForm1
 
         Catch ex As Exception
             CourtDocumentHub.LogError(ex, "")
+            TreeList1.Tag = Nothing
         End Try
     End Sub
 

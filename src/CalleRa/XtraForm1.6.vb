@@ -237,13 +237,17 @@ Partial Public Class XtraForm1
         InsertCmd.Connection = conn
         conn.Open()
         InsertCmd.CommandText = "insert into [" & TableName & "] (" & FieldList & ") Values (" & ValueList & ")"
-        For Each drv As DataRowView In dv
-            For Each prm As Object In InsertCmd.Parameters
-                ' Mid(..., 2) strips the leading "@" to get the source column name.
-                prm.Value = drv.Row(Mid(prm.parameterName, 2))
+        Try
+            For Each drv As DataRowView In dv
+                For Each prm As Object In InsertCmd.Parameters
+                    ' Mid(..., 2) strips the leading "@" to get the source column name.
+                    prm.Value = drv.Row(Mid(prm.parameterName, 2))
+                Next
+                InsertCmd.ExecuteNonQuery()
             Next
-            InsertCmd.ExecuteNonQuery()
-        Next
+        Finally
+            conn.Close()
+        End Try
         ' msg is never filled, so this shows an empty box when the import completes.
         MessageBox.Show(msg)
     End Sub

@@ -538,7 +538,7 @@ nxtu:
                                         OleDbDatareader1 = OleDbTmpCmd.ExecuteReader
                                         If OleDbDatareader1.HasRows Then
                                             OleDbDatareader1.Read()
-                                            tk = OleDbDatareader1.GetValue(OleDbDatareader1.GetOrdinal("LastName"))
+                                            tk = OleDbDatareader1.GetValue(OleDbDatareader1.GetOrdinal("LastName")).ToString
                                         End If
                                         OleDbTmpCmd.CommandText = "SELECT * FROM [" & TblName & "] WHERE [CaseDisplayIdentifier]=? AND [" & "MotionID" & "]=" & 0 & " AND [" & "PartyTypeID" & "]=" & 1 & " AND [" & "PartyID" & "]=" & 2 & ""
                                         CourtDocumentHub.CloseObject(OleDbDatareader1)
