@@ -107,6 +107,7 @@ Public Class CardTests
         Dim kept = {again.txtUserID.Text, again.txtPassword.Text, again.txtSerialNumber.Text, again.txtPeriod.Text}
         again.Dispose()
         Assert.Equal({Id, "1234", Serial(), "30"}, kept)
+        Assert.NotEqual("1234", GetSetting("BINGO32", "General", "GlobPassword", ""))
     End Sub
 
     <Fact>

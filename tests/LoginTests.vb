@@ -97,7 +97,7 @@ Public Class LoginTests
     <Fact>
     Public Sub RememberedUserIsFilledInAtStart()
         SaveSetting("BINGO32", "General", "NetMUserName", "dana@example.com")
-        SaveSetting("BINGO32", "General", "NetMPassword", "Secret1")
+        SaveSetting("BINGO32", "General", "NetMPassword", CourtDocumentHub.ProtectSetting("Secret1"))
         Try
             Using form As New LoginForm
                 form.Show()

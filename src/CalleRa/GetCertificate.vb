@@ -16,7 +16,7 @@ Public Class GetCertificate
 
     Private Sub GetCertificate_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         txtUserID.Text = GetSetting(UCase("Bingo32"), "General", "GlobUserID", "")
-        txtPassword.Text = GetSetting(UCase("Bingo32"), "General", "GlobPassword", "")
+        txtPassword.Text = CourtDocumentHub.UnprotectSetting(GetSetting(UCase("Bingo32"), "General", "GlobPassword", ""))
         txtSerialNumber.Text = GetSetting(UCase("Bingo32"), "General", "GlobSerialNumber", "")
         txtRound.Text = GetSetting(UCase("Bingo32"), "General", "CertRoundNumber", "")
         txtDir.Text = GetSetting(UCase("Bingo32"), "General", "NetMListDir", "")
@@ -82,7 +82,7 @@ Public Class GetCertificate
                             If CourtDocumentHub.FetchCaseSubmissionsWithCard() = True Then
                                 MessageBox.Show("הכרטיס נבדק להורדת נתונים מול נט המשפט והוא תקין")
                                 SaveSetting(UCase("Bingo32"), "General", "GlobUserID", txtUserID.Text)
-                                SaveSetting(UCase("Bingo32"), "General", "GlobPassword", txtPassword.Text)
+                                SaveSetting(UCase("Bingo32"), "General", "GlobPassword", CourtDocumentHub.ProtectSetting(txtPassword.Text))
                                 SaveSetting(UCase("Bingo32"), "General", "GlobSerialNumber", txtSerialNumber.Text)
                                 SaveSetting(UCase("Bingo32"), "General", "CertRoundNumber", txtRound.Text)
                                 SaveSetting(UCase("Bingo32"), "General", "NetMListDir", txtDir.Text)
@@ -107,7 +107,7 @@ Public Class GetCertificate
         Else
 
             SaveSetting(UCase("Bingo32"), "General", "GlobUserID", txtUserID.Text)
-            SaveSetting(UCase("Bingo32"), "General", "GlobPassword", txtPassword.Text)
+            SaveSetting(UCase("Bingo32"), "General", "GlobPassword", CourtDocumentHub.ProtectSetting(txtPassword.Text))
             SaveSetting(UCase("Bingo32"), "General", "NetMListDir", txtDir.Text)
             SaveSetting(UCase("Bingo32"), "General", "CertificateFileName", txtCerFile.Text)
             SaveSetting(UCase("Bingo32"), "General", "RoundPeriodInMinute", txtPeriod.Text)
@@ -115,7 +115,7 @@ Public Class GetCertificate
             SaveSetting(UCase("Bingo32"), "General", "RoundEndAt", txtEndHour.Text)
 
             CourtDocumentHub.UserId = GetSetting(UCase("Bingo32"), "General", "GlobUserID", "")
-            CourtDocumentHub.SmartCardNumber = GetSetting(UCase("Bingo32"), "General", "GlobPassword", "")
+            CourtDocumentHub.SmartCardNumber = CourtDocumentHub.UnprotectSetting(GetSetting(UCase("Bingo32"), "General", "GlobPassword", ""))
             CourtDocumentHub.ServerName = GetSetting(UCase("Bingo32"), "General", "NetMListDir", "")
             CourtDocumentHub.DataSourceName = GetSetting(UCase("Bingo32"), "General", "CertificateFileName", "")
             Dim strUserRet As String = ""
@@ -199,6 +199,7 @@ Public Class GetCertificate
 
 
                         'enqueue the asynchronous operation
+                        userState = msg
                         smtpObj.SendAsync(msg, userState)
                     Catch EmailCatch As Exception
                         MessageBox.Show(EmailCatch.Message)
@@ -227,6 +228,9 @@ Public Class GetCertificate
         Else
             MessageBox.Show("אימייל נשלח בהצלחה")
         End If
+        ' The message releases its attachment, the log file, and the client its connection.
+        msg.Dispose()
+        CType(sender, SmtpClient).Dispose()
 
     End Sub
 

@@ -132,7 +132,7 @@ Public Class LoginForm
                         CourtDocumentHub.IsStarted = True
                         If CheckBox1.Checked Then
                             SaveSetting(UCase("Bingo32"), "General", "NetMUserName", txtUserName.Text)
-                            SaveSetting(UCase("Bingo32"), "General", "NetMPassword", txtPassword.Text)
+                            SaveSetting(UCase("Bingo32"), "General", "NetMPassword", CourtDocumentHub.ProtectSetting(txtPassword.Text))
                         Else
                             SaveSetting(UCase("Bingo32"), "General", "NetMUserName", "")
                             SaveSetting(UCase("Bingo32"), "General", "NetMPassword", "")
@@ -286,7 +286,7 @@ Public Class LoginForm
     Private Sub LoginForm_Load(sender As Object, e As EventArgs) Handles Me.Load
         Try
             txtUserName.Text = GetSetting(UCase("Bingo32"), "General", "NetMUserName", "")
-            txtPassword.Text = GetSetting(UCase("Bingo32"), "General", "NetMPassword", "")
+            txtPassword.Text = CourtDocumentHub.UnprotectSetting(GetSetting(UCase("Bingo32"), "General", "NetMPassword", ""))
             If txtUserName.Text <> "" Then
                 CheckBox1.Checked = True
             End If

@@ -203,7 +203,7 @@ Partial Public Class XtraForm1
         LClientName.Text = CourtDocumentHub.ClientName
 
         CourtDocumentHub.UserId = GetSetting(UCase("Bingo32"), "General", "GlobUserID", "")
-        CourtDocumentHub.SmartCardNumber = GetSetting(UCase("Bingo32"), "General", "GlobPassword", "")
+        CourtDocumentHub.SmartCardNumber = CourtDocumentHub.UnprotectSetting(GetSetting(UCase("Bingo32"), "General", "GlobPassword", ""))
         CourtDocumentHub.SmartCardPassword = GetSetting(UCase("Bingo32"), "General", "GlobSerialNumber", "")
 
         CourtDocumentHub.ServerName = GetSetting(UCase("Bingo32"), "General", "NetMListDir", "")

@@ -30,6 +30,7 @@ Partial Public Class XtraForm1
         Dim So4 As String
 
         Dim mChildNode As TreeListNode = Nothing
+        Dim ReadTable As OleDbDataReader = Nothing
 
         Try
 
@@ -188,7 +189,7 @@ Partial Public Class XtraForm1
             End If
 
             ' Newest hearing first: by date, then by time within the same date.
-            Dim ReadTable As OleDbDataReader =
+            ReadTable =
                     CourtDocumentHub.ExecuteReaderQuery("SELECT * FROM Sitting WHERE [CaseDisplayIdentifier]='" & (SqlCaseIdentifier) & "' ORDER BY SittingDate Desc, SittingTime Desc")
 
 
@@ -575,6 +576,7 @@ Partial Public Class XtraForm1
 
         Catch ex As Exception
             CourtDocumentHub.LogError(ex, "")
+            CourtDocumentHub.CloseObject(ReadTable)
             TreeList1.Tag = Nothing
         End Try
     End Sub

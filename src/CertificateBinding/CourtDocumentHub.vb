@@ -888,6 +888,27 @@ Module CourtDocumentHub
     End Function
 
     ''' <summary>
+    ''' A password kept in the user's settings is stored encrypted for the current user (DPAPI),
+    ''' as Base64. An empty password stays empty.
+    ''' </summary>
+    Public Function ProtectSetting(ByVal value As String) As String
+        If value = "" Then Return ""
+        Return Convert.ToBase64String(System.Security.Cryptography.ProtectedData.Protect(System.Text.Encoding.UTF8.GetBytes(value), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser))
+    End Function
+
+    ''' <summary>
+    ''' Reads a password stored by ProtectSetting. A value saved in plain text before, which does
+    ''' not decrypt, is read as it is.
+    ''' </summary>
+    Public Function UnprotectSetting(ByVal value As String) As String
+        Try
+            Return System.Text.Encoding.UTF8.GetString(System.Security.Cryptography.ProtectedData.Unprotect(Convert.FromBase64String(value), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser))
+        Catch ex As Exception
+            Return value
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Converts text to a parameter value by field type code: 3 and 4 integer, 7 double, 8 date, 1
     ''' Boolean, 9 leaves the value unchanged, anything else the trimmed text. Unparsable numbers
     ''' become 0 and Booleans False. Returns False only when an exception is logged, for example for
