@@ -23,6 +23,14 @@ Public Class CardTests
         Return _serial
     End Function
 
+    ''' <summary>The card values the main window loads from the settings: ID, PIN and serial.</summary>
+    Private Shared Sub UseCard()
+        CourtDocumentHub.EnvironmentSuffix = "12345"
+        CourtDocumentHub.UserId = Id
+        CourtDocumentHub.SmartCardNumber = "1234"
+        CourtDocumentHub.SmartCardPassword = Serial()
+    End Sub
+
     ''' <summary>The window as a user opens it, after LoginForm's check, with ID and PIN typed.</summary>
     Private Shared Function OpenWindow(userId As String) As GetCertificate
         Serial()
@@ -141,11 +149,7 @@ Public Class CardTests
 
     <Fact>
     Public Sub TheImportFindsTheCardInTheStore()
-        Serial()
-        CourtDocumentHub.EnvironmentSuffix = "12345"
-        CourtDocumentHub.UserId = Id
-        CourtDocumentHub.SmartCardNumber = "1234"
-        CourtDocumentHub.SmartCardPassword = Serial()
+        UseCard()
         CertificateHelper.ActiveCertificate = Nothing
         Dim err = ""
         Assert.True(CertificateHelper.TryInitializeCertificate(err), err)
@@ -154,12 +158,8 @@ Public Class CardTests
 
     <Fact>
     Public Sub SigningAPdfWritesAnSgnThatVerifiesAndFailsWhenChanged()
-        Serial()
+        UseCard()
         Dim dir = NewAppDirectory()
-        CourtDocumentHub.EnvironmentSuffix = "12345"
-        CourtDocumentHub.UserId = Id
-        CourtDocumentHub.SmartCardNumber = "1234"
-        CourtDocumentHub.SmartCardPassword = Serial()
         Dim pdf = Path.Combine(dir, "report.pdf")
         File.Copy(Path.Combine(Repo, "stubs", "CourtServices", "sample", "1-10-1234-05-18", "docs", "5001.pdf"), pdf)
         Dim signed = ""
@@ -177,12 +177,8 @@ Public Class CardTests
 
     <Fact>
     Public Sub SigningAFileOpenElsewhereWritesNoSignature()
-        Serial()
+        UseCard()
         Dim pdf = Path.Combine(NewAppDirectory(), "report.pdf")
-        CourtDocumentHub.EnvironmentSuffix = "12345"
-        CourtDocumentHub.UserId = Id
-        CourtDocumentHub.SmartCardNumber = "1234"
-        CourtDocumentHub.SmartCardPassword = Serial()
         File.WriteAllText(pdf, "%PDF-1.4")
         Dim signed = "?"
         Using File.Open(pdf, FileMode.Open, FileAccess.ReadWrite, FileShare.None)

@@ -119,9 +119,7 @@ Public Class ImportTests
         Main.chkDontShowClose.Checked = True
         Main.GridView1.FocusedRowHandle = 0
         WithDialogs(Sub() Main.Button9.PerformClick())
-        Court.Kill()
-        Court.WaitForExit()
-        Dim served = Court.StandardOutput.ReadToEnd()
+        Dim served = CourtLog()
 
         For Each c In {CaseA, CaseB, CaseC}
             Assert.Equal(1, Regex.Matches(served, "GetCaseParties " & c & "/").Count)
@@ -138,9 +136,7 @@ Public Class ImportTests
         grid.Sort(grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DataPropertyName = "CaseDisplayIdentifier"), ComponentModel.ListSortDirection.Descending)
         Focus(CaseB)
         WithDialogs(Sub() Main.Button9.PerformClick())
-        Court.Kill()
-        Court.WaitForExit()
-        Dim served = Court.StandardOutput.ReadToEnd()
+        Dim served = CourtLog()
 
         Assert.True(served.IndexOf("GetCaseParties " & CaseB & "/") < served.IndexOf("GetCaseParties " & CaseA & "/"), served)
         Assert.DoesNotContain("GetCaseParties " & Unknown & "/", served)
@@ -181,6 +177,13 @@ Public Class ImportTests
             Assert.False(IsDBNull(Sql("SELECT LastImport FROM CaseIdentification WHERE CaseDisplayIdentifier=?", c)), c)
         Next
     End Sub
+
+    ''' <summary>Stops the court stand-in and returns its log: one line per request served.</summary>
+    Private Function CourtLog() As String
+        Court.Kill()
+        Court.WaitForExit()
+        Return Court.StandardOutput.ReadToEnd()
+    End Function
 
     Private Sub Focus(c As String)
         Main.GridView1.ClearSelection()
