@@ -657,16 +657,16 @@ Namespace CertificateBinding
                 End With
                 If CopyTemplateAsDocx(templatePath, documentPath, overwriteDocumentNoAsk) = True Then
                     ' Flat replacements run before fields and bookmarks, and both read the same
-                    ' job INI. Their results are ignored, so the PDF step runs even when either
-                    ' one fails.
+                    ' job INI. The flat result is ignored. A failed field merge ends the job before
+                    ' the PDF step; a job without a FieldsMerge section has nothing to merge.
                     ApplyFlatReplacements(documentPath, jobIniPath)
-                    MergeFieldsFromIni(documentPath, jobIniPath)
+                    If MergeFieldsFromIni(documentPath, jobIniPath) = False AndAlso jobIni.Sections("FieldsMerge") IsNot Nothing Then Return 0
                     ' A PDF is produced only when it is to be opened or printed.
                     If openPdfAtLast Or printPdfAtLast Then ExportDocumentToPdf(documentPath, pdfPath, openPdfAtLast, overwritePdfNoAsk, printPdfAtLast)
                     If openDocumentAtLast = True Then OpenInWord(documentPath)
                 End If
-                ' Returns 1 whenever no exception occurs, including when the template copy
-                ' returned False and nothing else ran.
+                ' Returns 1 unless an exception occurs or the field merge fails, including when
+                ' the template copy returned False and nothing else ran.
                 Return 1
             Catch
                 Return 0
