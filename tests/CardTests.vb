@@ -25,10 +25,10 @@ Public Class CardTests
 
     ''' <summary>The card values the main window loads from the settings: ID, PIN and serial.</summary>
     Private Shared Sub UseCard()
-        CourtDocumentHub.EnvironmentSuffix = "12345"
+        CourtDocumentHub.ClientId = "12345"
         CourtDocumentHub.UserId = Id
-        CourtDocumentHub.SmartCardNumber = "1234"
-        CourtDocumentHub.SmartCardPassword = Serial()
+        CourtDocumentHub.SmartCardPin = "1234"
+        CourtDocumentHub.CertificateSerialNumber = Serial()
     End Sub
 
     ''' <summary>The window as a user opens it, after LoginForm's check, with ID and PIN typed.</summary>
@@ -36,7 +36,7 @@ Public Class CardTests
         Serial()
         NewAppDirectory()
         CourtDocumentHub.CurrentStep = 3
-        CourtDocumentHub.EnvironmentSuffix = "12345"
+        CourtDocumentHub.ClientId = "12345"
         Dim w As New GetCertificate
         w.Show()
         w.txtUserID.Text = userId

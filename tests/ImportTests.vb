@@ -55,7 +55,7 @@ Public Class ImportTests
         SaveSetting("BINGO32", "General", "DontShowClose", "False")
         ' The certificate file stays with these tests.
         SaveSetting("BINGO32", "General", "CertificateFileName", "")
-        CourtDocumentHub.DataSourceName = ""
+        CourtDocumentHub.CertificateFilePath = ""
         CertificateHelper.ActiveCertificate = Nothing
         CourtDocumentHub.IsConfigLoaded = False
     End Sub

@@ -15,7 +15,7 @@ Public Class MainWindowTests
     Public Sub New()
         Dir = NewAppDirectory()
         CourtDocumentHub.CurrentStep = 3
-        CourtDocumentHub.EnvironmentSuffix = "81011"
+        CourtDocumentHub.ClientId = "81011"
         SaveSetting("BINGO32", "General", "DontShowClose", "False")
         SaveSetting("BINGO32", "General", "DoPeriod", "False")
         Sql("INSERT INTO CaseIdentification (CaseDisplayIdentifier, TikName, CaseStatusName, StopImport, LastImport) VALUES ('" & Open & "', 'א', 'פתוח', 0, '2024-03-01'), ('" & Closed & "', 'ב', 'סגור', 0, '2024-02-01'), ('" & WithDocs & "', 'ג', 'פתוח', 0, '2024-01-01')",

@@ -77,8 +77,8 @@ Public Class GetCertificate
                         If sgnOk = True Then
                             MessageBox.Show("כרטיס וססמא תקינים")
                             CourtDocumentHub.UserId = txtUserID.Text
-                            CourtDocumentHub.SmartCardNumber = txtPassword.Text
-                            CourtDocumentHub.SmartCardPassword = txtSerialNumber.Text
+                            CourtDocumentHub.SmartCardPin = txtPassword.Text
+                            CourtDocumentHub.CertificateSerialNumber = txtSerialNumber.Text
                             If CourtDocumentHub.FetchCaseSubmissionsWithCard() = True Then
                                 MessageBox.Show("הכרטיס נבדק להורדת נתונים מול נט המשפט והוא תקין")
                                 SaveSetting(UCase("Bingo32"), "General", "GlobUserID", txtUserID.Text)
@@ -115,9 +115,9 @@ Public Class GetCertificate
             SaveSetting(UCase("Bingo32"), "General", "RoundEndAt", txtEndHour.Text)
 
             CourtDocumentHub.UserId = GetSetting(UCase("Bingo32"), "General", "GlobUserID", "")
-            CourtDocumentHub.SmartCardNumber = CourtDocumentHub.UnprotectSetting(GetSetting(UCase("Bingo32"), "General", "GlobPassword", ""))
-            CourtDocumentHub.ServerName = GetSetting(UCase("Bingo32"), "General", "NetMListDir", "")
-            CourtDocumentHub.DataSourceName = GetSetting(UCase("Bingo32"), "General", "CertificateFileName", "")
+            CourtDocumentHub.SmartCardPin = CourtDocumentHub.UnprotectSetting(GetSetting(UCase("Bingo32"), "General", "GlobPassword", ""))
+            CourtDocumentHub.NetMListFolder = GetSetting(UCase("Bingo32"), "General", "NetMListDir", "")
+            CourtDocumentHub.CertificateFilePath = GetSetting(UCase("Bingo32"), "General", "CertificateFileName", "")
             Dim strUserRet As String = ""
             Dim oWs As WSObj = New WSObj(txtUserID.Text, txtPassword.Text, txtSerialNumber.Text)
             If oWs.IsGoodCert(strUserRet) = False Then
@@ -194,7 +194,7 @@ Public Class GetCertificate
                         Dim attachment As New Attachment(FNameToSend)
                         msg.Attachments.Add(attachment)
 
-                        msg.Subject = "שגיאת ריצה CalleRa-" & CourtDocumentHub.EnvironmentSuffix
+                        msg.Subject = "שגיאת ריצה CalleRa-" & CourtDocumentHub.ClientId
                         msg.Body = "-------------------START-------------" & DateTime.Now.ToString & vbCrLf & "מצורף קובץ שגיאות ריצה" + vbCrLf + "-------------------END-------------" & DateTime.Now.ToString
 
 

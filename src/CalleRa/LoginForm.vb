@@ -61,11 +61,11 @@ Public Class LoginForm
                         Else
                             CourtDocumentHub.CurrentStep = myDataReader.GetValue(myDataReader.GetOrdinal("Permission"))
                         End If
-                        CourtDocumentHub.EnvironmentSuffix = myDataReader.GetValue(myDataReader.GetOrdinal("ClientID"))
+                        CourtDocumentHub.ClientId = myDataReader.GetValue(myDataReader.GetOrdinal("ClientID"))
                         CourtDocumentHub.SuidGroupName = myDataReader.GetValue(myDataReader.GetOrdinal("GroupName"))
                         CourtDocumentHub.ServerSectionName = myDataReader.GetValue(myDataReader.GetOrdinal("UserStation"))
                         Dim strServerType As String
-                        strServerType = CourtDocumentHub.EnvironmentSuffix
+                        strServerType = CourtDocumentHub.ClientId
                         Select Case strServerType
                             Case "81011", "81014", "81016", "81601", "81813", "82268", "83312", "83620"
                                 CourtDocumentHub.UseSqlServer = False
@@ -81,21 +81,21 @@ Public Class LoginForm
                                 End If
                         End Select
                         If IsDBNull(myDataReader.GetValue(myDataReader.GetOrdinal("PassDocsToTikOnlyOnce"))) Then
-                            CourtDocumentHub.IsReadOnlyMode = False
+                            CourtDocumentHub.PassDocsToTikOnlyOnce = False
                         Else
-                            CourtDocumentHub.IsReadOnlyMode = myDataReader.GetValue(myDataReader.GetOrdinal("PassDocsToTikOnlyOnce"))
+                            CourtDocumentHub.PassDocsToTikOnlyOnce = myDataReader.GetValue(myDataReader.GetOrdinal("PassDocsToTikOnlyOnce"))
                         End If
                         CourtDocumentHub.UseExtendedCaseNumbers = IsLCN7()
 
                         If IsDBNull(myDataReader.GetValue(myDataReader.GetOrdinal("NetMDocsInBaseFolder"))) Then
-                            CourtDocumentHub.IsSilentMode = False
+                            CourtDocumentHub.DocsInBaseFolder = False
                         Else
-                            CourtDocumentHub.IsSilentMode = myDataReader.GetValue(myDataReader.GetOrdinal("NetMDocsInBaseFolder"))
+                            CourtDocumentHub.DocsInBaseFolder = myDataReader.GetValue(myDataReader.GetOrdinal("NetMDocsInBaseFolder"))
                         End If
                         If IsDBNull(myDataReader.GetValue(myDataReader.GetOrdinal("IsNotMDocsRelate"))) Then
-                            CourtDocumentHub.IsSyncRunning = False
+                            CourtDocumentHub.IsNotMDocsRelated = False
                         Else
-                            CourtDocumentHub.IsSyncRunning = myDataReader.GetValue(myDataReader.GetOrdinal("IsNotMDocsRelate"))
+                            CourtDocumentHub.IsNotMDocsRelated = myDataReader.GetValue(myDataReader.GetOrdinal("IsNotMDocsRelate"))
                         End If
 
                         If IsDBNull(myDataReader.GetValue(myDataReader.GetOrdinal("SubscribeUntil"))) Then
@@ -216,7 +216,7 @@ Public Class LoginForm
 
     Private Function IsLCN7() As Boolean
         Dim ServerType As String
-        ServerType = CourtDocumentHub.EnvironmentSuffix
+        ServerType = CourtDocumentHub.ClientId
         Select Case ServerType
             Case "81347", "81803", "82888", "84466", "84475", "84563", "84569", "84629", "84655", "84656", "84662"
                 If System.IO.File.Exists(CourtDocumentHub.AppDirectory & "\LCN7.txt") Then

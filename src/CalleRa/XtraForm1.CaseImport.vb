@@ -44,15 +44,15 @@ Partial Public Class XtraForm1
 		TotalSecondsYear1 = dt - stYear
 		TotalSecondsYear = TotalSecondsYear1.TotalSeconds
 
-		If File.Exists(CourtDocumentHub.DataSourceName) Then
-			If CertificateHelper.LoadCertificateFile(CourtDocumentHub.DataSourceName) Then
+		If File.Exists(CourtDocumentHub.CertificateFilePath) Then
+			If CertificateHelper.LoadCertificateFile(CourtDocumentHub.CertificateFilePath) Then
 				CourtDocumentHub.IsConfigLoaded = True
 			End If
 		End If
 		' A loaded certificate file takes precedence. Without one, a user id and a smart card
 		' number are both required before the certificate can be initialized.
 		If CourtDocumentHub.IsConfigLoaded = False Then
-			If CourtDocumentHub.UserId = "" Or CourtDocumentHub.SmartCardNumber = "" Then
+			If CourtDocumentHub.UserId = "" Or CourtDocumentHub.SmartCardPin = "" Then
 				MessageBox.Show("לא מוגדרים פרטי כרטיס חכם, תעודת זהות וססמא")
 				Return False
 			End If
@@ -110,9 +110,9 @@ Partial Public Class XtraForm1
 		If CaseName = "" Then
 			worker.ReportProgress(0, "")
 		Else
-			' Outside silent mode, a fixed subfolder name is appended to the case folder in the
+			' Without DocsInBaseFolder, a fixed subfolder name is appended to the case folder in the
 			' progress text.
-			If CourtDocumentHub.IsSilentMode Then
+			If CourtDocumentHub.DocsInBaseFolder Then
 				worker.ReportProgress(0, CaseName)
 			Else
 				worker.ReportProgress(0, CaseName & "נט המשפט\")

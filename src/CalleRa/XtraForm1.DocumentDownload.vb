@@ -68,19 +68,19 @@ Partial Public Class XtraForm1
                 Else
                     Try
                         If File.Exists(documentPath & retDocID & ".Pdf") Then
-                            ' The copy happens only when a case folder is given and read-only mode
+                            ' The copy happens only when a case folder is given and PassDocsToTikOnlyOnce
                             ' is off.
-                            If TikDocsDir <> "" And Not CourtDocumentHub.IsReadOnlyMode Then
+                            If TikDocsDir <> "" And Not CourtDocumentHub.PassDocsToTikOnlyOnce Then
                                 If Not Directory.Exists(CourtDocumentHub.AppDirectory & TikDocsDir) Then
                                     Directory.CreateDirectory(CourtDocumentHub.AppDirectory & TikDocsDir)
                                 End If
                                 If Not Directory.Exists(CourtDocumentHub.AppDirectory & TikDocsDir & "נט המשפט") Then
                                     Directory.CreateDirectory(CourtDocumentHub.AppDirectory & TikDocsDir & "נט המשפט")
                                 End If
-                                ' In silent mode the PDF goes to the root of TikDocsDir, and
+                                ' With DocsInBaseFolder the PDF goes to the root of TikDocsDir, and
                                 ' otherwise into the subfolder. The subfolder is created in both
                                 ' cases. An existing target is never overwritten.
-                                If CourtDocumentHub.IsSilentMode Then
+                                If CourtDocumentHub.DocsInBaseFolder Then
                                     If Not File.Exists(CourtDocumentHub.AppDirectory & TikDocsDir & retDocID & ".Pdf") Then
                                         File.Copy(documentPath & retDocID & ".Pdf", CourtDocumentHub.AppDirectory & TikDocsDir & retDocID & ".Pdf")
                                     End If
@@ -97,12 +97,12 @@ Partial Public Class XtraForm1
                     End Try
                 End If
                 ' This runs whether or not the fetch succeeded. The registered path follows the
-                ' same silent/non-silent choice as the copy, and the hash is reported with
+                ' same DocsInBaseFolder choice as the copy, and the hash is reported with
                 ' progress code 8.
-                If Not CourtDocumentHub.IsSyncRunning Then
+                If Not CourtDocumentHub.IsNotMDocsRelated Then
                     Try
                         Dim DocumentHash As Integer
-                        If CourtDocumentHub.IsSilentMode Then
+                        If CourtDocumentHub.DocsInBaseFolder Then
                             DocumentHash = CourtDocumentHub.AddDocToListByAddIn(RequestTableID, CourtDocumentHub.AppDirectory & TikDocsDir & retDocID & ".Pdf", "")
                         Else
                             DocumentHash = CourtDocumentHub.AddDocToListByAddIn(RequestTableID, CourtDocumentHub.AppDirectory & TikDocsDir & "נט המשפט\" & retDocID & ".Pdf", "")
@@ -166,13 +166,13 @@ Partial Public Class XtraForm1
                         If CourtDocumentHub.SaveDocumentFromXmlStream(_NewFileName, retDocID, documentPath, IsOverwrite) Then
                             Try
                                 If File.Exists(documentPath & retDocID & ".Pdf") Then
-                                    ' Outside read-only mode, an existing PDF is always copied to
-                                    ' the case folder. In read-only mode, it is copied only if it
+                                    ' Without PassDocsToTikOnlyOnce, an existing PDF is always copied to
+                                    ' the case folder. With it, the PDF is copied only if it
                                     ' did not exist before this response was saved.
-                                    If TikDocsDir <> "" And (Not CourtDocumentHub.IsReadOnlyMode Or (CourtDocumentHub.IsReadOnlyMode And Not _PdfFileExists)) Then
+                                    If TikDocsDir <> "" And (Not CourtDocumentHub.PassDocsToTikOnlyOnce Or (CourtDocumentHub.PassDocsToTikOnlyOnce And Not _PdfFileExists)) Then
                                         If Not Directory.Exists(CourtDocumentHub.AppDirectory & TikDocsDir) Then Directory.CreateDirectory(CourtDocumentHub.AppDirectory & TikDocsDir)
                                         If Not Directory.Exists(CourtDocumentHub.AppDirectory & TikDocsDir & "נט המשפט") Then Directory.CreateDirectory(CourtDocumentHub.AppDirectory & TikDocsDir & "נט המשפט")
-                                        If CourtDocumentHub.IsSilentMode Then
+                                        If CourtDocumentHub.DocsInBaseFolder Then
                                             If Not File.Exists(CourtDocumentHub.AppDirectory & TikDocsDir & retDocID & ".Pdf") Then
                                                 File.Copy(documentPath & retDocID & ".Pdf", CourtDocumentHub.AppDirectory & TikDocsDir & retDocID & ".Pdf")
                                             End If
@@ -209,7 +209,7 @@ Partial Public Class XtraForm1
     Public Function GetSystemTable(ByVal SysTbl As String)
         ' All three smart-card credentials must be non-empty. Otherwise the function returns False
         ' without creating folders or contacting the service.
-        If CourtDocumentHub.UserId = "" Or CourtDocumentHub.SmartCardNumber = "" Or CourtDocumentHub.SmartCardPassword = "" Then
+        If CourtDocumentHub.UserId = "" Or CourtDocumentHub.SmartCardPin = "" Or CourtDocumentHub.CertificateSerialNumber = "" Then
             MessageBox.Show("לא מוגדרים פרטי כרטיס חכם, תעודת זהות וססמא")
             Return False
         End If

@@ -127,7 +127,7 @@ Partial Public Class XtraForm1
         Dim fi = New FileInfo(Application.ExecutablePath)
         Dim AppPath As String = fi.DirectoryName
         If CourtDocumentHub.IsDebugMode Then
-            CourtDocumentHub.AppDirectory = "F:\VS2019P\CalleRaSln\Clients\" & CourtDocumentHub.EnvironmentSuffix
+            CourtDocumentHub.AppDirectory = "F:\VS2019P\CalleRaSln\Clients\" & CourtDocumentHub.ClientId
             If CourtDocumentHub.UseSqlServer Then
                 myCfg.ConnectionStrings.ConnectionStrings("netdata").ConnectionString = CourtDocumentHub.BuildSqlServerDataSourceString("NETDATA")
                 myCfg.ConnectionStrings.ConnectionStrings("netdata").ProviderName = "System.Data.SqlClient"
@@ -199,15 +199,15 @@ Partial Public Class XtraForm1
         Dim columnsLookUpEdit = lookUpEdit.Columns
         columnsLookUpEdit("CaseStatusName").Caption = "מצב התיק"
 
-        LClient.Text = CourtDocumentHub.EnvironmentSuffix
+        LClient.Text = CourtDocumentHub.ClientId
         LClientName.Text = CourtDocumentHub.ClientName
 
         CourtDocumentHub.UserId = GetSetting(UCase("Bingo32"), "General", "GlobUserID", "")
-        CourtDocumentHub.SmartCardNumber = CourtDocumentHub.UnprotectSetting(GetSetting(UCase("Bingo32"), "General", "GlobPassword", ""))
-        CourtDocumentHub.SmartCardPassword = GetSetting(UCase("Bingo32"), "General", "GlobSerialNumber", "")
+        CourtDocumentHub.SmartCardPin = CourtDocumentHub.UnprotectSetting(GetSetting(UCase("Bingo32"), "General", "GlobPassword", ""))
+        CourtDocumentHub.CertificateSerialNumber = GetSetting(UCase("Bingo32"), "General", "GlobSerialNumber", "")
 
-        CourtDocumentHub.ServerName = GetSetting(UCase("Bingo32"), "General", "NetMListDir", "")
-        CourtDocumentHub.DataSourceName = GetSetting(UCase("Bingo32"), "General", "CertificateFileName", "")
+        CourtDocumentHub.NetMListFolder = GetSetting(UCase("Bingo32"), "General", "NetMListDir", "")
+        CourtDocumentHub.CertificateFilePath = GetSetting(UCase("Bingo32"), "General", "CertificateFileName", "")
 
         Dim StrGlobDontImportClose As String = GetSetting(UCase("Bingo32"), "General", "DontImportClose", "")
         ' TryParse is used only as a check: it accepts "True" or "False" in any case, and a
@@ -264,7 +264,7 @@ Partial Public Class XtraForm1
             LValidLicense.Text = LValidLicense.Text & " " & GetSetting(UCase("Bingo32"), "General", "UDT", "")
         End If
         LValidLicense.Refresh()
-        If CourtDocumentHub.EnvironmentSuffix = "84475" Or Debugger.IsAttached Then
+        If CourtDocumentHub.ClientId = "84475" Or Debugger.IsAttached Then
             btnDocsPad.Visible = True
         Else
             btnDocsPad.Visible = False

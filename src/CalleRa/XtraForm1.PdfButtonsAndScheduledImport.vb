@@ -213,10 +213,10 @@ Partial Public Class XtraForm1
             Using openFileDialog1 As New OpenFileDialog()
                 Dim filename As String = ""
                 openFileDialog1.Title = "Open File Dialog"
-                If CourtDocumentHub.ServerName = "" Then
+                If CourtDocumentHub.NetMListFolder = "" Then
                     openFileDialog1.InitialDirectory = "C:\"
                 Else
-                    openFileDialog1.InitialDirectory = CourtDocumentHub.ServerName
+                    openFileDialog1.InitialDirectory = CourtDocumentHub.NetMListFolder
                 End If
                 openFileDialog1.Filter = "html files (*.html)|*.html"
                 openFileDialog1.FilterIndex = 2

@@ -132,11 +132,11 @@ Partial Public Class XtraForm1
         Dim cmd As OleDbCommand
 
         ' All three smart card values must be set before any web service call is made.
-        If CourtDocumentHub.SmartCardSerial = "" Or CourtDocumentHub.SmartCardNumber = "" Or CourtDocumentHub.SmartCardPassword = "" Then
+        If CourtDocumentHub.SmartCardSerial = "" Or CourtDocumentHub.SmartCardPin = "" Or CourtDocumentHub.CertificateSerialNumber = "" Then
             MessageBox.Show("לא מוגדרים פרטי כרטיס חכם, תעודת זהות וססמא")
             Exit Sub
         End If
-        ws = New WSObj(CourtDocumentHub.SmartCardSerial, CourtDocumentHub.SmartCardNumber, CourtDocumentHub.SmartCardPassword)
+        ws = New WSObj(CourtDocumentHub.SmartCardSerial, CourtDocumentHub.SmartCardPin, CourtDocumentHub.CertificateSerialNumber)
         ErrorText = ""
         If Not ws.IsGoodCert(ErrorText) Then
             MessageBox.Show(ErrorText)

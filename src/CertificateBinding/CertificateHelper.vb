@@ -43,7 +43,7 @@ Namespace CertificateBinding
         Public Function TryInitializeCertificate(ByRef errorMessage As String) As Boolean
             Try
                 ' A certificate file, when one is set, takes precedence as in GetXMLDataFile3.
-                If LoadCertificateFile(CourtDocumentHub.DataSourceName) Then Return True
+                If LoadCertificateFile(CourtDocumentHub.CertificateFilePath) Then Return True
 
                 ' The Boolean result is ignored and ActiveCertificate is checked directly. On
                 ' failure, errorMessage holds whatever SelectCertificateFromStore set.
@@ -66,11 +66,10 @@ Namespace CertificateBinding
                 ' OpenExistingOnly throws if the store does not exist. The Catch below turns that
                 ' into an error message and a Nothing result.
                 store.Open(OpenFlags.OpenExistingOnly)
-                Dim environmentCode As String = CourtDocumentHub.EnvironmentSuffix
                 Dim certificateFound As Boolean = False
-                ' The environment code chooses between two strategies. "82937" lets the user pick
+                ' The client ID chooses between two strategies. "82937" lets the user pick
                 ' from a dialog, and every other value scans the store silently by serial number.
-                Select Case environmentCode
+                Select Case CourtDocumentHub.ClientId
                     Case "82937"
                         Dim allCertificates As X509Certificate2Collection = store.Certificates
                         ' Only the date window filters here. Because validOnly is False,
@@ -109,9 +108,9 @@ Namespace CertificateBinding
                                     privateKey = certificate.PrivateKey
                                     If privateKey.CspKeyContainerInfo.HardwareDevice = True Or Environment.OSVersion.Platform <> PlatformID.Win32NT Then
                                         ' Here no dialog is shown. A certificate qualifies only if
-                                        ' its serial number equals SmartCardPassword, on top of
+                                        ' its serial number equals CertificateSerialNumber, on top of
                                         ' the subject, private-key and hardware checks.
-                                        If certificate.SerialNumber = CourtDocumentHub.SmartCardPassword Then
+                                        If certificate.SerialNumber = CourtDocumentHub.CertificateSerialNumber Then
                                             ' The first matching certificate that is outside its
                                             ' validity window ends the search with an error. The
                                             ' loop does not go on to look for another match.
@@ -120,10 +119,10 @@ Namespace CertificateBinding
                                                 Return Nothing
                                             Else
                                                 ' The certificate is passed to BindPinToCertificate
-                                                ' together with SmartCardNumber before it is
+                                                ' together with SmartCardPin before it is
                                                 ' returned, so the caller never receives it before
                                                 ' that call has run.
-                                                CertificateKeyBinder.BindPinToCertificate(certificate, CourtDocumentHub.SmartCardNumber)
+                                                CertificateKeyBinder.BindPinToCertificate(certificate, CourtDocumentHub.SmartCardPin)
                                                 Return certificate
                                             End If
                                         End If

@@ -9,11 +9,11 @@ Namespace CertificateBinding
 ''' calls. Everything here is module-level, so every form reads and changes the same values.
 ''' </summary>
 Module CourtDocumentHub
-    Public IsSilentMode As Boolean
-    Public IsReadOnlyMode As Boolean
+    Public DocsInBaseFolder As Boolean
+    Public PassDocsToTikOnlyOnce As Boolean
     Public MainForm As CalleRa.XtraForm1
     Public LastSyncTime As DateTime
-    Public IsSyncRunning As Boolean
+    Public IsNotMDocsRelated As Boolean
     Public UseExtendedCaseNumbers As Boolean
     Public CurrentStep As Integer
     Public UseSqlServer As Boolean
@@ -127,13 +127,13 @@ Module CourtDocumentHub
     ''' <summary>
     ''' Appended to every SQL Server catalog name and to the log file name.
     ''' </summary>
-    Private _EnvironmentSuffix As String
-    Public Property EnvironmentSuffix As String
+    Private _ClientId As String
+    Public Property ClientId As String
         Get
-            Return _EnvironmentSuffix
+            Return _ClientId
         End Get
         Set(ByVal Value As String)
-            _EnvironmentSuffix = Value
+            _ClientId = Value
         End Set
     End Property
     Private _UserId As String
@@ -145,44 +145,44 @@ Module CourtDocumentHub
             _UserId = Value
         End Set
     End Property
-    Private _ServerName As String
-    Public Property ServerName As String
+    Private _NetMListFolder As String
+    Public Property NetMListFolder As String
         Get
-            Return _ServerName
+            Return _NetMListFolder
         End Get
         Set(ByVal Value As String)
-            _ServerName = Value
+            _NetMListFolder = Value
         End Set
     End Property
-    Private _DataSourceName As String
-    Public Property DataSourceName As String
+    Private _CertificateFilePath As String
+    Public Property CertificateFilePath As String
         Get
-            Return _DataSourceName
+            Return _CertificateFilePath
         End Get
         Set(ByVal Value As String)
-            _DataSourceName = Value
+            _CertificateFilePath = Value
         End Set
     End Property
     ''' <summary>
-    ''' FetchCaseSubmissionsWithCard refuses to run unless UserId, SmartCardNumber and
-    ''' SmartCardPassword are all non-empty.
+    ''' FetchCaseSubmissionsWithCard refuses to run unless UserId, SmartCardPin and
+    ''' CertificateSerialNumber are all non-empty.
     ''' </summary>
-    Private _SmartCardNumber As String
-    Public Property SmartCardNumber As String
+    Private _SmartCardPin As String
+    Public Property SmartCardPin As String
         Get
-            Return _SmartCardNumber
+            Return _SmartCardPin
         End Get
         Set(ByVal Value As String)
-            _SmartCardNumber = Value
+            _SmartCardPin = Value
         End Set
     End Property
-    Private _SmartCardPassword As String
-    Public Property SmartCardPassword As String
+    Private _CertificateSerialNumber As String
+    Public Property CertificateSerialNumber As String
         Get
-            Return _SmartCardPassword
+            Return _CertificateSerialNumber
         End Get
         Set(ByVal Value As String)
-            _SmartCardPassword = Value
+            _CertificateSerialNumber = Value
         End Set
     End Property
     Private _SuidGroupName As String
@@ -258,7 +258,7 @@ Module CourtDocumentHub
 
     ''' <summary>
     ''' Opens the shared NETDATA connection, creating it on first use. The connection string is
-    ''' fixed at creation, so later changes to UseSqlServer, IsDebugMode or EnvironmentSuffix have
+    ''' fixed at creation, so later changes to UseSqlServer, IsDebugMode or ClientId have
     ''' no effect while NetDataConnection is set. Returns True only when the connection ends up
     ''' open; errors are logged and return False.
     ''' </summary>
@@ -267,10 +267,10 @@ Module CourtDocumentHub
             If NetDataConnection Is Nothing Then
                 Dim cnstr As String
                 ' In debug mode the SQL Server string is fixed in code instead of coming from the
-                ' INI settings; EnvironmentSuffix is still appended to the catalog name.
+                ' INI settings; ClientId is still appended to the catalog name.
                 If IsDebugMode Then
                     If UseSqlServer Then
-                        cnstr = "Provider=SQLNCLI11;SERVER=tcp:192.168.1.1\SQLEXPRESS2014,49682;Initial Catalog=NETDATA" & EnvironmentSuffix & ";DataTypeCompatibility=80;MARS Connection=True;User ID=db_user;Password=YOUR_PASSWORD;"
+                        cnstr = "Provider=SQLNCLI11;SERVER=tcp:192.168.1.1\SQLEXPRESS2014,49682;Initial Catalog=NETDATA" & ClientId & ";DataTypeCompatibility=80;MARS Connection=True;User ID=db_user;Password=YOUR_PASSWORD;"
                     Else
                         Dim physicalp As String = AppDirectory & "\NETDATA.mdb"
 
@@ -325,7 +325,7 @@ Module CourtDocumentHub
                 Dim cnstr As String
                 If IsDebugMode Then
                     If UseSqlServer Then
-                        cnstr = "Provider=SQLNCLI11;SERVER=tcp:192.168.1.1\SQLEXPRESS2014,49682;Initial Catalog=MDOCS" & EnvironmentSuffix & ";DataTypeCompatibility=80;MARS Connection=True;User ID=db_user;Password=YOUR_PASSWORD;"
+                        cnstr = "Provider=SQLNCLI11;SERVER=tcp:192.168.1.1\SQLEXPRESS2014,49682;Initial Catalog=MDOCS" & ClientId & ";DataTypeCompatibility=80;MARS Connection=True;User ID=db_user;Password=YOUR_PASSWORD;"
                     Else
                         Dim physicalp As String = AppDirectory & "\MDOCS.mdb"
 
@@ -373,7 +373,7 @@ Module CourtDocumentHub
                 Dim cnstr As String
                 If IsDebugMode Then
                     If UseSqlServer Then
-                        cnstr = "Provider=SQLNCLI11;SERVER=tcp:192.168.1.1\SQLEXPRESS2014,49682;Initial Catalog=OFFICE" & EnvironmentSuffix & ";DataTypeCompatibility=80;MARS Connection=True;User ID=db_user;Password=YOUR_PASSWORD;"
+                        cnstr = "Provider=SQLNCLI11;SERVER=tcp:192.168.1.1\SQLEXPRESS2014,49682;Initial Catalog=OFFICE" & ClientId & ";DataTypeCompatibility=80;MARS Connection=True;User ID=db_user;Password=YOUR_PASSWORD;"
                     Else
                         Dim physicalp As String = AppDirectory & "\OFFICE.mdb"
                         If File.Exists(physicalp) = False Then
@@ -418,7 +418,7 @@ Module CourtDocumentHub
                 Dim cnstr As String
                 If IsDebugMode Then
                     If UseSqlServer Then
-                        cnstr = "Provider=SQLNCLI11;SERVER=tcp:192.168.1.1\SQLEXPRESS2014,49682;Initial Catalog=PALACE" & EnvironmentSuffix & ";DataTypeCompatibility=80;MARS Connection=True;User ID=db_user;Password=YOUR_PASSWORD;"
+                        cnstr = "Provider=SQLNCLI11;SERVER=tcp:192.168.1.1\SQLEXPRESS2014,49682;Initial Catalog=PALACE" & ClientId & ";DataTypeCompatibility=80;MARS Connection=True;User ID=db_user;Password=YOUR_PASSWORD;"
                     Else
                         Dim physicalp As String = AppDirectory & "\PALACE.mdb"
 
@@ -977,7 +977,7 @@ Module CourtDocumentHub
 
     ''' <summary>
     ''' The file path is fixed, not relative to AppDirectory, and does not depend on UseSqlServer or
-    ''' EnvironmentSuffix.
+    ''' ClientId.
     ''' </summary>
     Public Function EnsureAnafaConnection() As Boolean
         Try
@@ -999,7 +999,7 @@ Module CourtDocumentHub
     End Function
 
     ''' <summary>
-    ''' Always SQL Server with a fixed string; the INI settings, UseSqlServer and EnvironmentSuffix
+    ''' Always SQL Server with a fixed string; the INI settings, UseSqlServer and ClientId
     ''' are not used.
     ''' </summary>
     Public Function EnsureMainConnection() As Boolean
@@ -1072,7 +1072,7 @@ Module CourtDocumentHub
     End Function
 
     ''' <summary>
-    ''' Builds an OLE DB connection string from the INI values. The catalog gets EnvironmentSuffix
+    ''' Builds an OLE DB connection string from the INI values. The catalog gets ClientId
     ''' appended: MDOCS with suffix _T becomes Database=MDOCS_T. Password is left out when empty.
     ''' </summary>
     Public Function BuildSqlServerConnectionString(ByVal catalog As String) As String
@@ -1080,7 +1080,7 @@ Module CourtDocumentHub
 
         cnstr = "Provider=" & IniProvider & ";"
         cnstr = cnstr & "SERVER=" & IniDataSource & ";"
-        cnstr = cnstr & "Database=" & catalog & EnvironmentSuffix & ";"
+        cnstr = cnstr & "Database=" & catalog & ClientId & ";"
         cnstr = cnstr & "MARS Connection=True;"
         cnstr = cnstr & "Connect Timeout=30;"
         cnstr = cnstr & "DataTypeCompatibility=80;"
@@ -1098,7 +1098,7 @@ Module CourtDocumentHub
         Dim cnstr As String = ""
 
         cnstr = "Data Source=" & IniDataSource & ";"
-        cnstr = cnstr & "Initial Catalog=" & catalog & EnvironmentSuffix & ";"
+        cnstr = cnstr & "Initial Catalog=" & catalog & ClientId & ";"
         cnstr = cnstr & "MARS Connection=True;"
         cnstr = cnstr & "Connect Timeout=30;"
         cnstr = cnstr & "DataTypeCompatibility=80;"
@@ -1845,11 +1845,11 @@ Module CourtDocumentHub
         Livel_Office_ID = CLng(AccessTime1.TotalSeconds)
 
         Dim ws As CalleRa.WSObj
-        If UserId = "" Or SmartCardNumber = "" Or SmartCardPassword = "" Then
+        If UserId = "" Or SmartCardPin = "" Or CertificateSerialNumber = "" Then
             MessageBox.Show("לא מוגדרים פרטי כרטיס חכם, תעודת זהות וססמא")
             Return False
         Else
-            ws = New CalleRa.WSObj(UserId, SmartCardNumber, SmartCardPassword)
+            ws = New CalleRa.WSObj(UserId, SmartCardPin, CertificateSerialNumber)
         End If
 
         If ws.IsGoodCert(Ferr) = False Then
@@ -2011,9 +2011,9 @@ Module CourtDocumentHub
                 EkfObj.Message
             End If
 
-            ' One file per day and EnvironmentSuffix, for example Log_dd-MM-yyyy_.txt when the
+            ' One file per day and ClientId, for example Log_dd-MM-yyyy_.txt when the
             ' suffix is empty.
-            Dim logFile As String = "Log_" & Date.Now.ToString("dd-MM-yyyy") & "_" & EnvironmentSuffix & ".txt"
+            Dim logFile As String = "Log_" & Date.Now.ToString("dd-MM-yyyy") & "_" & ClientId & ".txt"
             Dim path As String
             ' AppDirectory is set only in the form branch of Main. While it is Nothing, this
             ' folder becomes \ErrorLogs on the current drive.
