@@ -302,7 +302,7 @@ Namespace CertificateBinding
         End Function
 #End Region
 
-#Region "System Tables"
+#Region "Sittings"
         Public Function FetchSittingsByCaseId(responseXml As String, requestXml As String, ByRef succeeded As Boolean) As String
             Try
                 If Not ActiveCertificate Is Nothing Then
@@ -329,7 +329,7 @@ Namespace CertificateBinding
             Return responseXml
         End Function
 #End Region
-#Region "System Tables"
+#Region "Process List"
         Public Function FetchProcessList(responseXml As String, requestXml As String, ByRef succeeded As Boolean) As String
             Try
                 If Not ActiveCertificate Is Nothing Then

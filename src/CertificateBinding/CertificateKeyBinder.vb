@@ -1,5 +1,3 @@
-Imports System.Security
-
 Namespace CertificateBinding
 Module CertificateKeyBinder
     Public Sub BindPinToCertificate(ByVal certificate As System.Security.Cryptography.X509Certificates.X509Certificate2, ByVal pin As String)

@@ -272,18 +272,18 @@ Module CourtDocumentHub
                     If UseSqlServer Then
                         cnstr = "Provider=SQLNCLI11;SERVER=tcp:192.168.1.1\SQLEXPRESS2014,49682;Initial Catalog=NETDATA" & ClientId & ";DataTypeCompatibility=80;MARS Connection=True;User ID=db_user;Password=YOUR_PASSWORD;"
                     Else
-                        Dim physicalp As String = AppDirectory & "\NETDATA.mdb"
+                        Dim mdbPath As String = AppDirectory & "\NETDATA.mdb"
 
                         ' The Jet file must sit next to the executable. When it is missing, a
                         ' message is shown and no connection object is created, so the next call
                         ' checks again.
-                        If File.Exists(physicalp) = False Then
-                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & physicalp)
+                        If File.Exists(mdbPath) = False Then
+                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & mdbPath)
                             Return False
                         End If
                         ' Share Deny None lets other processes open the same .mdb file at the same
                         ' time.
-                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & physicalp & ";Persist Security Info=False;Mode= Share Deny None"
+                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mdbPath & ";Persist Security Info=False;Mode= Share Deny None"
                     End If
                 Else
                     If UseSqlServer Then
@@ -291,13 +291,13 @@ Module CourtDocumentHub
                         ' and user are empty in the built string.
                         cnstr = BuildSqlServerConnectionString("NETDATA")
                     Else
-                        Dim physicalp As String = AppDirectory & "\NETDATA.mdb"
+                        Dim mdbPath As String = AppDirectory & "\NETDATA.mdb"
 
-                        If File.Exists(physicalp) = False Then
-                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & physicalp)
+                        If File.Exists(mdbPath) = False Then
+                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & mdbPath)
                             Return False
                         End If
-                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & physicalp & ";Persist Security Info=False;Mode= Share Deny None"
+                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mdbPath & ";Persist Security Info=False;Mode= Share Deny None"
                     End If
                 End If
                 NetDataConnection = New OleDb.OleDbConnection(cnstr)
@@ -327,26 +327,26 @@ Module CourtDocumentHub
                     If UseSqlServer Then
                         cnstr = "Provider=SQLNCLI11;SERVER=tcp:192.168.1.1\SQLEXPRESS2014,49682;Initial Catalog=MDOCS" & ClientId & ";DataTypeCompatibility=80;MARS Connection=True;User ID=db_user;Password=YOUR_PASSWORD;"
                     Else
-                        Dim physicalp As String = AppDirectory & "\MDOCS.mdb"
+                        Dim mdbPath As String = AppDirectory & "\MDOCS.mdb"
 
-                        If File.Exists(physicalp) = False Then
-                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & physicalp)
+                        If File.Exists(mdbPath) = False Then
+                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & mdbPath)
                             Return False
                         End If
-                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & physicalp & ";Persist Security Info=False;Mode= Share Deny None"
+                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mdbPath & ";Persist Security Info=False;Mode= Share Deny None"
                     End If
                 Else
                     If UseSqlServer Then
                         cnstr = BuildSqlServerConnectionString("MDOCS")
                     Else
-                        Dim physicalp As String = AppDirectory & "\MDOCS.mdb"
+                        Dim mdbPath As String = AppDirectory & "\MDOCS.mdb"
 
-                        If File.Exists(physicalp) = False Then
-                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & physicalp)
+                        If File.Exists(mdbPath) = False Then
+                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & mdbPath)
                             Return False
                         End If
 
-                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & physicalp & ";Persist Security Info=False;Mode= Share Deny None"
+                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mdbPath & ";Persist Security Info=False;Mode= Share Deny None"
                     End If
                 End If
                 MdocsConnection = New OleDb.OleDbConnection(cnstr)
@@ -375,23 +375,23 @@ Module CourtDocumentHub
                     If UseSqlServer Then
                         cnstr = "Provider=SQLNCLI11;SERVER=tcp:192.168.1.1\SQLEXPRESS2014,49682;Initial Catalog=OFFICE" & ClientId & ";DataTypeCompatibility=80;MARS Connection=True;User ID=db_user;Password=YOUR_PASSWORD;"
                     Else
-                        Dim physicalp As String = AppDirectory & "\OFFICE.mdb"
-                        If File.Exists(physicalp) = False Then
-                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & physicalp)
+                        Dim mdbPath As String = AppDirectory & "\OFFICE.mdb"
+                        If File.Exists(mdbPath) = False Then
+                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & mdbPath)
                             Return False
                         End If
-                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & physicalp & ";Persist Security Info=False;Mode= Share Deny None"
+                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mdbPath & ";Persist Security Info=False;Mode= Share Deny None"
                     End If
                 Else
                     If UseSqlServer Then
                         cnstr = BuildSqlServerConnectionString("OFFICE")
                     Else
-                        Dim physicalp As String = AppDirectory & "\OFFICE.mdb"
-                        If File.Exists(physicalp) = False Then
-                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & physicalp)
+                        Dim mdbPath As String = AppDirectory & "\OFFICE.mdb"
+                        If File.Exists(mdbPath) = False Then
+                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & mdbPath)
                             Return False
                         End If
-                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & physicalp & ";Persist Security Info=False;Mode= Share Deny None"
+                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mdbPath & ";Persist Security Info=False;Mode= Share Deny None"
                     End If
                 End If
                 OfficeConnection = New OleDb.OleDbConnection(cnstr)
@@ -420,25 +420,25 @@ Module CourtDocumentHub
                     If UseSqlServer Then
                         cnstr = "Provider=SQLNCLI11;SERVER=tcp:192.168.1.1\SQLEXPRESS2014,49682;Initial Catalog=PALACE" & ClientId & ";DataTypeCompatibility=80;MARS Connection=True;User ID=db_user;Password=YOUR_PASSWORD;"
                     Else
-                        Dim physicalp As String = AppDirectory & "\PALACE.mdb"
+                        Dim mdbPath As String = AppDirectory & "\PALACE.mdb"
 
-                        If File.Exists(physicalp) = False Then
-                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & physicalp)
+                        If File.Exists(mdbPath) = False Then
+                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & mdbPath)
                             Return False
                         End If
-                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & physicalp & ";Persist Security Info=False;Mode= Share Deny None"
+                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mdbPath & ";Persist Security Info=False;Mode= Share Deny None"
                     End If
                 Else
                     If UseSqlServer Then
                         cnstr = BuildSqlServerConnectionString("PALACE")
                     Else
-                        Dim physicalp As String = AppDirectory & "\PALACE.mdb"
+                        Dim mdbPath As String = AppDirectory & "\PALACE.mdb"
 
-                        If File.Exists(physicalp) = False Then
-                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & physicalp)
+                        If File.Exists(mdbPath) = False Then
+                            MessageBox.Show("חסר קובץ נתונים הכרחי למערכת" & vbNewLine & mdbPath)
                             Return False
                         End If
-                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & physicalp & ";Persist Security Info=False;Mode= Share Deny None"
+                        cnstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mdbPath & ";Persist Security Info=False;Mode= Share Deny None"
                     End If
                 End If
                 PalaceConnection = New OleDb.OleDbConnection(cnstr)
@@ -917,21 +917,21 @@ Module CourtDocumentHub
     Public Function SetParameterValue(ByRef param As OleDb.OleDbParameter, ByVal ftype As Integer, ByVal pvalue As String) As Boolean
         Try
             Select Case ftype
-                Case 3, 4
+                Case VariableDatatypes.ENUMERATOR, VariableDatatypes.INTEGER
                     Dim aInt As Integer = 0
                     If Int32.TryParse(pvalue, aInt) Then
                         param.Value = Convert.ToInt32(pvalue)
                     Else
                         param.Value = 0
                     End If
-                Case 7
+                Case VariableDatatypes.DOUBLE
                     Dim aDouble As Double = 0
                     If Double.TryParse(pvalue, aDouble) Then
                         param.Value = Convert.ToDouble(pvalue)
                     Else
                         param.Value = 0
                     End If
-                Case 8 'DateTime
+                Case VariableDatatypes.DATETIME
                     Dim aDATE As DateTime
                     ' TryParse only decides whether the text is a date. The value itself is
                     ' rebuilt by GetDateFromString from fixed positions, so the text must use one
@@ -942,16 +942,16 @@ Module CourtDocumentHub
                     Else
                         param.Value = ""
                     End If
-                Case 1 'Boolean
+                Case VariableDatatypes.LOGICAL
                     Dim aBool As Boolean
                     If Boolean.TryParse(pvalue, aBool) Then
                         param.Value = Convert.ToBoolean(pvalue)
                     Else
                         param.Value = False
                     End If
-                Case 9
+                Case VariableDatatypes.FILE
                 Case Else
-                    param.Value = pvalue.ToString.Trim
+                    param.Value = pvalue.Trim
             End Select
 
             Return True
@@ -1366,7 +1366,7 @@ Module CourtDocumentHub
                 MessageBox.Show("חסר הקובץ : " & vbNewLine & AppDirectory & "\Pub\rt_PreviousCourt.Xml")
                 Return False
             End If
-            Dim ekf As String = ""
+            Dim caseTypeText As String = ""
 
             Dim X As XDocument = XDocument.Load(AppDirectory & "\Pub\rt_PreviousCourt.Xml")
             Dim root As XElement = X.Root
@@ -1398,10 +1398,10 @@ Module CourtDocumentHub
 
                 ' The reverse case-type map is keyed by the text before the first space of each
                 ' value. A repeated prefix skips only that row and logs it.
-                ekf = _e.Element("Value").Value
+                caseTypeText = _e.Element("Value").Value
                 Try
-                    Dim ekfarr() As String = Split(ekf, " ", -1, CompareMethod.Text)
-                    PreviousCaseTypeIds.Add(ekfarr(0).ToString.Trim, Convert.ToInt16(_e.Element("RowKey").Value))
+                    Dim caseTypeWords() As String = Split(caseTypeText, " ", -1, CompareMethod.Text)
+                    PreviousCaseTypeIds.Add(caseTypeWords(0).Trim, Convert.ToInt16(_e.Element("RowKey").Value))
                 Catch ex As Exception
                     LogError(ex)
                 End Try
@@ -1578,15 +1578,15 @@ Module CourtDocumentHub
 
     Public Sub SaveDocumentFilesFromXml(ByVal propertyResponseFile As String, ByVal DocumentID As String, ByVal CasePath As String, ByVal OverWriteExistingFile As Boolean)
         Dim xmldoc As XmlDocument = New XmlDocument
-        Dim xmlnd As XmlNodeList
-        Dim xmlnd1 As XmlNodeList
-        Dim i As Integer, ib As Integer
+        Dim documentNodes As XmlNodeList
+        Dim envelopeNodes As XmlNodeList
+        Dim i As Integer, envelopeIndex As Integer
 
-        Dim DocumentM0_E0_S0_F0 As String
-        Dim DocumentM0_E0_S1_F1 As String
+        Dim originName As String
+        Dim documentContent As String
         Dim extension As String
         Dim FileURL As String = ""
-        Dim DocumentID1 As String = ""
+        Dim currentDocumentId As String = ""
 
         Try
             Using fs As IO.FileStream = New IO.FileStream(propertyResponseFile, IO.FileMode.Open, IO.FileAccess.Read)
@@ -1596,32 +1596,31 @@ Module CourtDocumentHub
             LogError(ex, "SaveFilesFromXML - LineNo. 1517 " & propertyResponseFile)
         End Try
 
-        xmlnd1 = xmldoc.GetElementsByTagName("DocumentEnvelope")
-        xmlnd = xmldoc.GetElementsByTagName("Document")
+        envelopeNodes = xmldoc.GetElementsByTagName("DocumentEnvelope")
+        documentNodes = xmldoc.GetElementsByTagName("Document")
         Try
-            For i = 0 To xmlnd.Count - 1
-                DocumentID1 = xmlnd(i)("DocumentID").InnerText
-                FileURL = xmlnd(i)("FileURL").InnerText
+            For i = 0 To documentNodes.Count - 1
+                currentDocumentId = documentNodes(i)("DocumentID").InnerText
+                FileURL = documentNodes(i)("FileURL").InnerText
                 If Not Directory.Exists(CasePath) Then Directory.CreateDirectory(CasePath)
                 CasePath = CasePath & IIf(Right(CasePath, 1) = "\", "", "\")
-                For ib = 0 To xmlnd1.Count - 1
-                    DocumentM0_E0_S0_F0 = xmlnd1(ib).ChildNodes(0).ChildNodes(0).ChildNodes(3)("DocumentOriginName").InnerText
-                    extension = xmlnd1(ib).ChildNodes(0).ChildNodes(0).ChildNodes(3)("DocumentExtension").InnerText
-                    DocumentM0_E0_S1_F1 = ""
+                For envelopeIndex = 0 To envelopeNodes.Count - 1
+                    originName = envelopeNodes(envelopeIndex).ChildNodes(0).ChildNodes(0).ChildNodes(3)("DocumentOriginName").InnerText
+                    extension = envelopeNodes(envelopeIndex).ChildNodes(0).ChildNodes(0).ChildNodes(3)("DocumentExtension").InnerText
+                    documentContent = ""
                     Try
-                        DocumentM0_E0_S1_F1 = xmlnd1(ib).ChildNodes(0).ChildNodes(0).ChildNodes(3)("DocumentContent").InnerText
+                        documentContent = envelopeNodes(envelopeIndex).ChildNodes(0).ChildNodes(0).ChildNodes(3)("DocumentContent").InnerText
                     Catch ex As Exception
-                        LogError(ex, "SaveFilesFromXML - DocumentID : " & DocumentID1 & " LineNo. 1539 " & propertyResponseFile)
+                        LogError(ex, "SaveFilesFromXML - DocumentID : " & currentDocumentId & " LineNo. 1539 " & propertyResponseFile)
                     End Try
 
-                    DocumentM0_E0_S1_F1 = ""
-                    DocumentM0_E0_S1_F1 = Nothing
+                    documentContent = Nothing
 
                     Exit For
                 Next
             Next
-            xmlnd1 = Nothing
-            xmlnd = Nothing
+            envelopeNodes = Nothing
+            documentNodes = Nothing
         Catch ex As Exception
             LogError(ex)
         End Try
@@ -1715,7 +1714,6 @@ Module CourtDocumentHub
             If File.Exists(FullFileName) AndAlso IsPlainFileName(StrDocumentID & "." & StrExtension) Then
                 ' CasePath is joined directly to the name, so it must end with a backslash.
                 If SaveAsFile(FullFileName, CasePath & StrDocumentID & "." & StrExtension, OverWriteExistingFile) Then
-                    SaveDocumentFromXmlStream = True
                     Return True
                 Else
                     Return False
@@ -1764,7 +1762,6 @@ Module CourtDocumentHub
                 End If
             End If
             If File.Exists(SaveAsNewName) Then
-                SaveAsFile = True
                 Return True
             Else
                 Return False
@@ -1834,15 +1831,15 @@ Module CourtDocumentHub
     ''' </summary>
     Public Function FetchCaseSubmissionsWithCard() As Boolean
         Dim Ferr As String = ""
-        Dim Livel_Office_ID As Long
-        Dim AccessTime0 As Date = #1/1/2015#
-        Dim AccessTime2 As Date = Date.Now
+        Dim requestStamp As Long
+        Dim baseDate As Date = #1/1/2015#
+        Dim currentTime As Date = Date.Now
         ' Whole seconds since a fixed start date, used as a file name prefix: a call 90 seconds
         ' after it names the file 90_1_ followed by the case. Two calls in the same second for one
         ' case write the same file.
-        Dim AccessTime3 As Long = AccessTime2.Ticks - AccessTime0.Ticks
-        Dim AccessTime1 As TimeSpan = New TimeSpan(AccessTime3)
-        Livel_Office_ID = CLng(AccessTime1.TotalSeconds)
+        Dim elapsedTicks As Long = currentTime.Ticks - baseDate.Ticks
+        Dim elapsed As TimeSpan = New TimeSpan(elapsedTicks)
+        requestStamp = CLng(elapsed.TotalSeconds)
 
         Dim ws As CalleRa.WSObj
         If UserId = "" Or SmartCardPin = "" Or CertificateSerialNumber = "" Then
@@ -1888,13 +1885,13 @@ Module CourtDocumentHub
             Return False
         End If
 
-        Dim str As String = BuildRequestHeaderXml("1", UserId, MetNumber)
-        Dim ResponseHeader As String = "<?xml version=""1.0"" encoding=""utf-8""?>"
-        ResponseHeader = ResponseHeader & "<GetSubbmissionsByCase>"
-        ResponseHeader = ResponseHeader & str
-        ResponseHeader = ResponseHeader & "</GetSubbmissionsByCase>"
+        Dim headerXml As String = BuildRequestHeaderXml("1", UserId, MetNumber)
+        Dim requestXml As String = "<?xml version=""1.0"" encoding=""utf-8""?>"
+        requestXml = requestXml & "<GetSubbmissionsByCase>"
+        requestXml = requestXml & headerXml
+        requestXml = requestXml & "</GetSubbmissionsByCase>"
         Dim GoodResponse As Boolean
-        Dim RetXmlString As String = ws.WSGetCaseSubmission("", ResponseHeader, GoodResponse)
+        Dim RetXmlString As String = ws.WSGetCaseSubmission("", requestXml, GoodResponse)
         If GoodResponse = False Then
             MessageBox.Show(RetXmlString & vbNewLine & "יתכן שהכרטיס החכם אינו בתוקף או אינו מורשה בתיק" & vbNewLine & "או שאתר נט המשפט אינו זמין")
             ws = Nothing
@@ -1907,7 +1904,7 @@ Module CourtDocumentHub
 
         ' Hyphens in the case number become underscores: case 1-10-1234-05-18 gives a name ending
         ' in _1_1_10_1234_05_18.Xml.
-        Dim FileNameToSave As String = CaseDataPath & Livel_Office_ID & "_1_" & Replace(MetNumber, "-", "_") & ".Xml"
+        Dim FileNameToSave As String = CaseDataPath & requestStamp & "_1_" & Replace(MetNumber, "-", "_") & ".Xml"
         If GoodResponse Then
             Dim fileData As New XmlDocument()
             ' LoadXml raises on text that is not XML, and that is not caught here. The response is
@@ -1997,18 +1994,18 @@ Module CourtDocumentHub
     ''' Appends the message to a daily log file under AppDirectory\ErrorLogs. Errors while logging
     ''' are shown in a message box instead of being raised.
     ''' </summary>
-    Public Sub LogError(ByVal EkfObj As Exception, Optional ByVal caller As String = "")
+    Public Sub LogError(ByVal exception As Exception, Optional ByVal caller As String = "")
         Try
             ' Frame 1 is the method that called LogError, which may differ from the method where
             ' the exception was thrown.
             Dim st As StackFrame = New StackFrame(1)
             Dim methodName As String = st.GetMethod().Name
             Dim logstring As String = ""
-            If EkfObj Is Nothing Then
+            If exception Is Nothing Then
                 logstring = caller & CStr(IIf(caller <> "", vbNewLine, "")) & methodName & vbNewLine & LogTag
             Else
-                logstring = caller & CStr(IIf(caller <> "", vbNewLine, "")) & methodName & vbNewLine & LogTag & vbNewLine & EkfObj.StackTrace & vbNewLine &
-                EkfObj.Message
+                logstring = caller & CStr(IIf(caller <> "", vbNewLine, "")) & methodName & vbNewLine & LogTag & vbNewLine & exception.StackTrace & vbNewLine &
+                exception.Message
             End If
 
             ' One file per day and ClientId, for example Log_dd-MM-yyyy_.txt when the
@@ -2052,12 +2049,12 @@ Module CourtDocumentHub
     ''' ResponseHeader counts as success; an unreadable file is logged and counts as failure.
     ''' </summary>
     Public Function IsResponseSuccessful(ByVal FullFileName As String, ByRef ErrDesc As String) As Boolean
-        Dim iCount As Integer = 0
+        Dim fieldsRead As Integer = 0
         Dim fs As FileStream = Nothing
         Try
-            Dim rq_id As String = ""
-            Dim rs_id As String = ""
-            Dim rss_id As String = ""
+            Dim requestId As String = ""
+            Dim messageId As String = ""
+            Dim messageDescription As String = ""
 
             fs = New FileStream(FullFileName, FileMode.Open, FileAccess.Read)
             Dim reader As XmlReader = Nothing
@@ -2066,17 +2063,17 @@ Module CourtDocumentHub
             reader.ReadToFollowing("ResponseHeader")
             reader.ReadSubtree()
             ' Stops after three matching elements, so only the first occurrence of each is used.
-            Do While (reader.Read() And iCount < 3)
+            Do While (reader.Read() And fieldsRead < 3)
                 Select Case reader.Name
                     Case "RequestId"
-                        rq_id = reader.ReadString()
-                        iCount = iCount + 1
+                        requestId = reader.ReadString()
+                        fieldsRead = fieldsRead + 1
                     Case "MessageId"
-                        rs_id = reader.ReadString()
-                        iCount = iCount + 1
+                        messageId = reader.ReadString()
+                        fieldsRead = fieldsRead + 1
                     Case "MessageDesc"
-                        rss_id = reader.ReadString()
-                        iCount = iCount + 1
+                        messageDescription = reader.ReadString()
+                        fieldsRead = fieldsRead + 1
                 End Select
             Loop
 
@@ -2084,9 +2081,9 @@ Module CourtDocumentHub
             fs = Nothing
             reader = Nothing
 
-            If rs_id <> "" Or rss_id <> "" Then
-                If rs_id <> "1868" Then
-                    ErrDesc = rs_id & " - " & rss_id
+            If messageId <> "" Or messageDescription <> "" Then
+                If messageId <> "1868" Then
+                    ErrDesc = messageId & " - " & messageDescription
                 End If
                 Return False
             End If
@@ -2106,115 +2103,113 @@ Module CourtDocumentHub
     ''' </summary>
     Public Function GetDocumentIdsFromXml(ByVal FullFileName As String, ByVal srchVal As String) As List(Of String)
         Try
-            Dim ekfDoc As New XmlDocument
-            Dim Ekfkoc As XmlNodeList
-            Dim ekf As String
+            Dim responseDoc As New XmlDocument
+            Dim sectionNodes As XmlNodeList
+            Dim documentId As String
             Dim RetList As List(Of String) = Nothing
             Dim i As Integer = 0
             Using fs As New FileStream(FullFileName, FileMode.Open, FileAccess.Read)
-                ekfDoc.Load(fs)
+                responseDoc.Load(fs)
             End Using
-            Dim Tagz As String
-            Tagz = srchVal
-            Select Case Tagz
+            Select Case srchVal
                 ' Activity ids come from SubmissionTaskDocumentID inside Document elements; the
                 ' other sections read DocumentID from elements named after the section.
                 Case "Activity"
-                    Ekfkoc = ekfDoc.GetElementsByTagName("Document")
-                    If Ekfkoc.Count > 0 Then
-                        For i = 0 To Ekfkoc.Count - 1
-                            ekf = ""
+                    sectionNodes = responseDoc.GetElementsByTagName("Document")
+                    If sectionNodes.Count > 0 Then
+                        For i = 0 To sectionNodes.Count - 1
+                            documentId = ""
                             ' An element without the id child is logged and skipped.
                             Try
-                                ekf = Ekfkoc(i)("SubmissionTaskDocumentID").InnerText.ToString.Trim
+                                documentId = sectionNodes(i)("SubmissionTaskDocumentID").InnerText.Trim
                             Catch ex As Exception
                                 LogError(ex)
                             End Try
 
-                            If ekf <> "" Then
+                            If documentId <> "" Then
                                 If RetList Is Nothing Then
                                     RetList = New List(Of String)
                                 End If
-                                RetList.Add(ekf)
+                                RetList.Add(documentId)
                             End If
                         Next
                     End If
                 Case "Decision"
-                    Ekfkoc = ekfDoc.GetElementsByTagName("Decision")
-                    For Each element As XmlElement In Ekfkoc
-                        ekf = ""
+                    sectionNodes = responseDoc.GetElementsByTagName("Decision")
+                    For Each element As XmlElement In sectionNodes
+                        documentId = ""
                         Try
-                            ekf = element("DocumentID").InnerText.ToString.Trim
+                            documentId = element("DocumentID").InnerText.Trim
                         Catch ex As Exception
                             LogError(ex)
                         End Try
 
-                        If ekf <> "" Then
+                        If documentId <> "" Then
                             If RetList Is Nothing Then
                                 RetList = New List(Of String)
                             End If
-                            RetList.Add(ekf)
+                            RetList.Add(documentId)
                         End If
                     Next
                 Case "Plea"
-                    Ekfkoc = ekfDoc.GetElementsByTagName("Plea")
-                    If Ekfkoc.Count > 0 Then
-                        For i = 0 To Ekfkoc.Count - 1
-                            ekf = ""
+                    sectionNodes = responseDoc.GetElementsByTagName("Plea")
+                    If sectionNodes.Count > 0 Then
+                        For i = 0 To sectionNodes.Count - 1
+                            documentId = ""
                             Try
-                                ekf = Ekfkoc(i)("DocumentID").InnerText.ToString.Trim
+                                documentId = sectionNodes(i)("DocumentID").InnerText.Trim
                             Catch ex As Exception
                                 LogError(ex)
                             End Try
 
-                            If ekf <> "" Then
+                            If documentId <> "" Then
                                 If RetList Is Nothing Then
                                     RetList = New List(Of String)
                                 End If
-                                RetList.Add(ekf)
+                                RetList.Add(documentId)
                             End If
                         Next
                     End If
                 Case "EntityData"
-                    Ekfkoc = ekfDoc.GetElementsByTagName("EntityData")
-                    If Ekfkoc.Count > 0 Then
-                        For i = 0 To Ekfkoc.Count - 1
-                            ekf = ""
+                    sectionNodes = responseDoc.GetElementsByTagName("EntityData")
+                    If sectionNodes.Count > 0 Then
+                        For i = 0 To sectionNodes.Count - 1
+                            documentId = ""
                             Try
-                                ekf = Ekfkoc(i)("DocumentID").InnerText.ToString.Trim
+                                documentId = sectionNodes(i)("DocumentID").InnerText.Trim
                             Catch ex As Exception
                                 LogError(ex)
                             End Try
 
-                            If ekf <> "" Then
+                            If documentId <> "" Then
                                 If RetList Is Nothing Then
                                     RetList = New List(Of String)
                                 End If
-                                RetList.Add(ekf)
+                                RetList.Add(documentId)
                             End If
                         Next
                     End If
                 Case "Protocol"
-                    Ekfkoc = ekfDoc.GetElementsByTagName("Protocol")
-                    For Each element As XmlElement In Ekfkoc
-                        ekf = ""
+                    sectionNodes = responseDoc.GetElementsByTagName("Protocol")
+                    For Each element As XmlElement In sectionNodes
+                        documentId = ""
                         Try
-                            ekf = element("DocumentID").InnerText.ToString.Trim
+                            documentId = element("DocumentID").InnerText.Trim
                         Catch ex As Exception
                             LogError(ex)
                         End Try
 
-                        If ekf <> "" Then
+                        If documentId <> "" Then
                             If RetList Is Nothing Then
                                 RetList = New List(Of String)
                             End If
-                            RetList.Add(ekf)
+                            RetList.Add(documentId)
                         End If
                     Next
             End Select
 
-            ekfDoc = Nothing
-            Ekfkoc = Nothing
+            responseDoc = Nothing
+            sectionNodes = Nothing
             Return RetList
         Catch ex As Exception
             LogError(ex)
@@ -2229,7 +2224,7 @@ Module CourtDocumentHub
     Public Function BuildRequestHeaderXml(ByVal rq_Id As String, ByVal LawyerID As String, ByVal MetNumber As String) As String
         ' A conversion error shows a message, and execution resumes with the next statement, so
         ' the returned XML may be incomplete instead of an error being raised.
-        On Error GoTo EkfErr
+        On Error GoTo HandleError
         Dim RetStr As String = "<RequestHeader>"
 
         RetStr = RetStr & "<RequestId>" & rq_Id & "</RequestId>"
@@ -2294,7 +2289,7 @@ Module CourtDocumentHub
 
         BuildRequestHeaderXml = RetStr
         Exit Function
-EkfErr:
+HandleError:
         MessageBox.Show(Err.Number & "-" & Erl() & "-GetHeaderRequest-" & Err.Description)
         Resume Next
     End Function

@@ -23,11 +23,11 @@ Namespace CertificateBinding
                 Case "-Convert"
                     Return LegacyDocConverter.ConvertFolder(args(2))
                 Case "-ExportToPdfOnly"
-                    Dim l_Path As String = ""
+                    Dim exeFolder As String = ""
                     ' DirectoryName has no trailing separator, so args(2) must begin with one:
                     ' "\job.ini" gives "<exe folder>\job.ini".
-                    l_Path = New System.IO.FileInfo(System.Windows.Forms.Application.ExecutablePath).DirectoryName
-                    ConvertRichTextToPdf(l_Path & args(2))
+                    exeFolder = New System.IO.FileInfo(System.Windows.Forms.Application.ExecutablePath).DirectoryName
+                    ExportIniJobToPdf(exeFolder & args(2))
                 Case "-ExportToPdf"
                     ExportDocumentToPdf(args(2), args(3), False, True, False)
                 Case "-ConvertOne"
@@ -210,7 +210,7 @@ Namespace CertificateBinding
                 Return False
             End Try
         End Function
-        Public Function ConvertRichTextToPdf(ByVal jobIniPath As String) As Boolean
+        Public Function ExportIniJobToPdf(ByVal jobIniPath As String) As Boolean
             Try
                 If IO.File.Exists(jobIniPath) = False Then
                     System.Windows.Forms.MessageBox.Show("חסר הקובץ" & vbCrLf & jobIniPath)

@@ -11,11 +11,9 @@ Module DocumentSigner
         Try
             Dim pdfPath As String
             Dim signedPath As String
-            Dim spareText As String
 
             pdfPath = ""
             signedPath = ""
-            spareText = ""
             If System.IO.File.Exists(sourceFile) = False Then
                 SignFile = ""
                 Exit Function
@@ -30,7 +28,6 @@ Module DocumentSigner
             pdfPath = sourceFile
             signedPath = targetFile
 
-            Dim sparePath As String = ""
             Dim xmlDoc As New XmlDocument
             ' Whitespace is kept so the digest over the loaded nodes does not change when the file
             ' is saved and read back.
@@ -155,10 +152,7 @@ Module DocumentSigner
                 fileStream.Read(fileBytes, 0, fileBytes.Length)
             End Using
 
-            Dim encoding As New System.Text.UnicodeEncoding
-
-            Dim base64 As String = Convert.ToBase64String(fileBytes)
-            Return base64
+            Return Convert.ToBase64String(fileBytes)
 
         Catch ex As Exception
             MsgBox("GetFileInBase64-" & Err.Erl.ToString & "-" & ex.Message)

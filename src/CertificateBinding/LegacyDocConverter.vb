@@ -1,15 +1,15 @@
 Imports Microsoft.Office.Interop
 Namespace CertificateBinding
 Module LegacyDocConverter
-    Public Function ConvertFolder(ByVal sPath As String) As Integer
-        Dim iRc As Integer = 0
+    Public Function ConvertFolder(ByVal folderPath As String) As Integer
+        Dim convertedCount As Integer = 0
         Try
-            If Not IO.Directory.Exists(sPath) Then Return iRc
+            If Not IO.Directory.Exists(folderPath) Then Return convertedCount
             Dim oApp As New Word.Application
             Dim doc As Word.Document
             ' SaveAs takes Object arguments, so the format and paths are held as Object.
             Dim oFormat As Object = Word.WdSaveFormat.wdFormatXMLDocument
-            Dim oDir = New IO.DirectoryInfo(sPath)
+            Dim oDir = New IO.DirectoryInfo(folderPath)
             Try
                 For Each oFile In oDir.GetFiles("*.doc", IO.SearchOption.AllDirectories)
                     ' GetFiles with a three-letter pattern also returns longer extensions such as
@@ -18,16 +18,16 @@ Module LegacyDocConverter
                         ' A .doc whose .docx already exists is skipped and not counted, so the
                         ' result counts only new conversions.
                         If Not IO.File.Exists(IO.Path.ChangeExtension(oFile.FullName, ".docx")) Then
-                            Dim temp As Object = oFile.FullName
-                            Dim temp1 As Object = IO.Path.ChangeExtension(oFile.FullName, ".docx")
-                            doc = oApp.Documents.Open(temp)
+                            Dim sourceArg As Object = oFile.FullName
+                            Dim targetArg As Object = IO.Path.ChangeExtension(oFile.FullName, ".docx")
+                            doc = oApp.Documents.Open(sourceArg)
                             ' Upgrades the document out of compatibility mode before it is saved
                             ' as .docx.
                             doc.Convert()
-                            doc.SaveAs(temp1, oFormat)
+                            doc.SaveAs(targetArg, oFormat)
                             doc.Close()
                             doc = Nothing
-                            iRc += 1
+                            convertedCount += 1
                         End If
 
                     End If
@@ -35,14 +35,14 @@ Module LegacyDocConverter
                 ' Word is quit on both success and failure so no Word process is left running.
                 If oApp IsNot Nothing Then oApp.Quit()
                 oApp = Nothing
-                Return iRc
+                Return convertedCount
             Catch ex As Exception
                 ' A document left open by a failed Convert or SaveAs is closed unsaved first.
                 If doc IsNot Nothing Then doc.Close(False)
                 If oApp IsNot Nothing Then oApp.Quit()
                 oApp = Nothing
                 ' On a failure midway, the count of files converted so far is returned.
-                Return iRc
+                Return convertedCount
             End Try
 
         Catch ex As Exception
@@ -80,11 +80,11 @@ Module LegacyDocConverter
                 If oFile.Extension.ToLower = ".doc" Then
                     ' A source that is not .doc still returns True without converting.
                     If Not IO.File.Exists(targetPath) Then
-                        Dim temp As Object = oFile.FullName
-                        Dim temp1 As Object = targetPath
-                        doc = oApp.Documents.Open(temp)
+                        Dim sourceArg As Object = oFile.FullName
+                        Dim targetArg As Object = targetPath
+                        doc = oApp.Documents.Open(sourceArg)
                         doc.Convert()
-                        doc.SaveAs(temp1, oFormat)
+                        doc.SaveAs(targetArg, oFormat)
                         doc.Close()
                         doc = Nothing
                     End If
