@@ -245,7 +245,7 @@ Public Class DocsPad
         End If
     End Sub
 
-    Private Sub btnCancel_click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub CancelScan(ByVal sender As Object, ByVal e As EventArgs)
         If bgWorker.WorkerSupportsCancellation Then
             ' CancelAsync only sets CancellationPending. The scan stops at its next check in
             ' IterateLocation.
@@ -572,10 +572,10 @@ Public Class DocsPad
         RefreshGrid(CStr(GridView2.GetRowCellValue(e.FocusedRowHandle, "LakNum")), CStr(GridView2.GetRowCellValue(e.FocusedRowHandle, "Sug")), CInt(GridView2.GetRowCellValue(e.FocusedRowHandle, "Tik_Id")), CStr(GridView2.GetRowCellValue(e.FocusedRowHandle, "Tik")))
     End Sub
     ''' <summary>
-    ''' The designer click is routed here, and the work is done in btnCancel_click.
+    ''' The designer click is routed here, and the work is done in CancelScan.
     ''' </summary>
-    Private Sub btnCancel_Click_1(sender As Object, e As EventArgs) Handles btnCancel.Click
-        btnCancel_click(sender, e)
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+        CancelScan(sender, e)
     End Sub
 End Class
 End Namespace

@@ -278,8 +278,8 @@ Public Class LoginForm
 
 
     Private Sub LoginForm_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
-        Using dashedPen As New Pen(Color.Gold, 2)
-            e.Graphics.DrawRectangle(dashedPen, 0, 0, Me.Width - 1, Me.Height - 1)
+        Using borderPen As New Pen(Color.Gold, 2)
+            e.Graphics.DrawRectangle(borderPen, 0, 0, Me.Width - 1, Me.Height - 1)
         End Using
     End Sub
 

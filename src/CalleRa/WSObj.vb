@@ -16,13 +16,13 @@ Namespace CalleRa
 ''' </summary>
 Public Class WSObj : Implements IDisposable
     ''' <summary>
-    ''' t is searched for in certificate subjects, p is bound to the card as its PIN, and s must
-    ''' equal the certificate serial.
+    ''' idNumber is searched for in certificate subjects, pin is bound to the card as its PIN, and
+    ''' certificateSerial must equal the certificate serial.
     ''' </summary>
-    Public Sub New(t As String, p As String, s As String)
-        GlobIDNum = t
-        Password = p
-        SerialNumber = s
+    Public Sub New(idNumber As String, pin As String, certificateSerial As String)
+        GlobIDNum = idNumber
+        Password = pin
+        SerialNumber = certificateSerial
     End Sub
     Public Property GlobIDNum As String
     Public Property Password As String

@@ -159,7 +159,7 @@ Partial Public Class XtraForm1
 					If Not CourtDocumentHub.IsResponseSuccessful(xml_str_result, LastExcMessage) Then
 						If LastExcMessage <> "" Then str = "Activity" + "-" + LastExcMessage
 					Else
-						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Activity", IsOverwrite, worker, e)
+						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Activity", IsOverwrite, worker, e)
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Activity")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
@@ -203,7 +203,7 @@ Partial Public Class XtraForm1
 						' step name prefix. The final update stores str.
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Decision" & "-" & LastExcMessage
 					Else
-						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Decision", IsOverwrite, worker, e)
+						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Decision", IsOverwrite, worker, e)
 						strDocs = ""
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Decision")
 						If ListDocs IsNot Nothing Then
@@ -244,7 +244,7 @@ Partial Public Class XtraForm1
 					If Not CourtDocumentHub.IsResponseSuccessful(xml_str_result, LastExcMessage) Then
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Data" & "-" & LastExcMessage
 					Else
-						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Data", IsOverwrite, worker, e)
+						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Data", IsOverwrite, worker, e)
 						strDocs = ""
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Data")
 						If ListDocs IsNot Nothing Then
@@ -283,7 +283,7 @@ Partial Public Class XtraForm1
 					If Not CourtDocumentHub.IsResponseSuccessful(xml_str_result, LastExcMessage) Then
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Plea" & "-" & LastExcMessage
 					Else
-						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Plea", IsOverwrite, worker, e)
+						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Plea", IsOverwrite, worker, e)
 						strDocs = ""
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Plea")
 						If ListDocs IsNot Nothing Then
@@ -322,7 +322,7 @@ Partial Public Class XtraForm1
 					If Not CourtDocumentHub.IsResponseSuccessful(xml_str_result, LastExcMessage) Then
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "EntityData" & "-" & LastExcMessage
 					Else
-						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "EntityData", IsOverwrite, worker, e)
+						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "EntityData", IsOverwrite, worker, e)
 						strDocs = ""
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "EntityData")
 						If ListDocs IsNot Nothing Then
@@ -363,7 +363,7 @@ Partial Public Class XtraForm1
 					Else
 						' Sittings are always saved with overwrite True, whatever IsOverwrite
 						' says, and no documents are downloaded for them.
-						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Sitting", True, worker, e)
+						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Sitting", True, worker, e)
 					End If
 				Else
 
@@ -391,7 +391,7 @@ Partial Public Class XtraForm1
 					If Not CourtDocumentHub.IsResponseSuccessful(xml_str_result, LastExcMessage) Then
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Protocol" & "-" & LastExcMessage
 					Else
-						SaveXmlDataToDatabase3(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Protocol", IsOverwrite, worker, e)
+						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Protocol", IsOverwrite, worker, e)
 						strDocs = ""
 						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Protocol")
 						If ListDocs IsNot Nothing Then

@@ -23,11 +23,11 @@ Partial Public Class XtraForm1
 
         Dim mNetmTikNum As String
         Dim ItemText As String
-        Dim SittingPahseName As String
+        Dim sittingTypeName As String
         Dim SittingStatusName As String
-        Dim PlayName As String
+        Dim roleName As String
         Dim StatusString As String
-        Dim So4 As String
+        Dim partyAlias As String
 
         Dim mChildNode As TreeListNode = Nothing
         Dim ReadTable As OleDbDataReader = Nothing
@@ -56,23 +56,23 @@ Partial Public Class XtraForm1
                 If mNetmTikNum = "" Then
                     mNetmTikNum = mCaseDisplayIdentifier
                 End If
-                Dim SittDT As OleDbDataReader =
+                Dim caseReader As OleDbDataReader =
                         CourtDocumentHub.ExecuteReaderQuery("SELECT * FROM CaseIdentification WHERE [CaseDisplayIdentifier]='" &
                                                    SqlCaseIdentifier & "'")
 
-                If SittDT.HasRows Then
-                    SittDT.Read()
-                    If IsDBNull(SittDT.GetValue(SittDT.GetOrdinal("LastImport"))) Then
+                If caseReader.HasRows Then
+                    caseReader.Read()
+                    If IsDBNull(caseReader.GetValue(caseReader.GetOrdinal("LastImport"))) Then
                         StatusString = "עדכון אחרון מיום : אין נתון"
 
                     Else
 
                         ' Any date before 1 Jan 2000, for example 01-01-1900, gets the same "no
                         ' data" text as a null LastImport.
-                        If (CType(SittDT.GetValue(SittDT.GetOrdinal("LastImport")), Date)) < DateSerial(2000, 1, 1) Then
+                        If (CType(caseReader.GetValue(caseReader.GetOrdinal("LastImport")), Date)) < DateSerial(2000, 1, 1) Then
                             StatusString = "עדכון אחרון מיום : אין נתון"
                         Else
-                            StatusString = "עדכון אחרון מיום : " & SittDT.GetValue(SittDT.GetOrdinal("LastImport"))
+                            StatusString = "עדכון אחרון מיום : " & caseReader.GetValue(caseReader.GetOrdinal("LastImport"))
                         End If
 
 
@@ -80,7 +80,7 @@ Partial Public Class XtraForm1
                 End If
                 ' Each reader is closed before the next query opens, so only one reader is ever
                 ' open at a time in this method.
-                CourtDocumentHub.CloseObject(SittDT)
+                CourtDocumentHub.CloseObject(caseReader)
                 LTikNum.Text = mNetmTikNum
             Else
                 Exit Sub
@@ -93,29 +93,29 @@ Partial Public Class XtraForm1
 
                         ' The loops run backwards because removing a node shifts the later indices
                         ' down. A forward loop would skip every second child.
-                        For i As Integer = _treeNode1.Nodes.Count - 1 To 0 Step -1
-                            _treeNode1.Nodes(i).Remove()
+                        For i As Integer = _hearingsNode.Nodes.Count - 1 To 0 Step -1
+                            _hearingsNode.Nodes(i).Remove()
                         Next
-                        For i As Integer = _treeNode2.Nodes.Count - 1 To 0 Step -1
-                            _treeNode2.Nodes(i).Remove()
+                        For i As Integer = _partiesNode.Nodes.Count - 1 To 0 Step -1
+                            _partiesNode.Nodes(i).Remove()
                         Next
-                        For i As Integer = _treeNode3.Nodes.Count - 1 To 0 Step -1
-                            _treeNode3.Nodes(i).Remove()
+                        For i As Integer = _pleadingsNode.Nodes.Count - 1 To 0 Step -1
+                            _pleadingsNode.Nodes(i).Remove()
                         Next
-                        For i As Integer = _treeNode4.Nodes.Count - 1 To 0 Step -1
-                            _treeNode4.Nodes(i).Remove()
+                        For i As Integer = _documentsByDayNode.Nodes.Count - 1 To 0 Step -1
+                            _documentsByDayNode.Nodes(i).Remove()
                         Next
-                        For i As Integer = _treeNode5.Nodes.Count - 1 To 0 Step -1
-                            _treeNode5.Nodes(i).Remove()
+                        For i As Integer = _decisionsNode.Nodes.Count - 1 To 0 Step -1
+                            _decisionsNode.Nodes(i).Remove()
                         Next
-                        For i As Integer = _treeNode6.Nodes.Count - 1 To 0 Step -1
-                            _treeNode6.Nodes(i).Remove()
+                        For i As Integer = _proceedingsNode.Nodes.Count - 1 To 0 Step -1
+                            _proceedingsNode.Nodes(i).Remove()
                         Next
-                        For i As Integer = _treeNode7.Nodes.Count - 1 To 0 Step -1
-                            _treeNode7.Nodes(i).Remove()
+                        For i As Integer = _activitiesNode.Nodes.Count - 1 To 0 Step -1
+                            _activitiesNode.Nodes(i).Remove()
                         Next
-                        For i As Integer = _treeNode8.Nodes.Count - 1 To 0 Step -1
-                            _treeNode8.Nodes(i).Remove()
+                        For i As Integer = _protocolsNode.Nodes.Count - 1 To 0 Step -1
+                            _protocolsNode.Nodes(i).Remove()
                         Next
                         TreeList1.EndDelete()
                     Catch ex As Exception
@@ -132,60 +132,60 @@ Partial Public Class XtraForm1
             End Try
 
             ' The order of these AppendNode calls fixes the display order of the groups. The fill
-            ' order below differs: pleadings (_treeNode3) are loaded after activities but still
+            ' order below differs: pleadings (_pleadingsNode) are loaded after activities but still
             ' appear third. Group nodes use image index 3.
-            If _treeNode1 Is Nothing Then
-                _treeNode1 = TreeList1.AppendNode(vbObject, 9)
-                _treeNode1.ImageIndex = 3
-                _treeNode1.SelectImageIndex = 3
-                _treeNode1.SetValue("name", "מועדי דיונים")
+            If _hearingsNode Is Nothing Then
+                _hearingsNode = TreeList1.AppendNode(vbObject, 9)
+                _hearingsNode.ImageIndex = 3
+                _hearingsNode.SelectImageIndex = 3
+                _hearingsNode.SetValue("name", "מועדי דיונים")
             End If
 
-            If _treeNode2 Is Nothing Then
-                _treeNode2 = TreeList1.AppendNode(vbObject, 9)
-                _treeNode2.ImageIndex = 3
-                _treeNode2.SelectImageIndex = 3
-                _treeNode2.SetValue("name", "הצדדים בתיק")
+            If _partiesNode Is Nothing Then
+                _partiesNode = TreeList1.AppendNode(vbObject, 9)
+                _partiesNode.ImageIndex = 3
+                _partiesNode.SelectImageIndex = 3
+                _partiesNode.SetValue("name", "הצדדים בתיק")
             End If
 
-            If _treeNode3 Is Nothing Then
-                _treeNode3 = TreeList1.AppendNode(vbObject, 9)
-                _treeNode3.ImageIndex = 3
-                _treeNode3.SelectImageIndex = 3
-                _treeNode3.SetValue("name", "כתבי טענות")
+            If _pleadingsNode Is Nothing Then
+                _pleadingsNode = TreeList1.AppendNode(vbObject, 9)
+                _pleadingsNode.ImageIndex = 3
+                _pleadingsNode.SelectImageIndex = 3
+                _pleadingsNode.SetValue("name", "כתבי טענות")
             End If
 
-            If _treeNode4 Is Nothing Then
-                _treeNode4 = TreeList1.AppendNode(vbObject, 9)
-                _treeNode4.ImageIndex = 3
-                _treeNode4.SelectImageIndex = 3
-                _treeNode4.SetValue("name", "מסמכי התיק - לפי יום הגשה")
+            If _documentsByDayNode Is Nothing Then
+                _documentsByDayNode = TreeList1.AppendNode(vbObject, 9)
+                _documentsByDayNode.ImageIndex = 3
+                _documentsByDayNode.SelectImageIndex = 3
+                _documentsByDayNode.SetValue("name", "מסמכי התיק - לפי יום הגשה")
             End If
-            If _treeNode5 Is Nothing Then
-                _treeNode5 = TreeList1.AppendNode(vbObject, 9)
-                _treeNode5.ImageIndex = 3
-                _treeNode5.SelectImageIndex = 3
-                _treeNode5.SetValue("name", "החלטות")
-            End If
-
-            If _treeNode6 Is Nothing Then
-                _treeNode6 = TreeList1.AppendNode(vbObject, 9)
-                _treeNode6.ImageIndex = 3
-                _treeNode6.SelectImageIndex = 3
-                _treeNode6.SetValue("name", "הליכים")
+            If _decisionsNode Is Nothing Then
+                _decisionsNode = TreeList1.AppendNode(vbObject, 9)
+                _decisionsNode.ImageIndex = 3
+                _decisionsNode.SelectImageIndex = 3
+                _decisionsNode.SetValue("name", "החלטות")
             End If
 
-            If _treeNode7 Is Nothing Then
-                _treeNode7 = TreeList1.AppendNode(vbObject, 9)
-                _treeNode7.ImageIndex = 3
-                _treeNode7.SelectImageIndex = 3
-                _treeNode7.SetValue("name", "פעילויות")
+            If _proceedingsNode Is Nothing Then
+                _proceedingsNode = TreeList1.AppendNode(vbObject, 9)
+                _proceedingsNode.ImageIndex = 3
+                _proceedingsNode.SelectImageIndex = 3
+                _proceedingsNode.SetValue("name", "הליכים")
             End If
-            If _treeNode8 Is Nothing Then
-                _treeNode8 = TreeList1.AppendNode(vbObject, 9)
-                _treeNode8.ImageIndex = 3
-                _treeNode8.SelectImageIndex = 3
-                _treeNode8.SetValue("name", "פרוטוקולים")
+
+            If _activitiesNode Is Nothing Then
+                _activitiesNode = TreeList1.AppendNode(vbObject, 9)
+                _activitiesNode.ImageIndex = 3
+                _activitiesNode.SelectImageIndex = 3
+                _activitiesNode.SetValue("name", "פעילויות")
+            End If
+            If _protocolsNode Is Nothing Then
+                _protocolsNode = TreeList1.AppendNode(vbObject, 9)
+                _protocolsNode.ImageIndex = 3
+                _protocolsNode.SelectImageIndex = 3
+                _protocolsNode.SetValue("name", "פרוטוקולים")
             End If
 
             ' Newest hearing first: by date, then by time within the same date.
@@ -199,7 +199,7 @@ Partial Public Class XtraForm1
 
                     ' Convert.ToInt16 throws on a null or out-of-range ID. The outer Catch then
                     ' logs the error and stops, so every group after this point stays empty.
-                    SittingPahseName = CourtDocumentHub.LookupValueById("SittingType",
+                    sittingTypeName = CourtDocumentHub.LookupValueById("SittingType",
                                                                       Convert.ToInt16(
                                                                           ReadTable.GetValue(
                                                                               ReadTable.GetOrdinal(
@@ -212,13 +212,13 @@ Partial Public Class XtraForm1
                                                                                    "SittingActivityStatusID"))),
                                                                        "StatusID", "StatusDescription", False)
 
-                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode1)
+                    mChildNode = TreeList1.AppendNode(vbObject, _hearingsNode)
                     mChildNode.SetValue("name",
                                         "ביום:   " & Format(ReadTable.GetValue(ReadTable.GetOrdinal("SittingDate")),
                                                             "dd-MM-yyyy") & " בשעה : " &
                                         ReadTable.GetValue(ReadTable.GetOrdinal("SittingTime")) & vbTab &
                                         " בפני: " & ReadTable.GetValue(ReadTable.GetOrdinal("JudgeName")) &
-                                        vbTab & " סוג הדיון:  " & SittingPahseName & vbTab & " סטטוס הדיון: " &
+                                        vbTab & " סוג הדיון:  " & sittingTypeName & vbTab & " סטטוס הדיון: " &
                                         SittingStatusName)
                     mChildNode.ImageIndex = 4
                     mChildNode.SelectImageIndex = 4
@@ -266,10 +266,10 @@ Partial Public Class XtraForm1
                     ' Convert.ToString turns a null alias into "", so a missing alias adds nothing
                     ' to the label.
                     If Convert.ToString(ReadTable.GetValue(ReadTable.GetOrdinal("partyAlias"))) <> "" Then
-                        So4 =
+                        partyAlias =
                         ReadTable.GetValue(ReadTable.GetOrdinal("partyAlias"))
                     Else
-                        So4 = ""
+                        partyAlias = ""
                     End If
 
 
@@ -279,35 +279,35 @@ Partial Public Class XtraForm1
 
                         Case 1
 
-                            PlayName = "צד"
+                            roleName = "צד"
 
                         Case 2
 
-                            PlayName = "בא כח"
+                            roleName = "בא כח"
 
                         Case 3
 
-                            PlayName = "מסייע"
+                            roleName = "מסייע"
                         Case 4
 
-                            PlayName = "עד"
+                            roleName = "עד"
 
                         Case 5
 
-                            PlayName = "מומחה"
+                            roleName = "מומחה"
                         Case 6
 
-                            PlayName = "מחזיק"
+                            roleName = "מחזיק"
                         Case Else
 
-                            PlayName = ""
+                            roleName = ""
 
 
                     End Select
-                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode2)
+                    mChildNode = TreeList1.AppendNode(vbObject, _partiesNode)
                     ' The label breaks after the colon, e.g. "<name> : " / " (בא כח) <alias>" for
                     ' PartyTypeID 2.
-                    mChildNode.SetValue("name", ItemText & " : " & vbCrLf & " (" & PlayName & ") " & So4)
+                    mChildNode.SetValue("name", ItemText & " : " & vbCrLf & " (" & roleName & ") " & partyAlias)
 
                     mChildNode.ImageIndex = 4
                     mChildNode.SelectImageIndex = 4
@@ -344,7 +344,7 @@ Partial Public Class XtraForm1
 
                     End If
 
-                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode4)
+                    mChildNode = TreeList1.AppendNode(vbObject, _documentsByDayNode)
                     mChildNode.SetValue("name",
                                         ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & "-" &
                                         Format(ReadTable.GetValue(ReadTable.GetOrdinal("IncludedDate")),
@@ -391,7 +391,7 @@ Partial Public Class XtraForm1
 
             If ReadTable.HasRows Then
                 Do While ReadTable.Read
-                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode5)
+                    mChildNode = TreeList1.AppendNode(vbObject, _decisionsNode)
                     mChildNode.SetValue("name",
                                         ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & "-" &
                                         Format(
@@ -431,7 +431,7 @@ Partial Public Class XtraForm1
             ' protocols, which are newest first.
             If ReadTable.HasRows Then
                 Do While ReadTable.Read
-                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode6)
+                    mChildNode = TreeList1.AppendNode(vbObject, _proceedingsNode)
                     mChildNode.SetValue("name",
                                         ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & "-" &
                                         Format(ReadTable.GetValue(ReadTable.GetOrdinal("EntityDate")), "dd-MM-yyyy") &
@@ -467,7 +467,7 @@ Partial Public Class XtraForm1
                         "' ORDER BY SubmissionTaskTargetDate DESC")
             If ReadTable.HasRows Then
                 Do While ReadTable.Read
-                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode7)
+                    mChildNode = TreeList1.AppendNode(vbObject, _activitiesNode)
                     mChildNode.SetValue("name",
                                         ReadTable.GetValue(ReadTable.GetOrdinal("SubmissionTaskDocumentID")) & "-" &
                                         Format(
@@ -512,7 +512,7 @@ Partial Public Class XtraForm1
                 Do While ReadTable.Read
                     ' Pleadings go under the third group node even though they are loaded after
                     ' activities.
-                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode3)
+                    mChildNode = TreeList1.AppendNode(vbObject, _pleadingsNode)
                     mChildNode.SetValue("name",
                                         ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & "-" &
                                         Format(ReadTable.GetValue(ReadTable.GetOrdinal("DocumentIncludedDate")),
@@ -546,7 +546,7 @@ Partial Public Class XtraForm1
                         "' ORDER BY ChangeDate Desc")
             If ReadTable.HasRows Then
                 Do While ReadTable.Read
-                    mChildNode = TreeList1.AppendNode(vbObject, _treeNode8)
+                    mChildNode = TreeList1.AppendNode(vbObject, _protocolsNode)
                     ' The protocol label shows ChangeDate and LastEditor, not a description.
                     mChildNode.SetValue("name",
                                         ReadTable.GetValue(ReadTable.GetOrdinal("DocumentID")) & "-" &

@@ -7,7 +7,7 @@ Namespace CalleRa
 Partial Public Class XtraForm1
     Inherits DevExpress.XtraEditors.XtraForm
 
-    Private Function DownloadDocuments(ByVal DocumentIDList As List(Of String), ByVal CaseType As String, tikDir As String, CaseNumber As String, mCaseID As Long, RequestTableID As String, IsOverwrite As Boolean, CaseDisplayIdentifier As String, TikDocsDir As String, worker As BackgroundWorker, e As System.ComponentModel.DoWorkEventArgs) As String
+    Private Function DownloadDocuments(ByVal DocumentIDList As List(Of String), ByVal RequestHeaderXml As String, XmlFilesPath As String, mRequestID As String, mImportID As Long, mCaseDisplayIdentifier As String, IsOverwrite As Boolean, TblID As String, TikDocsDir As String, worker As BackgroundWorker, e As System.ComponentModel.DoWorkEventArgs) As String
         Dim ret As String = ""
         If worker.CancellationPending Then
             e.Cancel = True
@@ -15,10 +15,10 @@ Partial Public Class XtraForm1
         End If
         Try
             Dim mRequest As String = ""
-            Dim documentPath As String = CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & RequestTableID & "\"
+            Dim documentPath As String = CourtDocumentHub.AppDirectory & "\DOCS\NETM\" & mCaseDisplayIdentifier & "\"
             Dim xlres As String = ""
-            If Not Directory.Exists(tikDir & "DOCS") Then
-                Directory.CreateDirectory(tikDir & "DOCS")
+            If Not Directory.Exists(XmlFilesPath & "DOCS") Then
+                Directory.CreateDirectory(XmlFilesPath & "DOCS")
             End If
             For Each retDocID In DocumentIDList
                 ' A document is fetched again only when IsOverwrite is set or its PDF is missing.
@@ -26,7 +26,7 @@ Partial Public Class XtraForm1
                 If IsOverwrite Or (Not File.Exists(documentPath & retDocID & ".Pdf")) Then
                     mRequest = "<?xml version=""1.0"" encoding=""utf-8""?>"
                     mRequest += "<GetDocumentRequest>"
-                    mRequest += CaseType
+                    mRequest += RequestHeaderXml
                     mRequest += "<RequestData>"
                     mRequest += "<DocumentID>" & retDocID & "</DocumentID>"
                     mRequest += "<GetAttachments>true</GetAttachments>"
@@ -34,22 +34,22 @@ Partial Public Class XtraForm1
                     mRequest += "</GetDocumentRequest>"
 
                     Dim DXml = New XmlDocument
-                    ' LoadXml throws if CaseType or the document ID breaks well-formedness. The
+                    ' LoadXml throws if RequestHeaderXml or the document ID breaks well-formedness. The
                     ' outer Catch then returns ret and skips the rest of the list.
                     DXml.LoadXml(mRequest)
-                    ' The request is saved before it is sent. For example, CaseNumber "12",
-                    ' CaseDisplayIdentifier "X", RequestTableID "a-b" and document "77" give
+                    ' The request is saved before it is sent. For example, mRequestID "12",
+                    ' TblID "X", mCaseDisplayIdentifier "a-b" and document "77" give
                     ' "Request-12_X_5_a_b_77.Xml".
-                    DXml.Save(tikDir & "DOCS\" & "Request-" & CaseNumber & "_" & CaseDisplayIdentifier & "_5_" & Replace(RequestTableID, "-", "_") & "_" & retDocID & ".Xml")
+                    DXml.Save(XmlFilesPath & "DOCS\" & "Request-" & mRequestID & "_" & TblID & "_5_" & Replace(mCaseDisplayIdentifier, "-", "_") & "_" & retDocID & ".Xml")
                     DXml = Nothing
-                    Dim DocParams = New DocParam("", tikDir, CaseNumber, mCaseID, RequestTableID, retDocID, IsOverwrite, CaseDisplayIdentifier, TikDocsDir, ret)
+                    Dim DocParams = New DocParam("", XmlFilesPath, mRequestID, mImportID, mCaseDisplayIdentifier, retDocID, IsOverwrite, TblID, TikDocsDir, ret)
                     ' Cancellation is checked after the request file is written but before
                     ' progress is reported and the request is sent.
                     If worker.CancellationPending Then
                         e.Cancel = True
                         Exit Function
                     Else
-                        worker.ReportProgress(1, CType(retDocID, Object))
+                        worker.ReportProgress(1, retDocID)
                     End If
                     DocParams.mRequest = mRequest
                     Dim iStatusCode As Boolean
@@ -103,9 +103,9 @@ Partial Public Class XtraForm1
                     Try
                         Dim DocumentHash As Integer
                         If CourtDocumentHub.DocsInBaseFolder Then
-                            DocumentHash = CourtDocumentHub.AddDocToListByAddIn(RequestTableID, CourtDocumentHub.AppDirectory & TikDocsDir & retDocID & ".Pdf", "")
+                            DocumentHash = CourtDocumentHub.AddDocToListByAddIn(mCaseDisplayIdentifier, CourtDocumentHub.AppDirectory & TikDocsDir & retDocID & ".Pdf", "")
                         Else
-                            DocumentHash = CourtDocumentHub.AddDocToListByAddIn(RequestTableID, CourtDocumentHub.AppDirectory & TikDocsDir & "נט המשפט\" & retDocID & ".Pdf", "")
+                            DocumentHash = CourtDocumentHub.AddDocToListByAddIn(mCaseDisplayIdentifier, CourtDocumentHub.AppDirectory & TikDocsDir & "נט המשפט\" & retDocID & ".Pdf", "")
                         End If
                         worker.ReportProgress(8, CStr(DocumentHash))
                     Catch ex As Exception
@@ -151,7 +151,7 @@ Partial Public Class XtraForm1
             If CourtDocumentHub.IsResponseSuccessful(_NewFileName, Resaon) Then
                 Try
                     Dim tmpStr As String = ""
-                    If SaveXmlDataToDatabase4(mCaseDisplayIdentifier, mRequestID, mImportID, _NewFileName, "Document", IsOverwrite, tmpStr, worker, e) Then
+                    If SaveDocumentXmlToDatabase(mCaseDisplayIdentifier, mRequestID, mImportID, _NewFileName, "Document", IsOverwrite, tmpStr, worker, e) Then
                         ' Without a pending list, the progress text omits the count, and the
                         ' database message is also reported with code 9.
                         If Not Me._pendingDocuments Is Nothing Then

@@ -255,7 +255,7 @@ Partial Public Class XtraForm1
         If roundPeriodInMinute = "" Then
             tmrRounds.Interval = 900000
         Else
-            tmrRounds.Interval = Convert.ToInt32(Convert.ToDouble(roundPeriodInMinute) * CType(60000, Double))
+            tmrRounds.Interval = Convert.ToInt32(Convert.ToDouble(roundPeriodInMinute) * 60000)
         End If
         ' 1 Jan 1901 marks "no sync time", so the date stored under "UDT" is shown instead.
         If CourtDocumentHub.LastSyncTime <> DateSerial(1901, 1, 1) Then

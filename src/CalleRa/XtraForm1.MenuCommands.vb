@@ -48,7 +48,7 @@ Partial Public Class XtraForm1
     ''' </summary>
     ''' <param name="sender">The source of the event.</param>
     ''' <param name="e">The <see cref="EventArgs"/> instance containing the event data.</param>
-    Private Sub DeleteSelectedCases(sender As Object, e As EventArgs) Handles Button2.Click
+    Private Sub DeleteCurrentCase(sender As Object, e As EventArgs) Handles Button2.Click
 
 
         Dim CaseDisplayIdentifier As String = ""
@@ -279,7 +279,7 @@ Partial Public Class XtraForm1
     ''' </summary>
     ''' <param name="sender">The source of the event.</param>
     ''' <param name="e">The <see cref="EventArgs"/> instance containing the event data.</param>
-    Private Sub ShowDialogAndReset(sender As Object, e As EventArgs) Handles btnProgramer.Click
+    Private Sub ShowToolsForm(sender As Object, e As EventArgs) Handles btnProgramer.Click
 
 
         frmTools.ShowDialog()
@@ -575,7 +575,7 @@ Partial Public Class XtraForm1
 
     End Function
 
-    Private Sub HandleNoOp(sender As Object, e As EventArgs) Handles Me.Resize
+    Private Sub XtraForm1_Resize(sender As Object, e As EventArgs) Handles Me.Resize
 
 
     End Sub
@@ -594,7 +594,7 @@ Partial Public Class XtraForm1
         End If
     End Sub
 
-    Private Sub ShowSecondaryForm(sender As Object, e As EventArgs) Handles btnDocsPad.Click
+    Private Sub ShowDocsPad(sender As Object, e As EventArgs) Handles btnDocsPad.Click
 
         DocsPad.ShowDialog()
         DocsPad = Nothing
@@ -670,11 +670,11 @@ Partial Public Class XtraForm1
             ' e.Argument must be a CaseDocumentInfo. Any other type throws, and the Catch below
             ' passes it on.
             Dim InputData As CourtDocumentHub.CaseDocumentInfo = e.Argument
-            Dim X As BackgroundWorker = sender
+            Dim worker As BackgroundWorker = sender
             Dim Watch As New Stopwatch
             Watch.Start() '*********************** time elapsed *****************
 
-            GetXMLDataFile3(InputData.CaseDisplayIdentifier, True, InputData.OverwriteExisting, X, e)
+            GetXMLDataFile3(InputData.CaseDisplayIdentifier, True, InputData.OverwriteExisting, worker, e)
 
             Watch.Stop() '***************************  time elapsed ********************
             ' The result is the elapsed time in seconds as a Double, for example 2.5 for a run of

@@ -62,9 +62,9 @@ Partial Public Class XtraForm1
             For Each propertyInfo As PropertyInfo In s
                 Select Case propertyInfo.Name
                     Case "Value"
-                        Dim v1 = someElement.GetType.GetProperty(propertyInfo.Name).GetValue(someElement, Nothing)
-                        Dim System1 = JArray.Parse(v1)
-                        Dim msg As String = "כמות התיקים שנמצאה : " & CType(System1, Newtonsoft.Json.Linq.JContainer).Count & vbCrLf & vbCrLf &
+                        Dim jsonText = someElement.GetType.GetProperty(propertyInfo.Name).GetValue(someElement, Nothing)
+                        Dim caseArray = JArray.Parse(jsonText)
+                        Dim msg As String = "כמות התיקים שנמצאה : " & caseArray.Count & vbCrLf & vbCrLf &
                                       "האם לקלוט אותם למערכת"
                         Dim Caption As String = "פרטים לגבי קובץ הנתונים ליבוא"
                         ' Button2 (No) is the default, so pressing Enter declines the import.
@@ -86,7 +86,7 @@ Partial Public Class XtraForm1
                         Dim ReturnValue As Integer
                         Dim UpdateCount As Integer
                         Dim InsertCount As Integer
-                        For Each Value As Newtonsoft.Json.Linq.JToken In System1
+                        For Each Value As Newtonsoft.Json.Linq.JToken In caseArray
                             If Value("CaseDisplayIdentifier") Is Nothing Then
                                 CaseDisplayIdentifier = ""
                             Else
@@ -258,7 +258,7 @@ Partial Public Class XtraForm1
         Me.Close()
     End Sub
 
-    Private Sub ShowChildForm(sender As Object, e As EventArgs) Handles Button1.Click, BarButtonItem5.ItemClick
+    Private Sub ShowCardSettings(sender As Object, e As EventArgs) Handles Button1.Click, BarButtonItem5.ItemClick
         GetCertificate.ShowDialog()
         GetCertificate = Nothing
 
@@ -317,9 +317,9 @@ Partial Public Class XtraForm1
         End If
     End Sub
     ''' <summary>
-    ''' value True starts from the first row; False starts from the focused row.
+    ''' fromFirstRow True starts from the first row; False starts from the focused row.
     ''' </summary>
-    Private Sub ProcessAllCases(value As Boolean)
+    Private Sub ProcessAllCases(fromFirstRow As Boolean)
         Dim CaseDisplayIdentifier As String = ""
         Dim myview As DevExpress.XtraGrid.Views.Grid.GridView = GridControl1.FocusedView
         Dim MyRowCount As Integer = myview.DataRowCount
@@ -342,7 +342,7 @@ Partial Public Class XtraForm1
         Dim overwrite As Boolean = ChkOverwrite.Checked
         Dim ISClose As Boolean = False
         Dim Startindex As Integer = 0
-        If value Then
+        If fromFirstRow Then
             Startindex = 0
         Else
             Startindex = myview.FocusedRowHandle
@@ -468,7 +468,7 @@ Partial Public Class XtraForm1
     ''' Each .txt file in CRMDOCS is renamed to .OLD, each of its lines is saved as a case
     ''' identification with empty data, and the file is then moved to BAK with a time suffix.
     ''' </summary>
-    Private Sub ArchiveCrmDocuments() Handles BarButtonItem9.ItemClick
+    Private Sub ImportCrmCaseFiles() Handles BarButtonItem9.ItemClick
         Try
             If Not Directory.Exists(CourtDocumentHub.AppDirectory & "\DOCS\NETM\CRMDOCS") Then
                 MessageBox.Show("אין ספרייה מתאימה" & vbCrLf & CourtDocumentHub.AppDirectory & "\DOCS\NETM\CRMDOCS")

@@ -20,7 +20,7 @@ Partial Public Class XtraForm1
     ''' unknown table, an empty column map, a missing file, no connection or an unexpected error.
     ''' Failed inserts and updates are logged and still return True.
     ''' </summary>
-    Public Function SaveXmlDataToDatabase4(ByVal mCaseDisplayIdentifier As String, ByVal mRequestID As Long, ByVal mImportID As Long, ByVal FileName As String, ByVal TblName As String, ByVal IsOverwrite As Boolean, ByRef DocDesc As String, worker As BackgroundWorker, e As System.ComponentModel.DoWorkEventArgs) As Boolean
+    Public Function SaveDocumentXmlToDatabase(ByVal mCaseDisplayIdentifier As String, ByVal mRequestID As Long, ByVal mImportID As Long, ByVal FileName As String, ByVal TblName As String, ByVal IsOverwrite As Boolean, ByRef DocDesc As String, worker As BackgroundWorker, e As System.ComponentModel.DoWorkEventArgs) As Boolean
         Dim FileStream As FileStream = Nothing
         Try
             worker.ReportProgress(6, "")
@@ -215,7 +215,7 @@ Partial Public Class XtraForm1
                     End Select
                     ' Each column gets a typed parameter with a default value. Only the document
                     ' fields assigned below receive real values.
-                    Select Case Convert.ToInt16(CInt(mDictonaryKeys.Values(i)))
+                    Select Case Convert.ToInt16(mDictonaryKeys.Values(i))
                         Case VariableDatatypes.INTEGER, VariableDatatypes.ENUMERATOR
                             comm.Parameters.Add("@" & mFields, OleDb.OleDbType.Integer).Value = 0
                         Case VariableDatatypes.DOUBLE
@@ -290,7 +290,7 @@ Partial Public Class XtraForm1
                     ' WHERE. StrComp with vbTextCompare ignores case. When mPrimeColumn_docs is
                     ' "", no real column name matches it, so nothing extra is excluded.
                     If StrComp(mFields, mPrimeColumn, vbTextCompare) <> 0 And StrComp(mFields, mPrimeColumn_docs, vbTextCompare) <> 0 Then
-                        Select Case Convert.ToInt16(CInt(mDictonaryKeys.Values(i)))
+                        Select Case Convert.ToInt16(mDictonaryKeys.Values(i))
                             Case VariableDatatypes.INTEGER, VariableDatatypes.ENUMERATOR
                                 comm2.Parameters.Add("@" & mFields, OleDb.OleDbType.Integer).Value = 0
                             Case VariableDatatypes.DOUBLE

@@ -14,7 +14,7 @@ Partial Public Class XtraForm1
     ''' per-row handlers. It returns True once the loop finishes, even if some rows failed and were
     ''' only logged.
     ''' </summary>
-    Function SaveXmlDataToDatabase3(ByVal mCaseDisplayIdentifier As String, ByVal mRequestID As Long, ByVal mImportID As Long, ByVal FileName As String, ByVal TblName As String, ByVal IsOverwrite As Boolean, ByVal worker As BackgroundWorker, ByVal e As System.ComponentModel.DoWorkEventArgs) As Boolean
+    Function SaveTableXmlToDatabase(ByVal mCaseDisplayIdentifier As String, ByVal mRequestID As Long, ByVal mImportID As Long, ByVal FileName As String, ByVal TblName As String, ByVal IsOverwrite As Boolean, ByVal worker As BackgroundWorker, ByVal e As System.ComponentModel.DoWorkEventArgs) As Boolean
         Dim Keys As List(Of String) = Nothing
         Dim flds As New Dictionary(Of String, Int32)
         Dim j As Integer
@@ -74,21 +74,21 @@ Partial Public Class XtraForm1
                     ' Unrecognized table names import nothing and return False.
                     Case Else
                         msg = ""
-                        SaveXmlDataToDatabase3 = False
+                        SaveTableXmlToDatabase = False
                         Exit Function
                 End Select
 
                 ' An empty field map gives no columns to build commands from, so nothing is
                 ' imported.
                 If flds.Count = 0 Then
-                    SaveXmlDataToDatabase3 = False
+                    SaveTableXmlToDatabase = False
                     Exit Function
                 Else
                     worker.ReportProgress(6, msg)
                     ' A missing file is reported to the user and the table is skipped with False.
                     If (Not System.IO.File.Exists(FileName)) Then
                         MessageBox.Show("missing file : " + vbNewLine + FileName)
-                        SaveXmlDataToDatabase3 = False
+                        SaveTableXmlToDatabase = False
                         Exit Function
                     Else
                         Dim xdoc As XDocument = XDocument.Load(FileName)
@@ -101,7 +101,7 @@ Partial Public Class XtraForm1
                         If rowcnt = 0 Then
                             ItemQ = Nothing
                             xdoc = Nothing
-                            SaveXmlDataToDatabase3 = False
+                            SaveTableXmlToDatabase = False
                             Exit Function
                         Else
                             Dim doclnk As String = ""
@@ -112,7 +112,7 @@ Partial Public Class XtraForm1
                             Dim WhereCondition As String = ""
 
                             If Not CourtDocumentHub.EnsureNetDataConnection() Then
-                                SaveXmlDataToDatabase3 = False
+                                SaveTableXmlToDatabase = False
                                 Exit Function
                             End If
                             Dim OleDbInsCmd As New OleDbCommand
@@ -181,19 +181,19 @@ Partial Public Class XtraForm1
                                     ' or "" values are only initial defaults; each row overwrites
                                     ' those it has data for.
                                     Select Case Convert.ToInt16(flds.Values(j))
-                                        Case 3, 4
+                                        Case VariableDatatypes.ENUMERATOR, VariableDatatypes.INTEGER
                                             OleDbInsCmd.Parameters.Add("@" & ParName, OleDbType.Integer).Value =
                                         0
-                                        Case 7
+                                        Case VariableDatatypes.DOUBLE
                                             OleDbInsCmd.Parameters.Add("@" & ParName, OleDbType.Double).Value =
                                         0
-                                        Case 8
+                                        Case VariableDatatypes.DATETIME
                                             OleDbInsCmd.Parameters.Add("@" & ParName, OleDbType.Date).Value =
                                         0
-                                        Case 1
+                                        Case VariableDatatypes.LOGICAL
                                             OleDbInsCmd.Parameters.Add("@" & ParName, OleDbType.Boolean).Value =
                                         False
-                                        Case 9
+                                        Case VariableDatatypes.FILE
                                             OleDbInsCmd.Parameters.Add("@" & ParName, OleDbType.LongVarBinary)
                                         Case Else
                                             OleDbInsCmd.Parameters.Add("@" & ParName, OleDbType.VarChar).Value =
@@ -264,19 +264,19 @@ nxtj:
                                     ' placeholders in the same order the WHERE clause names them.
                                     If StrComp(ParName, KeyFieldName, vbTextCompare) <> 0 And StrComp(ParName, DocFieldName, vbTextCompare) <> 0 Then
                                         Select Case Convert.ToInt16(flds.Values(j))
-                                            Case 3, 4
+                                            Case VariableDatatypes.ENUMERATOR, VariableDatatypes.INTEGER
                                                 OleDbUpdCmd.Parameters.Add("@" & ParName, OleDbType.Integer).Value =
                                     0
-                                            Case 7
+                                            Case VariableDatatypes.DOUBLE
                                                 OleDbUpdCmd.Parameters.Add("@" & ParName, OleDbType.Double).Value =
                                     0
-                                            Case 8
+                                            Case VariableDatatypes.DATETIME
                                                 OleDbUpdCmd.Parameters.Add("@" & ParName, OleDbType.Date).Value =
                                     0
-                                            Case 1
+                                            Case VariableDatatypes.LOGICAL
                                                 OleDbUpdCmd.Parameters.Add("@" & ParName, OleDbType.Boolean).Value =
                                     False
-                                            Case 9
+                                            Case VariableDatatypes.FILE
                                                 OleDbUpdCmd.Parameters.Add("@" & ParName, OleDbType.LongVarBinary)
                                             Case Else
                                                 OleDbUpdCmd.Parameters.Add("@" & ParName, OleDbType.VarChar).Value =
@@ -346,7 +346,7 @@ nxtu:
                                         ' single quotes. Only CaseDisplayIdentifier is a parameter
                                         ' here, bound to the single "?".
                                         Select Case Convert.ToInt16(flds(KeyFieldName))
-                                            Case 1, 4, 7
+                                            Case VariableDatatypes.LOGICAL, VariableDatatypes.INTEGER, VariableDatatypes.DOUBLE
                                                 OleDbTmpCmd.CommandText = "SELECT * FROM [" & TblName & "] WHERE [CaseDisplayIdentifier]=? AND [" & KeyFieldName & "]=" & KeyFieldValue & " AND [" & DocFieldName & "]=" & DocFieldValue & ""
                                             Case Else
                                                 OleDbTmpCmd.CommandText = "SELECT * FROM [" & TblName & "] WHERE [CaseDisplayIdentifier]=? AND [" & KeyFieldName & "]='" & KeyFieldValue & "' AND [" & DocFieldName & "]=" & DocFieldValue & ""
@@ -406,7 +406,7 @@ nxtu:
                                     DocsQ = Nothing
                                 Else
                                     Select Case Convert.ToInt16(flds(KeyFieldName))
-                                        Case 1, 4, 7
+                                        Case VariableDatatypes.LOGICAL, VariableDatatypes.INTEGER, VariableDatatypes.DOUBLE
                                             ' Only the case identifier is bound as a parameter;
                                             ' the key value is placed directly into the query
                                             ' text.
@@ -586,7 +586,7 @@ nxtu:
                             OleDbTmpCmd = Nothing
                             OleDbUpdCmd = Nothing
 
-                            SaveXmlDataToDatabase3 = True
+                            SaveTableXmlToDatabase = True
                             Exit Function
                         End If
                     End If
@@ -597,7 +597,7 @@ nxtu:
             ' import is reported as failed.
             CourtDocumentHub.LogError(ex, FileName & vbNewLine & TblName)
             CourtDocumentHub.CloseObject(OleDbDatareader1)
-            SaveXmlDataToDatabase3 = False
+            SaveTableXmlToDatabase = False
             Exit Function
         End Try
     End Function

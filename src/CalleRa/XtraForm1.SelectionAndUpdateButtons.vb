@@ -102,7 +102,7 @@ Partial Public Class XtraForm1
         End Try
     End Sub
 
-    Private Sub OnFormClosing(sender As Object, e As EventArgs) Handles Me.Closed
+    Private Sub XtraForm1_Closed(sender As Object, e As EventArgs) Handles Me.Closed
         ' The shared connection is closed before Application.Exit, which ends the whole application,
         ' not only this form; it runs once the form has closed, so Exit does not close it again.
         CourtDocumentHub.CloseObject(CourtDocumentHub.NetDataConnection)
@@ -113,7 +113,7 @@ Partial Public Class XtraForm1
         Dim Result As String
         Dim CertFile As String
         Dim RequestXml As String
-        Dim IsError As Boolean
+        Dim succeeded As Boolean
         Dim TableName As String
         Dim ws As WSObj
         Dim ErrorText As String
@@ -156,9 +156,9 @@ Partial Public Class XtraForm1
         RequestXml &= "</RequestData>"
         RequestXml &= "</SystemTableRequest>"
         CertFile = "F:\anafa32\012345678.cer"
-        Result = ws.WSGetSystemTable(CertFile, RequestXml, IsError)
-        ' IsError is set True when the call succeeded; otherwise Result holds the error text.
-        If Not IsError Then
+        Result = ws.WSGetSystemTable(CertFile, RequestXml, succeeded)
+        ' succeeded is set True when the call succeeded; otherwise Result holds the error text.
+        If Not succeeded Then
             MessageBox.Show(Result)
             Exit Sub
         End If
@@ -257,7 +257,7 @@ Partial Public Class XtraForm1
         MessageBox.Show(msg)
     End Sub
 
-    Private Sub SaveImportSettings(ByVal sender As Object, ByVal e As EventArgs) Handles Button9.Click
+    Private Sub UpdateAllCases(ByVal sender As Object, ByVal e As EventArgs) Handles Button9.Click
         Dim ErrorText = ""
         If CourtDocumentHub.HasInternetAccess = False Then
             MessageBox.Show("לא ניתן להתחבר למערכת נט המשפט, בעיית אינטרנט או הרשאות")
@@ -282,7 +282,7 @@ Partial Public Class XtraForm1
 
     End Sub
 
-    Private Sub UpdateSelectedCases(sender As Object, e As EventArgs) Handles Button8.Click
+    Private Sub UpdateCurrentCase(sender As Object, e As EventArgs) Handles Button8.Click
         Dim CaseDisplayIdentifier = ""
 
         If Not CourtDocumentHub.HasInternetAccess Then

@@ -51,7 +51,7 @@ Partial Public Class XtraForm1
     ''' Gives the identifier alone when there is no connection or an error occurs, but an empty
     ''' string when no case row matches.
     ''' </summary>
-    Private Function BuildCaseLabel(ByVal TikslasIdentifier As String) As String
+    Private Function BuildCaseLabel(ByVal caseDisplayIdentifier As String) As String
 
         Dim sSQL As String
         Dim TikPID As String = ""
@@ -60,12 +60,12 @@ Partial Public Class XtraForm1
         Try
 
             If CertificateBinding.CourtDocumentHub.EnsureNetDataConnection() = False Then
-                Return TikslasIdentifier
+                Return caseDisplayIdentifier
             End If
 
             ' Doubling single quotes keeps the identifier inside the SQL string literal, so O'Neil
             ' is sent as O''Neil.
-            sSQL = "SELECT * FROM CaseIdentification WHERE [CaseDisplayIdentifier]='" & Replace(TikslasIdentifier, "'", "''") & "'"
+            sSQL = "SELECT * FROM CaseIdentification WHERE [CaseDisplayIdentifier]='" & Replace(caseDisplayIdentifier, "'", "''") & "'"
             dr = CertificateBinding.CourtDocumentHub.ExecuteReaderQuery(sSQL)
 
             ' Only the first matching row is read. With no rows the label stays empty.
@@ -81,10 +81,10 @@ Partial Public Class XtraForm1
                     parol = dr.GetValue(dr.GetOrdinal("TikName"))
                 End If
                 If String.IsNullOrEmpty(parol) Then
-                    TikPID = TikslasIdentifier
+                    TikPID = caseDisplayIdentifier
                 Else
                     ' For example, "C-12" with TikName "Theft" gives "C-12 Theft".
-                    TikPID = TikslasIdentifier & " " & dr.GetValue(dr.GetOrdinal("TikName"))
+                    TikPID = caseDisplayIdentifier & " " & dr.GetValue(dr.GetOrdinal("TikName"))
                 End If
 
             End If
@@ -98,7 +98,7 @@ Partial Public Class XtraForm1
 
             CertificateBinding.CourtDocumentHub.LogError(ex, "")
 
-            Return TikslasIdentifier
+            Return caseDisplayIdentifier
 
         End Try
 
@@ -107,10 +107,10 @@ Partial Public Class XtraForm1
     ''' Returns an empty string on a failed connection, no matching row, a null or empty TikDocsDir,
     ''' or any exception.
     ''' </summary>
-    Private Function GetDocumentsDirectory(ByVal TikslasIdentifier As String) As String
+    Private Function GetDocumentsDirectory(ByVal caseDisplayIdentifier As String) As String
 
         Dim sSQL As String
-        Dim TikPID As String = ""
+        Dim docsDir As String = ""
         Dim dr As Data.OleDb.OleDbDataReader
 
         Try
@@ -119,23 +119,23 @@ Partial Public Class XtraForm1
                 Return ""
             End If
 
-            sSQL = "SELECT * FROM CaseIdentification WHERE [CaseDisplayIdentifier]='" & Replace(TikslasIdentifier, "'", "''") & "'"
+            sSQL = "SELECT * FROM CaseIdentification WHERE [CaseDisplayIdentifier]='" & Replace(caseDisplayIdentifier, "'", "''") & "'"
             dr = CertificateBinding.CourtDocumentHub.ExecuteReaderQuery(sSQL)
 
             If dr.HasRows = True Then
                 dr.Read()
 
-                Dim parol As String
+                Dim tikDocsDir As String
 
                 If IsDBNull(dr.GetValue(dr.GetOrdinal("TikDocsDir"))) Then
-                    parol = ""
+                    tikDocsDir = ""
                 Else
-                    parol = dr.GetValue(dr.GetOrdinal("TikDocsDir"))
+                    tikDocsDir = dr.GetValue(dr.GetOrdinal("TikDocsDir"))
                 End If
-                If String.IsNullOrEmpty(parol) Then
-                    TikPID = ""
+                If String.IsNullOrEmpty(tikDocsDir) Then
+                    docsDir = ""
                 Else
-                    TikPID = dr.GetValue(dr.GetOrdinal("TikDocsDir"))
+                    docsDir = dr.GetValue(dr.GetOrdinal("TikDocsDir"))
                 End If
 
             End If
@@ -143,7 +143,7 @@ Partial Public Class XtraForm1
             CertificateBinding.CourtDocumentHub.CloseObject(dr)
 
 
-            Return TikPID
+            Return docsDir
 
         Catch ex As Exception
 

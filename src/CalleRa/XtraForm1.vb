@@ -36,9 +36,9 @@ Partial Public Class XtraForm1
     Inherits DevExpress.XtraEditors.XtraForm
 
     ''' <summary>
-    ''' Because the class carries DesignerGenerated, the VB compiler generates a constructor that
-    ''' calls InitializeComponent when the class declares none. Until that call runs, the control
-    ''' fields below are Nothing.
+    ''' The class declares its own empty constructor, so the VB compiler adds no InitializeComponent
+    ''' call to it; LoadAppSettings calls InitializeComponent when the form loads. Until that call
+    ''' runs, the control fields below are Nothing.
     ''' </summary>
     Private _components As System.ComponentModel.IContainer
 
@@ -56,14 +56,14 @@ Partial Public Class XtraForm1
     Friend WithEvents BarButtonItem9 As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents BarButtonItem10 As DevExpress.XtraBars.BarButtonItem
 
-    Private _treeNode1 As DevExpress.XtraTreeList.Nodes.TreeListNode
-    Private _treeNode2 As DevExpress.XtraTreeList.Nodes.TreeListNode
-    Private _treeNode3 As DevExpress.XtraTreeList.Nodes.TreeListNode
-    Private _treeNode4 As DevExpress.XtraTreeList.Nodes.TreeListNode
-    Private _treeNode5 As DevExpress.XtraTreeList.Nodes.TreeListNode
-    Private _treeNode6 As DevExpress.XtraTreeList.Nodes.TreeListNode
-    Private _treeNode7 As DevExpress.XtraTreeList.Nodes.TreeListNode
-    Private _treeNode8 As DevExpress.XtraTreeList.Nodes.TreeListNode
+    Private _hearingsNode As DevExpress.XtraTreeList.Nodes.TreeListNode
+    Private _partiesNode As DevExpress.XtraTreeList.Nodes.TreeListNode
+    Private _pleadingsNode As DevExpress.XtraTreeList.Nodes.TreeListNode
+    Private _documentsByDayNode As DevExpress.XtraTreeList.Nodes.TreeListNode
+    Private _decisionsNode As DevExpress.XtraTreeList.Nodes.TreeListNode
+    Private _proceedingsNode As DevExpress.XtraTreeList.Nodes.TreeListNode
+    Private _activitiesNode As DevExpress.XtraTreeList.Nodes.TreeListNode
+    Private _protocolsNode As DevExpress.XtraTreeList.Nodes.TreeListNode
     Private _cancelRequested As Boolean
     Private _isRunning As Boolean
     Private _oleDbCommand As System.Data.OleDb.OleDbCommand

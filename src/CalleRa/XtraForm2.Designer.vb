@@ -21,7 +21,6 @@ Partial Class XtraForm2
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
-        Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(XtraForm2))
         Me.LayoutControl1 = New DevExpress.XtraLayout.LayoutControl()
         Me.DateEdit2 = New DevExpress.XtraEditors.DateEdit()

@@ -124,7 +124,7 @@ Public Class XtraForm2
 
     End Sub
 
-    Private Sub Form4_Closing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub XtraForm2_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         ' Maximized and minimized windows are skipped, so their bounds never replace the last
         ' normal ones.
         If Me.WindowState = FormWindowState.Normal Then

@@ -51,7 +51,7 @@ Public Class XtraForm3
 
 
 
-            Dim SqlDataAdapter As New OleDb.OleDbDataAdapter
+            Dim adapter As New OleDb.OleDbDataAdapter
             Dim RequestDataSet1 As New DataSet
 
 
@@ -95,8 +95,8 @@ Public Class XtraForm3
             oCmd.Parameters.Add("@EndDate", OleDb.OleDbType.Date).Value = todate
 
             oCmd.ExecuteNonQuery()
-            SqlDataAdapter.SelectCommand = oCmd
-            SqlDataAdapter.Fill(RequestDataSet1, "Sitting")
+            adapter.SelectCommand = oCmd
+            adapter.Fill(RequestDataSet1, "Sitting")
 
 
             GridControl1.DataSource = RequestDataSet1.Tables("Sitting")

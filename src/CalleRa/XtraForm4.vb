@@ -38,7 +38,7 @@ Public Class XtraForm4
             Exit Sub
         End If
         Try
-            Dim saveLocal As String = salveLocalInputStr()
+            Dim saveLocal As String = BuildCaseIdentifier()
             If Not saveLocal = "" Then
                 If CreateNewCase(saveLocal) = 1 Then
                     ' Reloads the data source so the new case shows in the main grid.
@@ -60,7 +60,7 @@ Public Class XtraForm4
     ''' Builds the stored case identifier, or returns "" after showing a message. The new scheme
     ''' gives "1-group-number-MM-yyyy" and the old scheme gives "2-court-type-number-yyyy".
     ''' </summary>
-    Private Function salveLocalInputStr() As String
+    Private Function BuildCaseIdentifier() As String
 
         Try
             If RadioButton1.Checked = True Then

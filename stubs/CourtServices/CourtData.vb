@@ -1,7 +1,7 @@
 ' Part of the stand-in for the court's SOAP web services: builds each reply (the XML text the
 ' proxies return as a String) from the data folder, with the element names that the program's
 ' parsers read (CourtDocumentHub.IsResponseSuccessful, GetDocumentIdsFromXml,
-' SaveDocumentFromXmlStream, SaveDocumentFilesFromXml; XtraForm1 SaveXmlDataToDatabase3/4).
+' SaveDocumentFromXmlStream, SaveDocumentFilesFromXml; XtraForm1 SaveTableXmlToDatabase, SaveDocumentXmlToDatabase).
 Imports System.IO
 Imports System.Security.Cryptography
 Imports System.Text
@@ -166,7 +166,7 @@ Public Class CourtData
                 given.Add(e.Name)
             Next
         End If
-        ' Field order matters: SaveXmlDataToDatabase4 reads the first seven of these names after
+        ' Field order matters: SaveDocumentXmlToDatabase reads the first seven of these names after
         ' ResponseData, and SaveDocumentFromXmlStream needs DocumentID and DocumentExtension before
         ' DocumentContent.
         Dim sb As New StringBuilder
