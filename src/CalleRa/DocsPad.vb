@@ -24,55 +24,55 @@ Namespace CalleRa
 Public Class DocsPad
     Property Client As String
     Private Sub DocsPad_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim _ItemLookup As New DevExpress.XtraEditors.Repository.RepositoryItemLookUpEdit
-        _ItemLookup.DataSource = GetSUGDOCList()
-        _ItemLookup.DisplayMember = "CAPTION"
-        _ItemLookup.ValueMember = "SUG"
-        _ItemLookup.TextEditStyle = TextEditStyles.Standard
-        GridView2.Columns("Sug").ColumnEdit = _ItemLookup
+        Dim sugLookup As New DevExpress.XtraEditors.Repository.RepositoryItemLookUpEdit
+        sugLookup.DataSource = GetSUGDOCList()
+        sugLookup.DisplayMember = "CAPTION"
+        sugLookup.ValueMember = "SUG"
+        sugLookup.TextEditStyle = TextEditStyles.Standard
+        GridView2.Columns("Sug").ColumnEdit = sugLookup
         GridView2.Columns("Sug").Caption = "סוג התיק"
-        GridControl2.RepositoryItems.Add(_ItemLookup)
-        Dim _ItemLookup2 As New DevExpress.XtraEditors.Repository.RepositoryItemLookUpEdit
-        _ItemLookup2.DataSource = GetTIKIDList()
-        _ItemLookup2.DisplayMember = "CAPTION"
-        _ItemLookup2.ValueMember = "TIKID"
-        _ItemLookup2.TextEditStyle = TextEditStyles.Standard
-        GridView2.Columns("Tik_Id").ColumnEdit = _ItemLookup2
+        GridControl2.RepositoryItems.Add(sugLookup)
+        Dim tikIdLookup As New DevExpress.XtraEditors.Repository.RepositoryItemLookUpEdit
+        tikIdLookup.DataSource = GetTIKIDList()
+        tikIdLookup.DisplayMember = "CAPTION"
+        tikIdLookup.ValueMember = "TIKID"
+        tikIdLookup.TextEditStyle = TextEditStyles.Standard
+        GridView2.Columns("Tik_Id").ColumnEdit = tikIdLookup
         GridView2.Columns("Tik_Id").Caption = "תת סוג תיק"
-        GridControl2.RepositoryItems.Add(_ItemLookup2)
+        GridControl2.RepositoryItems.Add(tikIdLookup)
         LookForGrid()
         DevExpress.XtraGrid.Localization.GridLocalizer.Active = New MyGridLocalizer
-        Dim _ItemLookup3 As New DevExpress.XtraEditors.Repository.RepositoryItemLookUpEdit
-        _ItemLookup3.DataSource = GetStatusList()
-        _ItemLookup3.DisplayMember = "CAPTION"
-        _ItemLookup3.ValueMember = "ID"
-        _ItemLookup3.TextEditStyle = TextEditStyles.Standard
-        GridView1.Columns("Status").ColumnEdit = _ItemLookup3
+        Dim statusLookup As New DevExpress.XtraEditors.Repository.RepositoryItemLookUpEdit
+        statusLookup.DataSource = GetStatusList()
+        statusLookup.DisplayMember = "CAPTION"
+        statusLookup.ValueMember = "ID"
+        statusLookup.TextEditStyle = TextEditStyles.Standard
+        GridView1.Columns("Status").ColumnEdit = statusLookup
         GridView1.Columns("Status").Caption = "סטטוס המסמך"
-        GridControl1.RepositoryItems.Add(_ItemLookup3)
-        Dim descriptionsColumns As LookUpColumnInfoCollection
+        GridControl1.RepositoryItems.Add(statusLookup)
+        Dim statusColumns As LookUpColumnInfoCollection
         ' PopulateColumns must run before the captions are set, since it creates the columns they
         ' name.
-        _ItemLookup3.PopulateColumns()
-        descriptionsColumns = _ItemLookup3.Columns
-        descriptionsColumns("ID").Caption = "קוד סטטוס"
-        descriptionsColumns("CAPTION").Caption = "סטטוס המסמך"
-        _ItemLookup3.Columns("ID").Alignment = DevExpress.Utils.HorzAlignment.Near
+        statusLookup.PopulateColumns()
+        statusColumns = statusLookup.Columns
+        statusColumns("ID").Caption = "קוד סטטוס"
+        statusColumns("CAPTION").Caption = "סטטוס המסמך"
+        statusLookup.Columns("ID").Alignment = DevExpress.Utils.HorzAlignment.Near
 
-        Dim _ItemLookup4 As New DevExpress.XtraEditors.Repository.RepositoryItemLookUpEdit
-        _ItemLookup4.DataSource = GetPARTOFList()
-        _ItemLookup4.DisplayMember = "CAPTION"
-        _ItemLookup4.ValueMember = "ID"
-        _ItemLookup4.TextEditStyle = TextEditStyles.HideTextEditor
-        GridView1.Columns("PARTOF").ColumnEdit = _ItemLookup4
+        Dim partOfLookup As New DevExpress.XtraEditors.Repository.RepositoryItemLookUpEdit
+        partOfLookup.DataSource = GetPARTOFList()
+        partOfLookup.DisplayMember = "CAPTION"
+        partOfLookup.ValueMember = "ID"
+        partOfLookup.TextEditStyle = TextEditStyles.HideTextEditor
+        GridView1.Columns("PARTOF").ColumnEdit = partOfLookup
         GridView1.Columns("PARTOF").Caption = "מקור המסמך"
-        GridControl1.RepositoryItems.Add(_ItemLookup4)
-        Dim descriptionsColumns4 As LookUpColumnInfoCollection
-        _ItemLookup4.PopulateColumns()
-        descriptionsColumns4 = _ItemLookup4.Columns
-        descriptionsColumns4("ID").Caption = "קוד"
-        descriptionsColumns4("CAPTION").Caption = "מקור המסמך"
-        _ItemLookup4.Columns("ID").Alignment = DevExpress.Utils.HorzAlignment.Near
+        GridControl1.RepositoryItems.Add(partOfLookup)
+        Dim partOfColumns As LookUpColumnInfoCollection
+        partOfLookup.PopulateColumns()
+        partOfColumns = partOfLookup.Columns
+        partOfColumns("ID").Caption = "קוד"
+        partOfColumns("CAPTION").Caption = "מקור המסמך"
+        partOfLookup.Columns("ID").Alignment = DevExpress.Utils.HorzAlignment.Near
 
         ' Each item value is a lowercase extension with its dot, compared against the result of
         ' GetExtension. The blank value covers names without an extension. ImageIndex points into
@@ -108,9 +108,9 @@ Public Class DocsPad
         ListBox1 = New ListBox
     End Sub
     Private ListBox1 As ListBox
-    Private IndexStart As Integer
-    Private FindLevel As Integer
-    Private RecordErred As Integer
+    Private fileCount As Integer
+    Private folderCount As Integer
+    Private errorCount As Integer
     ''' <summary>
     ''' Reads by list-source row, matching ListSourceRowIndex in CustomUnboundColumnData. For
     ''' example, "Letter.DOCX" gives ".docx", and a name without a dot gives "".
@@ -262,9 +262,9 @@ Public Class DocsPad
         ' These counters are fields shared with the UI handlers, so they are reset at the start of
         ' every scan. They are written on the worker thread and read in ProgressChanged and
         ' RunWorkerCompleted.
-        FindLevel = 0
-        IndexStart = 0
-        RecordErred = 0
+        folderCount = 0
+        fileCount = 0
+        errorCount = 0
         ' Both locations start equal, so the top folder's own files are included.
         IterateLocation(location, location, worker, e)
         stopWatch.Stop()
@@ -275,7 +275,7 @@ Public Class DocsPad
     Private Sub bgWorker_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bgWorker.ProgressChanged
 
         ' Shows the files registered so far and the last file path, e.g. "230-...\DOC1234\a.pdf".
-        lblStatus.Text = CStr(IndexStart) & "-" & CStr(e.UserState)
+        lblStatus.Text = CStr(fileCount) & "-" & CStr(e.UserState)
         lblStatus.Refresh()
 
     End Sub
@@ -289,7 +289,7 @@ Public Class DocsPad
             lblStatus.Refresh()
         Else
             ' Shown as subfolders-files-errors-time, e.g. "3-230-0-4.2 seconds".
-            lblStatus.Text = CStr(FindLevel & "-" & IndexStart & "-" & RecordErred & "-" & [String].Format("{0} seconds", e.Result))
+            lblStatus.Text = folderCount & "-" & fileCount & "-" & errorCount & "-" & [String].Format("{0} seconds", e.Result)
             lblStatus.Refresh()
         End If
 
@@ -318,7 +318,7 @@ Public Class DocsPad
             If 0 = StrComp(Startlocation, location, CompareMethod.Text) Then
                 For Each file In Directory.GetFiles(location)
                     cnt += 1
-                    IndexStart += 1
+                    fileCount += 1
                     CourtDocumentHub.AddDocToListByAddIn("", file, "")
                     ' In the starting folder, progress is reported and cancellation checked every
                     ' 10 files. In subfolders this happens only every 100 files, so up to 99 more
@@ -333,12 +333,12 @@ Public Class DocsPad
                     End If
                 Next
             End If
-            ' FindLevel counts every subfolder visited at any depth, not the nesting depth.
+            ' folderCount counts every subfolder visited at any depth, not the nesting depth.
             For Each entry In Directory.GetDirectories(location)
-                FindLevel += 1
+                folderCount += 1
                 For Each file In Directory.GetFiles(entry)
                     cnt += 1
-                    IndexStart += 1
+                    fileCount += 1
                     CourtDocumentHub.AddDocToListByAddIn("", file, "")
                     If cnt Mod 100 = 0 Then
                         If worker.CancellationPending Then
@@ -360,7 +360,7 @@ Public Class DocsPad
             ' Any failure ends this call's loops, such as an unreadable folder or a throwing
             ' AddDocToListByAddIn. The remaining files and sibling folders at this level are
             ' skipped and counted as one error.
-            RecordErred += 1
+            errorCount += 1
         End Try
 
     End Sub

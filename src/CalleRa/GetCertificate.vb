@@ -298,7 +298,7 @@ Public Class GetCertificate
             MessageBox.Show(ex.Message)
         End Try
 
-        Return Nothing
+        Return False
     End Function
 End Class
 End Namespace

@@ -14,10 +14,10 @@ Partial Public Class XtraForm1
 	''' True after the case update has been tried.
 	''' </summary>
 	Public Function GetXMLDataFile3(mCaseDisplayIdentifier As String, OnlyOne As Boolean, IsOverwrite As Boolean, worker As System.ComponentModel.BackgroundWorker, e As System.ComponentModel.DoWorkEventArgs) As Boolean
-		Dim result, xml_str_result As String
-		Dim SessionSecurityToken As Boolean
+		Dim result, replyPath As String
+		Dim succeeded As Boolean
 		Dim SearchServiceUrl As String = ""
-		Dim str_key_case As String = ""
+		Dim requestHeader As String = ""
 		Dim TotalSeconds As Long
 		Dim TotalSecondsYear As Long
 		Dim doc1, doc3, doc7, doc9, doc11, doc15, doc17 As String
@@ -30,8 +30,8 @@ Partial Public Class XtraForm1
 		' This is elapsed time since 1 Jan 2015, and the whole seconds become TotalSeconds. For
 		' example, at 1 Jan 2016 00:00 it is 365 × 86,400 = 31,536,000. The value goes into the
 		' request header and every file name of this run.
-		Dim span7 As Long = dt.Ticks - st.Ticks
-		Dim elapsed As New TimeSpan(span7)
+		Dim elapsedTicks As Long = dt.Ticks - st.Ticks
+		Dim elapsed As New TimeSpan(elapsedTicks)
 		If CourtDocumentHub.LoadFileTypeTables() = False Then
 			MessageBox.Show("בעיה בקבצי התקנה ראשוניים")
 			Return False
@@ -39,10 +39,10 @@ Partial Public Class XtraForm1
 		TotalSeconds = elapsed.TotalSeconds
 		Dim stYear As DateTime
 		stYear = New Date(Year(Date.Today), 1, 1)
-		Dim TotalSecondsYear1 As TimeSpan
+		Dim sinceYearStart As TimeSpan
 		' Seconds since the start of the current year. For example, 2 Jan 00:00:30 gives 86,430.
-		TotalSecondsYear1 = dt - stYear
-		TotalSecondsYear = TotalSecondsYear1.TotalSeconds
+		sinceYearStart = dt - stYear
+		TotalSecondsYear = sinceYearStart.TotalSeconds
 
 		If File.Exists(CourtDocumentHub.CertificateFilePath) Then
 			If CertificateHelper.LoadCertificateFile(CourtDocumentHub.CertificateFilePath) Then
@@ -86,36 +86,36 @@ Partial Public Class XtraForm1
 		Try
 			worker.ReportProgress(4, mCaseDisplayIdentifier & "")
 
-			' If building the header throws, the error is logged and str_key_case stays "". The
+			' If building the header throws, the error is logged and requestHeader stays "". The
 			' requests below are still built with it.
-			str_key_case = CourtDocumentHub.BuildRequestHeaderXml(TotalSeconds, CourtDocumentHub.UserId, mCaseDisplayIdentifier)
+			requestHeader = CourtDocumentHub.BuildRequestHeaderXml(TotalSeconds, CourtDocumentHub.UserId, mCaseDisplayIdentifier)
 		Catch ex As Exception
 			CourtDocumentHub.LogError(ex, "LineNo : 1160")
 		End Try
-		Dim CaseName As String = ""
+		Dim caseDocsDir As String = ""
 		Try
-			' ColumnMap caches the documents folder per case, so GetDocumentsDirectory runs only
-			' the first time a case is seen. If the lookup throws, CaseName stays "".
-			If Not CourtDocumentHub.ColumnMap.ContainsKey(mCaseDisplayIdentifier) Then
-				CaseName = GetDocumentsDirectory(mCaseDisplayIdentifier)
-				CourtDocumentHub.ColumnMap.Add(mCaseDisplayIdentifier, CaseName)
+			' CaseDocsDirs caches the documents folder per case, so GetDocumentsDirectory runs only
+			' the first time a case is seen. If the lookup throws, caseDocsDir stays "".
+			If Not CourtDocumentHub.CaseDocsDirs.ContainsKey(mCaseDisplayIdentifier) Then
+				caseDocsDir = GetDocumentsDirectory(mCaseDisplayIdentifier)
+				CourtDocumentHub.CaseDocsDirs.Add(mCaseDisplayIdentifier, caseDocsDir)
 			Else
-				CaseName = CourtDocumentHub.ColumnMap(mCaseDisplayIdentifier)
+				caseDocsDir = CourtDocumentHub.CaseDocsDirs(mCaseDisplayIdentifier)
 			End If
 		Catch ex As Exception
 			CourtDocumentHub.LogError(ex, "LineNo : 1221")
 		End Try
-		CaseName = CaseName.Trim
+		caseDocsDir = caseDocsDir.Trim
 
-		If CaseName = "" Then
+		If caseDocsDir = "" Then
 			worker.ReportProgress(0, "")
 		Else
 			' Without DocsInBaseFolder, a fixed subfolder name is appended to the case folder in the
 			' progress text.
 			If CourtDocumentHub.DocsInBaseFolder Then
-				worker.ReportProgress(0, CaseName)
+				worker.ReportProgress(0, caseDocsDir)
 			Else
-				worker.ReportProgress(0, CaseName & "נט המשפט\")
+				worker.ReportProgress(0, caseDocsDir & "נט המשפט\")
 			End If
 		End If
 		' Cancellation is checked only here in this method. When it is pending, e.Cancel is set
@@ -128,14 +128,14 @@ Partial Public Class XtraForm1
 			Try
 				doc1 = "<?xml version=""1.0"" encoding=""utf-8""?>"
 				doc1 &= "<GetSubbmissionsByCase>"
-				doc1 &= str_key_case
+				doc1 &= requestHeader
 				doc1 &= "</GetSubbmissionsByCase>"
-				' The first reply also checks the session. If SessionSecurityToken comes back
+				' The first reply also checks the session. If succeeded comes back
 				' False, IsConfigLoaded is cleared so the next call sets up the certificate again,
 				' and none of the later six requests run. Later steps that get a False token only
 				' skip saving and processing their reply.
-				result = CertificateHelper.FetchCaseSubmission(SearchServiceUrl, doc1, SessionSecurityToken)
-				If Not SessionSecurityToken Then
+				result = CertificateHelper.FetchCaseSubmission(SearchServiceUrl, doc1, succeeded)
+				If Not succeeded Then
 					worker.ReportProgress(12, result + "יתכן שהכרטיס החכם אינו בתוקף או אינו מורשה בתיק")
 					CourtDocumentHub.IsConfigLoaded = False
 					Return False
@@ -148,22 +148,22 @@ Partial Public Class XtraForm1
 				' in step 1 gives Request-31536000_1_12_34.Xml and 31536000_1_12_34.Xml.
 				doc.Save(destDirectory & "Request-" & TotalSeconds & "_1_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml")
 				doc = Nothing
-				xml_str_result = destDirectory & TotalSeconds & "_1_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml"
-				If SessionSecurityToken Then
+				replyPath = destDirectory & TotalSeconds & "_1_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml"
+				If succeeded Then
 					doc = New XmlDocument
 					doc.LoadXml(result)
-					doc.Save(xml_str_result)
+					doc.Save(replyPath)
 					doc = Nothing
 					' The check reads the saved file, so the reply has to be on disk first. Failed
 					' replies therefore stay in destDirectory.
-					If Not CourtDocumentHub.IsResponseSuccessful(xml_str_result, LastExcMessage) Then
+					If Not CourtDocumentHub.IsResponseSuccessful(replyPath, LastExcMessage) Then
 						If LastExcMessage <> "" Then str = "Activity" + "-" + LastExcMessage
 					Else
-						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Activity", IsOverwrite, worker, e)
-						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Activity")
+						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, replyPath, "Activity", IsOverwrite, worker, e)
+						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(replyPath, "Activity")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
-								strDocs = DownloadDocuments(ListDocs, str_key_case, destDirectory, TotalSeconds, TotalSecondsYear, mCaseDisplayIdentifier, IsOverwrite, "1", CaseName, worker, e)
+								strDocs = DownloadDocuments(ListDocs, requestHeader, destDirectory, TotalSeconds, TotalSecondsYear, mCaseDisplayIdentifier, IsOverwrite, "1", caseDocsDir, worker, e)
 							End If
 							ListDocs.Clear()
 						End If
@@ -182,9 +182,9 @@ Partial Public Class XtraForm1
 			Try
 				doc3 = "<?xml version=""1.0"" encoding=""utf-8""?>"
 				doc3 &= "<GetDecisionRequest>"
-				doc3 &= str_key_case
+				doc3 &= requestHeader
 				doc3 &= "</GetDecisionRequest>"
-				result = CertificateHelper.FetchDecisionList(SearchServiceUrl, doc3, SessionSecurityToken)
+				result = CertificateHelper.FetchDecisionList(SearchServiceUrl, doc3, succeeded)
 				' Every reply except the first has "\message" rewritten to "/message" before
 				' LoadXml parses it.
 				result = Replace(result, "\message", "/message")
@@ -192,25 +192,25 @@ Partial Public Class XtraForm1
 				doc.LoadXml(doc3)
 				doc.Save(destDirectory & "Request-" & TotalSeconds & "_3_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml")
 				doc = Nothing
-				xml_str_result = destDirectory & TotalSeconds & "_3_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml"
-				If SessionSecurityToken Then
+				replyPath = destDirectory & TotalSeconds & "_3_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml"
+				If succeeded Then
 					doc = New XmlDocument
 					doc.LoadXml(result)
-					doc.Save(xml_str_result)
+					doc.Save(replyPath)
 					doc = Nothing
-					If Not CourtDocumentHub.IsResponseSuccessful(xml_str_result, LastExcMessage) Then
+					If Not CourtDocumentHub.IsResponseSuccessful(replyPath, LastExcMessage) Then
 						' Errors from each step build up in str, one line per step, each with a
 						' step name prefix. The final update stores str.
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Decision" & "-" & LastExcMessage
 					Else
-						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Decision", IsOverwrite, worker, e)
+						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, replyPath, "Decision", IsOverwrite, worker, e)
 						strDocs = ""
-						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Decision")
+						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(replyPath, "Decision")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
 								' The step number passed here matches the number in the file
 								' names, "3" for decisions.
-								strDocs = DownloadDocuments(ListDocs, str_key_case, destDirectory, TotalSeconds, TotalSecondsYear, mCaseDisplayIdentifier, IsOverwrite, "3", CaseName, worker, e)
+								strDocs = DownloadDocuments(ListDocs, requestHeader, destDirectory, TotalSeconds, TotalSecondsYear, mCaseDisplayIdentifier, IsOverwrite, "3", caseDocsDir, worker, e)
 							End If
 							ListDocs.Clear()
 						End If
@@ -227,29 +227,29 @@ Partial Public Class XtraForm1
 			Try
 				doc7 = "<?xml version=""1.0"" encoding=""utf-8""?>"
 				doc7 &= "<GetPartiesByCase>"
-				doc7 &= str_key_case
+				doc7 &= requestHeader
 				doc7 &= "</GetPartiesByCase>"
-				result = CertificateHelper.FetchCaseParties(SearchServiceUrl, doc7, SessionSecurityToken)
+				result = CertificateHelper.FetchCaseParties(SearchServiceUrl, doc7, succeeded)
 				result = Replace(result, "\message", "/message")
 				doc = New XmlDocument
 				doc.LoadXml(doc7)
 				doc.Save(destDirectory & "Request-" & TotalSeconds & "_7_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml")
 				doc = Nothing
-				xml_str_result = destDirectory & TotalSeconds & "_7_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml"
-				If SessionSecurityToken Then
+				replyPath = destDirectory & TotalSeconds & "_7_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml"
+				If succeeded Then
 					doc = New XmlDocument
 					doc.LoadXml(result)
-					doc.Save(xml_str_result)
+					doc.Save(replyPath)
 					doc = Nothing
-					If Not CourtDocumentHub.IsResponseSuccessful(xml_str_result, LastExcMessage) Then
+					If Not CourtDocumentHub.IsResponseSuccessful(replyPath, LastExcMessage) Then
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Data" & "-" & LastExcMessage
 					Else
-						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Data", IsOverwrite, worker, e)
+						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, replyPath, "Data", IsOverwrite, worker, e)
 						strDocs = ""
-						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Data")
+						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(replyPath, "Data")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
-								strDocs = DownloadDocuments(ListDocs, str_key_case, destDirectory, TotalSeconds, TotalSecondsYear, mCaseDisplayIdentifier, IsOverwrite, "7", CaseName, worker, e)
+								strDocs = DownloadDocuments(ListDocs, requestHeader, destDirectory, TotalSeconds, TotalSecondsYear, mCaseDisplayIdentifier, IsOverwrite, "7", caseDocsDir, worker, e)
 							End If
 							ListDocs.Clear()
 						End If
@@ -266,29 +266,29 @@ Partial Public Class XtraForm1
 			Try
 				doc9 = "<?xml version=""1.0"" encoding=""utf-8""?>"
 				doc9 &= "<GetPleasListByCase>"
-				doc9 &= str_key_case
+				doc9 &= requestHeader
 				doc9 &= "</GetPleasListByCase>"
-				result = CertificateHelper.FetchPleaList(SearchServiceUrl, doc9, SessionSecurityToken)
+				result = CertificateHelper.FetchPleaList(SearchServiceUrl, doc9, succeeded)
 				result = Replace(result, "\message", "/message")
 				doc = New XmlDocument
 				doc.LoadXml(doc9)
 				doc.Save(destDirectory & "Request-" & TotalSeconds & "_9_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml")
 				doc = Nothing
-				xml_str_result = destDirectory & TotalSeconds & "_9_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml"
-				If SessionSecurityToken Then
+				replyPath = destDirectory & TotalSeconds & "_9_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml"
+				If succeeded Then
 					doc = New XmlDocument
 					doc.LoadXml(result)
-					doc.Save(xml_str_result)
+					doc.Save(replyPath)
 					doc = Nothing
-					If Not CourtDocumentHub.IsResponseSuccessful(xml_str_result, LastExcMessage) Then
+					If Not CourtDocumentHub.IsResponseSuccessful(replyPath, LastExcMessage) Then
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Plea" & "-" & LastExcMessage
 					Else
-						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Plea", IsOverwrite, worker, e)
+						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, replyPath, "Plea", IsOverwrite, worker, e)
 						strDocs = ""
-						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Plea")
+						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(replyPath, "Plea")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
-								strDocs = DownloadDocuments(ListDocs, str_key_case, destDirectory, TotalSeconds, TotalSecondsYear, mCaseDisplayIdentifier, IsOverwrite, "9", CaseName, worker, e)
+								strDocs = DownloadDocuments(ListDocs, requestHeader, destDirectory, TotalSeconds, TotalSecondsYear, mCaseDisplayIdentifier, IsOverwrite, "9", caseDocsDir, worker, e)
 							End If
 							ListDocs.Clear()
 						End If
@@ -305,29 +305,29 @@ Partial Public Class XtraForm1
 			Try
 				doc11 = "<?xml version=""1.0"" encoding=""utf-8""?>"
 				doc11 &= "<GetProcessListRequest>"
-				doc11 &= str_key_case
+				doc11 &= requestHeader
 				doc11 &= "</GetProcessListRequest>"
-				result = CertificateHelper.FetchProcessList(SearchServiceUrl, doc11, SessionSecurityToken)
+				result = CertificateHelper.FetchProcessList(SearchServiceUrl, doc11, succeeded)
 				result = Replace(result, "\message", "/message")
 				doc = New XmlDocument
 				doc.LoadXml(doc11)
 				doc.Save(destDirectory & "Request-" & TotalSeconds & "_11_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml")
 				doc = Nothing
-				xml_str_result = destDirectory & TotalSeconds & "_11_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml"
-				If SessionSecurityToken Then
+				replyPath = destDirectory & TotalSeconds & "_11_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml"
+				If succeeded Then
 					doc = New XmlDocument
 					doc.LoadXml(result)
-					doc.Save(xml_str_result)
+					doc.Save(replyPath)
 					doc = Nothing
-					If Not CourtDocumentHub.IsResponseSuccessful(xml_str_result, LastExcMessage) Then
+					If Not CourtDocumentHub.IsResponseSuccessful(replyPath, LastExcMessage) Then
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "EntityData" & "-" & LastExcMessage
 					Else
-						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "EntityData", IsOverwrite, worker, e)
+						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, replyPath, "EntityData", IsOverwrite, worker, e)
 						strDocs = ""
-						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "EntityData")
+						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(replyPath, "EntityData")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
-								strDocs = DownloadDocuments(ListDocs, str_key_case, destDirectory, TotalSeconds, TotalSecondsYear, mCaseDisplayIdentifier, IsOverwrite, "11", CaseName, worker, e)
+								strDocs = DownloadDocuments(ListDocs, requestHeader, destDirectory, TotalSeconds, TotalSecondsYear, mCaseDisplayIdentifier, IsOverwrite, "11", caseDocsDir, worker, e)
 							End If
 							ListDocs.Clear()
 						End If
@@ -344,26 +344,26 @@ Partial Public Class XtraForm1
 			Try
 				doc15 = "<?xml version=""1.0"" encoding=""utf-8""?>"
 				doc15 &= "<GetSittingsByCaseID>"
-				doc15 &= str_key_case
+				doc15 &= requestHeader
 				doc15 &= "</GetSittingsByCaseID>"
-				result = CertificateHelper.FetchSittingsByCaseId(SearchServiceUrl, doc15, SessionSecurityToken)
+				result = CertificateHelper.FetchSittingsByCaseId(SearchServiceUrl, doc15, succeeded)
 				result = Replace(result, "\message", "/message")
 				doc = New XmlDocument
 				doc.LoadXml(doc15)
 				doc.Save(destDirectory & "Request-" & TotalSeconds & "_15_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml")
 				doc = Nothing
-				xml_str_result = destDirectory & TotalSeconds & "_15_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml"
-				If SessionSecurityToken Then
+				replyPath = destDirectory & TotalSeconds & "_15_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml"
+				If succeeded Then
 					doc = New XmlDocument
 					doc.LoadXml(result)
-					doc.Save(xml_str_result)
+					doc.Save(replyPath)
 					doc = Nothing
-					If Not CourtDocumentHub.IsResponseSuccessful(xml_str_result, LastExcMessage) Then
+					If Not CourtDocumentHub.IsResponseSuccessful(replyPath, LastExcMessage) Then
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Sitting" & "-" & LastExcMessage
 					Else
 						' Sittings are always saved with overwrite True, whatever IsOverwrite
 						' says, and no documents are downloaded for them.
-						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Sitting", True, worker, e)
+						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, replyPath, "Sitting", True, worker, e)
 					End If
 				Else
 
@@ -374,29 +374,29 @@ Partial Public Class XtraForm1
 			Try
 				doc17 = "<?xml version=""1.0"" encoding=""utf-8""?>"
 				doc17 &= "<GetProtocolListRequest>"
-				doc17 &= str_key_case
+				doc17 &= requestHeader
 				doc17 &= "</GetProtocolListRequest>"
-				result = CertificateHelper.FetchProtocolList(SearchServiceUrl, doc17, SessionSecurityToken)
+				result = CertificateHelper.FetchProtocolList(SearchServiceUrl, doc17, succeeded)
 				result = Replace(result, "\message", "/message")
 				doc = New XmlDocument
 				doc.LoadXml(doc17)
 				doc.Save(destDirectory & "Request-" & TotalSeconds & "_17_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml")
 				doc = Nothing
-				xml_str_result = destDirectory & TotalSeconds & "_17_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml"
-				If SessionSecurityToken Then
+				replyPath = destDirectory & TotalSeconds & "_17_" & Replace(mCaseDisplayIdentifier, "-", "_") & ".Xml"
+				If succeeded Then
 					doc = New XmlDocument
 					doc.LoadXml(result)
-					doc.Save(xml_str_result)
+					doc.Save(replyPath)
 					doc = Nothing
-					If Not CourtDocumentHub.IsResponseSuccessful(xml_str_result, LastExcMessage) Then
+					If Not CourtDocumentHub.IsResponseSuccessful(replyPath, LastExcMessage) Then
 						If LastExcMessage <> "" Then str = str & IIf(str <> "", vbCrLf, "") & "Protocol" & "-" & LastExcMessage
 					Else
-						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, xml_str_result, "Protocol", IsOverwrite, worker, e)
+						SaveTableXmlToDatabase(mCaseDisplayIdentifier, TotalSeconds, TotalSecondsYear, replyPath, "Protocol", IsOverwrite, worker, e)
 						strDocs = ""
-						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(xml_str_result, "Protocol")
+						ListDocs = CourtDocumentHub.GetDocumentIdsFromXml(replyPath, "Protocol")
 						If ListDocs IsNot Nothing Then
 							If ListDocs.Count > 0 Then
-								strDocs = DownloadDocuments(ListDocs, str_key_case, destDirectory, TotalSeconds, TotalSecondsYear, mCaseDisplayIdentifier, IsOverwrite, "17", CaseName, worker, e)
+								strDocs = DownloadDocuments(ListDocs, requestHeader, destDirectory, TotalSeconds, TotalSecondsYear, mCaseDisplayIdentifier, IsOverwrite, "17", caseDocsDir, worker, e)
 							End If
 							ListDocs.Clear()
 						End If
@@ -412,46 +412,46 @@ Partial Public Class XtraForm1
 				CourtDocumentHub.LogError(ex, "Protocol")
 			End Try
 			Try
-				Dim sql7 As String
+				Dim updateSql As String
 				If str = "" Then
 					If CourtDocumentHub.UseSqlServer Then
-						sql7 = "UPDATE [CaseIdentification] SET [LastImport]=?, ErrMessage=?, [WithErrores]=? WHERE [CaseDisplayIdentifier]=?"
+						updateSql = "UPDATE [CaseIdentification] SET [LastImport]=?, ErrMessage=?, [WithErrores]=? WHERE [CaseDisplayIdentifier]=?"
 					Else
-						sql7 = "UPDATE [CaseIdentification] SET [LastImport]=@LastImport, ErrMessage=@ErrMessage, WithErrores=@WithErrores WHERE [CaseDisplayIdentifier]=@CaseDisplayIdentifier"
+						updateSql = "UPDATE [CaseIdentification] SET [LastImport]=@LastImport, ErrMessage=@ErrMessage, WithErrores=@WithErrores WHERE [CaseDisplayIdentifier]=@CaseDisplayIdentifier"
 					End If
 				Else
 					If CourtDocumentHub.UseSqlServer Then
-						sql7 = "UPDATE [CaseIdentification] SET [ErrDate]=?, ErrMessage=?, [WithErrores]=? WHERE [CaseDisplayIdentifier]=?"
+						updateSql = "UPDATE [CaseIdentification] SET [ErrDate]=?, ErrMessage=?, [WithErrores]=? WHERE [CaseDisplayIdentifier]=?"
 					Else
 
-						sql7 = "UPDATE [CaseIdentification] SET [ErrDate]=@ErrDate, ErrMessage=@ErrMessage, WithErrores=@WithErrores WHERE [CaseDisplayIdentifier]=@CaseDisplayIdentifier"
+						updateSql = "UPDATE [CaseIdentification] SET [ErrDate]=@ErrDate, ErrMessage=@ErrMessage, WithErrores=@WithErrores WHERE [CaseDisplayIdentifier]=@CaseDisplayIdentifier"
 
 					End If
 				End If
 				' OleDb binds parameters by position, not by name, so both SQL texts need their
 				' placeholders in the same order the parameters are added below. The case
 				' identifier must stay last.
-				Dim cmd5 As New OleDbCommand(sql7, CourtDocumentHub.NetDataConnection)
+				Dim updateCmd As New OleDbCommand(updateSql, CourtDocumentHub.NetDataConnection)
 				' An empty str means every step succeeded, so LastImport is set and the error
 				' fields are cleared. Otherwise only ErrDate and the message are written, and
 				' LastImport keeps its earlier value.
 				If str = "" Then
-					cmd5.Parameters.Add("@LastImport", OleDbType.Date).Value = Now
-					cmd5.Parameters.Add("@ErrMessage", OleDbType.VarChar).Value = ""
-					cmd5.Parameters.Add("@WithErrores", OleDbType.Boolean).Value = False
+					updateCmd.Parameters.Add("@LastImport", OleDbType.Date).Value = Now
+					updateCmd.Parameters.Add("@ErrMessage", OleDbType.VarChar).Value = ""
+					updateCmd.Parameters.Add("@WithErrores", OleDbType.Boolean).Value = False
 				Else
-					cmd5.Parameters.Add("@ErrDate", OleDbType.Date).Value = Now
-					cmd5.Parameters.Add("@ErrMessage", OleDbType.VarChar).Value = str
-					cmd5.Parameters.Add("@WithErrores", OleDbType.Boolean).Value = True
+					updateCmd.Parameters.Add("@ErrDate", OleDbType.Date).Value = Now
+					updateCmd.Parameters.Add("@ErrMessage", OleDbType.VarChar).Value = str
+					updateCmd.Parameters.Add("@WithErrores", OleDbType.Boolean).Value = True
 				End If
-				cmd5.Parameters.Add("@CaseDisplayIdentifier", OleDbType.VarChar).Value = If(mCaseDisplayIdentifier, "")
-				Dim rows_affected5 As Integer = cmd5.ExecuteNonQuery()
+				updateCmd.Parameters.Add("@CaseDisplayIdentifier", OleDbType.VarChar).Value = If(mCaseDisplayIdentifier, "")
+				Dim rowsAffected As Integer = updateCmd.ExecuteNonQuery()
 				' Zero rows means no CaseIdentification row has this identifier. It is only
 				' logged, and the method still returns True.
-				If Not rows_affected5 > 0 Then
+				If Not rowsAffected > 0 Then
 					CourtDocumentHub.LogError(Nothing, "GetXMLDataFile3 לא עודכנו נתונים לבסיס הנתונים " & mCaseDisplayIdentifier)
 				End If
-				cmd5 = Nothing
+				updateCmd = Nothing
 			Catch ex As Exception
 				CourtDocumentHub.LogError(ex, "CaseIdentification")
 			End Try

@@ -547,9 +547,9 @@ Partial Public Class XtraForm1
                         command1.CommandText = Sql
                         command1.Parameters("@CaseDisplayIdentifier").Value = CaseDisplayIdentifier
 
-                        Dim intnumberofrowsinserted1 As Integer = command1.ExecuteNonQuery()
+                        Dim rowsUpdated As Integer = command1.ExecuteNonQuery()
                         ' on failed command...display a message ... 
-                        If intnumberofrowsinserted1 <= 0 Then
+                        If rowsUpdated <= 0 Then
                             MessageBox.Show("לא עודכנו נתונים לבסיס הנתונים")
                         End If
 

@@ -21,12 +21,12 @@ Partial Public Class XtraForm1
     ''' Failed inserts and updates are logged and still return True.
     ''' </summary>
     Public Function SaveDocumentXmlToDatabase(ByVal mCaseDisplayIdentifier As String, ByVal mRequestID As Long, ByVal mImportID As Long, ByVal FileName As String, ByVal TblName As String, ByVal IsOverwrite As Boolean, ByRef DocDesc As String, worker As BackgroundWorker, e As System.ComponentModel.DoWorkEventArgs) As Boolean
-        Dim FileStream As FileStream = Nothing
+        Dim xmlStream As FileStream = Nothing
         Try
             worker.ReportProgress(6, "")
 
             Dim mColumns As List(Of String) = Nothing
-            Dim mDictonaryKeys As New Dictionary(Of String, Integer)
+            Dim columnTypes As New Dictionary(Of String, Integer)
             Dim TIndex As Integer = 0
             Dim tIncOverwriteRecords As Integer = 0
             Dim mtitle As String = ""
@@ -54,43 +54,43 @@ Partial Public Class XtraForm1
             ' always one of these eight.
             Select Case TblName
                 Case "Activity"
-                    mDictonaryKeys = CourtDocumentHub.ActivityTypes
+                    columnTypes = CourtDocumentHub.ActivityTypes
                     mPrimeColumn = "SubmissionTaskID"
                     mPrimeColumn_docs = "SubmissionTaskDocumentID"
                     mtitle = "מייבא ומעדכן פעילויות לצדדים בתיק"
                 Case "Decision"
-                    mDictonaryKeys = CourtDocumentHub.DecisionTypes
+                    columnTypes = CourtDocumentHub.DecisionTypes
                     mPrimeColumn = "DecisionID"
                     mtitle = "מייבא ומעדכן החלטות בתיק"
                 Case "Document"
-                    mDictonaryKeys = CourtDocumentHub.DocumentTypes
+                    columnTypes = CourtDocumentHub.DocumentTypes
                     mPrimeColumn = "DocumentID"
                     mtitle = "מייבא ומעדכן מסמך בתיק"
                 Case "Plea"
-                    mDictonaryKeys = CourtDocumentHub.PleaTypes
+                    columnTypes = CourtDocumentHub.PleaTypes
                     mPrimeColumn = "DocumentID"
                     mtitle = "מייבא ומעדכן כתבי טענות בתיק"
                 Case "Data"
-                    mDictonaryKeys = CourtDocumentHub.DataTypes
+                    columnTypes = CourtDocumentHub.DataTypes
                     mPrimeColumn = "CasePartyID"
                     mtitle = "מייבא ומעדכן גורמים בתיק"
                 Case "EntityData"
-                    mDictonaryKeys = CourtDocumentHub.EntityDataTypes
+                    columnTypes = CourtDocumentHub.EntityDataTypes
                     mPrimeColumn = "EntityID"
                     mtitle = "מייבא ומעדכן הליכים בתיק"
                 Case "Sitting"
-                    mDictonaryKeys = CourtDocumentHub.SittingTypes
+                    columnTypes = CourtDocumentHub.SittingTypes
                     mPrimeColumn = "SittingID"
                     mtitle = "מייבא ומעדכן מועדי דיונים בתיק"
                 Case "Protocol"
-                    mDictonaryKeys = CourtDocumentHub.ProtocolTypes
+                    columnTypes = CourtDocumentHub.ProtocolTypes
                     mPrimeColumn = "ProtocolID"
                     mtitle = "מייבא ומעדכן פרוטוקולים בתיק"
                 Case Else
                     mtitle = ""
                     Return False
             End Select
-            If mDictonaryKeys.Count = 0 Then Return False
+            If columnTypes.Count = 0 Then Return False
             worker.ReportProgress(6, mtitle)
 
 
@@ -99,10 +99,10 @@ Partial Public Class XtraForm1
                 Return False
             End If
 
-            FileStream = New FileStream(FileName, FileMode.Open, FileAccess.Read)
+            xmlStream = New FileStream(FileName, FileMode.Open, FileAccess.Read)
 
             xmlReader = Nothing
-            xmlReader = System.Xml.XmlReader.Create(FileStream)
+            xmlReader = System.Xml.XmlReader.Create(xmlStream)
 
             ' If ResponseData is absent, the reader ends at EOF and every field stays "".
             ' CInt(DocumentID) then throws, and the outer handler returns False.
@@ -148,8 +148,8 @@ Partial Public Class XtraForm1
 
             ' The file is closed before any database work, so it is not held open during the
             ' queries.
-            FileStream.Close()
-            FileStream = Nothing
+            xmlStream.Close()
+            xmlStream = Nothing
             xmlReader = Nothing
 
             ' If IncludedDate is empty or not a date, the exception is swallowed and DocDesc keeps
@@ -170,9 +170,9 @@ Partial Public Class XtraForm1
             ' OLE DB binds parameters by position, not by name, so every parameter must be added
             ' in the same order as its column and placeholder. Placeholders are "?" on SQL Server
             ' and "@Column" otherwise, but the position rule applies to both.
-            Dim comm As New System.Data.OleDb.OleDbCommand
+            Dim insertCmd As New System.Data.OleDb.OleDbCommand
             If CourtDocumentHub.NetDataConnection.State = ConnectionState.Open Then
-                comm.Parameters.Add("@CaseDisplayIdentifier", OleDb.OleDbType.VarChar).Value = mCaseDisplayIdentifier
+                insertCmd.Parameters.Add("@CaseDisplayIdentifier", OleDb.OleDbType.VarChar).Value = mCaseDisplayIdentifier
                 ' The column list and the placeholder list grow together. Example:
                 ' "[CaseDisplayIdentifier],[RequestID]" with "?,?" on SQL Server, or with
                 ' "@CaseDisplayIdentifier,@RequestID" otherwise.
@@ -182,31 +182,31 @@ Partial Public Class XtraForm1
                 Else
                     mParam = mParam & IIf(mParam = "", "", ",") & "@" & "CaseDisplayIdentifier"
                 End If
-                comm.Parameters.Add("@RequestID", OleDb.OleDbType.Integer).Value = mRequestID
+                insertCmd.Parameters.Add("@RequestID", OleDb.OleDbType.Integer).Value = mRequestID
                 mColumnName = mColumnName & IIf(mColumnName = "", "", ",") & "[" & "RequestID" & "]"
                 If CourtDocumentHub.UseSqlServer Then
                     mParam = mParam & IIf(mParam = "", "", ",") & "?"
                 Else
                     mParam = mParam & IIf(mParam = "", "", ",") & "@" & "RequestID"
                 End If
-                comm.Parameters.Add("@ImportID", OleDb.OleDbType.Integer).Value = mImportID
+                insertCmd.Parameters.Add("@ImportID", OleDb.OleDbType.Integer).Value = mImportID
                 mColumnName = mColumnName & IIf(mColumnName = "", "", ",") & "[" & "ImportID" & "]"
                 If CourtDocumentHub.UseSqlServer Then
                     mParam = mParam & IIf(mParam = "", "", ",") & "?"
                 Else
                     mParam = mParam & IIf(mParam = "", "", ",") & "@" & "ImportID"
                 End If
-                comm.Parameters.Add("@RequestDate", OleDb.OleDbType.Date).Value = Date.Today
+                insertCmd.Parameters.Add("@RequestDate", OleDb.OleDbType.Date).Value = Date.Today
                 mColumnName = mColumnName & IIf(mColumnName = "", "", ",") & "[" & "RequestDate" & "]"
                 If CourtDocumentHub.UseSqlServer Then
                     mParam = mParam & IIf(mParam = "", "", ",") & "?"
                 Else
                     mParam = mParam & IIf(mParam = "", "", ",") & "@" & "RequestDate"
                 End If
-                For i = 0 To mDictonaryKeys.Count - 1
+                For i = 0 To columnTypes.Count - 1
                     ' Keys(i) and Values(i) refer to the same entry because a Dictionary
                     ' enumerates its values in the same order as its keys.
-                    mFields = mDictonaryKeys.Keys(i).ToString
+                    mFields = columnTypes.Keys(i).ToString
                     Select Case mFields.ToUpper
                         ' These columns are skipped because they are either added explicitly above
                         ' or not written at all. PrimeID never appears in the insert.
@@ -215,19 +215,19 @@ Partial Public Class XtraForm1
                     End Select
                     ' Each column gets a typed parameter with a default value. Only the document
                     ' fields assigned below receive real values.
-                    Select Case Convert.ToInt16(mDictonaryKeys.Values(i))
+                    Select Case Convert.ToInt16(columnTypes.Values(i))
                         Case VariableDatatypes.INTEGER, VariableDatatypes.ENUMERATOR
-                            comm.Parameters.Add("@" & mFields, OleDb.OleDbType.Integer).Value = 0
+                            insertCmd.Parameters.Add("@" & mFields, OleDb.OleDbType.Integer).Value = 0
                         Case VariableDatatypes.DOUBLE
-                            comm.Parameters.Add("@" & mFields, OleDb.OleDbType.Double).Value = 0
+                            insertCmd.Parameters.Add("@" & mFields, OleDb.OleDbType.Double).Value = 0
                         Case VariableDatatypes.DATETIME
-                            comm.Parameters.Add("@" & mFields, OleDb.OleDbType.Date).Value = 0
+                            insertCmd.Parameters.Add("@" & mFields, OleDb.OleDbType.Date).Value = 0
                         Case VariableDatatypes.LOGICAL
-                            comm.Parameters.Add("@" & mFields, OleDb.OleDbType.Boolean).Value = False
+                            insertCmd.Parameters.Add("@" & mFields, OleDb.OleDbType.Boolean).Value = False
                         Case VariableDatatypes.FILE
-                            comm.Parameters.Add("@" & mFields, OleDb.OleDbType.LongVarBinary)
+                            insertCmd.Parameters.Add("@" & mFields, OleDb.OleDbType.LongVarBinary)
                         Case Else
-                            comm.Parameters.Add("@" & mFields, OleDb.OleDbType.VarChar).Value = ""
+                            insertCmd.Parameters.Add("@" & mFields, OleDb.OleDbType.VarChar).Value = ""
                     End Select
 
                     mColumnName = mColumnName & IIf(mColumnName = "", "", ",") & "[" & mFields & "]"
@@ -240,8 +240,8 @@ Partial Public Class XtraForm1
                 Next
             End If
 
-            comm.CommandType = CommandType.Text
-            comm.Connection = CourtDocumentHub.NetDataConnection
+            insertCmd.CommandType = CommandType.Text
+            insertCmd.Connection = CourtDocumentHub.NetDataConnection
 
             Dim COMMS As New System.Data.OleDb.OleDbCommand
 
@@ -250,15 +250,15 @@ Partial Public Class XtraForm1
 
             If CourtDocumentHub.NetDataConnection.State <> ConnectionState.Open Then CourtDocumentHub.NetDataConnection.Open()
 
-            comm.CommandText = "insert into [" & TblName & "] (" & mColumnName & ") Values (" & mParam & ")"
+            insertCmd.CommandText = "insert into [" & TblName & "] (" & mColumnName & ") Values (" & mParam & ")"
 
-            Dim comm2 As New System.Data.OleDb.OleDbCommand
+            Dim updateCmd As New System.Data.OleDb.OleDbCommand
             If IsOverwrite Then
 
                 mUpdateChar = ""
 
 
-                comm2.Parameters.Add("@" & "RequestID", OleDb.OleDbType.Integer).Value = mRequestID
+                updateCmd.Parameters.Add("@" & "RequestID", OleDb.OleDbType.Integer).Value = mRequestID
                 If CourtDocumentHub.UseSqlServer Then
                     ' Only the first fragment carries the SET keyword, so RequestID must stay the
                     ' first assignment. Example: "SET
@@ -267,21 +267,21 @@ Partial Public Class XtraForm1
                 Else
                     mUpdateChar = mUpdateChar & IIf(mUpdateChar = "", "", ",") & "SET [" & "RequestID" & "]" & "=" & "@" & "RequestID"
                 End If
-                comm2.Parameters.Add("@" & "ImportID", OleDb.OleDbType.Integer).Value = mImportID
+                updateCmd.Parameters.Add("@" & "ImportID", OleDb.OleDbType.Integer).Value = mImportID
                 If CourtDocumentHub.UseSqlServer Then
                     mUpdateChar = mUpdateChar & IIf(mUpdateChar = "", "", ",") & "[" & "ImportID" & "]" & "=" & "?"
                 Else
                     mUpdateChar = mUpdateChar & IIf(mUpdateChar = "", "", ",") & "[" & "ImportID" & "]" & "=" & "@" & "ImportID"
                 End If
-                comm2.Parameters.Add("@" & "RequestDate", OleDb.OleDbType.Date).Value = Date.Today
+                updateCmd.Parameters.Add("@" & "RequestDate", OleDb.OleDbType.Date).Value = Date.Today
                 If CourtDocumentHub.UseSqlServer Then
                     mUpdateChar = mUpdateChar & IIf(mUpdateChar = "", "", ",") & "[" & "RequestDate" & "]" & "=" & "?"
                 Else
                     mUpdateChar = mUpdateChar & IIf(mUpdateChar = "", "", ",") & "[" & "RequestDate" & "]" & "=" & "@" & "RequestDate"
                 End If
 
-                For i = 0 To mDictonaryKeys.Count - 1
-                    mFields = mDictonaryKeys.Keys(i).ToString
+                For i = 0 To columnTypes.Count - 1
+                    mFields = columnTypes.Keys(i).ToString
                     Select Case mFields.ToUpper
                         Case "PrimeID".ToUpper, "CaseDisplayIdentifier".ToUpper, "RequestID".ToUpper, "ImportID".ToUpper, "RequestDate".ToUpper
                             Continue For
@@ -290,19 +290,19 @@ Partial Public Class XtraForm1
                     ' WHERE. StrComp with vbTextCompare ignores case. When mPrimeColumn_docs is
                     ' "", no real column name matches it, so nothing extra is excluded.
                     If StrComp(mFields, mPrimeColumn, vbTextCompare) <> 0 And StrComp(mFields, mPrimeColumn_docs, vbTextCompare) <> 0 Then
-                        Select Case Convert.ToInt16(mDictonaryKeys.Values(i))
+                        Select Case Convert.ToInt16(columnTypes.Values(i))
                             Case VariableDatatypes.INTEGER, VariableDatatypes.ENUMERATOR
-                                comm2.Parameters.Add("@" & mFields, OleDb.OleDbType.Integer).Value = 0
+                                updateCmd.Parameters.Add("@" & mFields, OleDb.OleDbType.Integer).Value = 0
                             Case VariableDatatypes.DOUBLE
-                                comm2.Parameters.Add("@" & mFields, OleDb.OleDbType.Double).Value = 0
+                                updateCmd.Parameters.Add("@" & mFields, OleDb.OleDbType.Double).Value = 0
                             Case VariableDatatypes.DATETIME
-                                comm2.Parameters.Add("@" & mFields, OleDb.OleDbType.Date).Value = 0
+                                updateCmd.Parameters.Add("@" & mFields, OleDb.OleDbType.Date).Value = 0
                             Case VariableDatatypes.LOGICAL
-                                comm2.Parameters.Add("@" & mFields, OleDb.OleDbType.Boolean).Value = False
+                                updateCmd.Parameters.Add("@" & mFields, OleDb.OleDbType.Boolean).Value = False
                             Case VariableDatatypes.FILE
-                                comm2.Parameters.Add("@" & mFields, OleDb.OleDbType.LongVarBinary)
+                                updateCmd.Parameters.Add("@" & mFields, OleDb.OleDbType.LongVarBinary)
                             Case Else
-                                comm2.Parameters.Add("@" & mFields, OleDb.OleDbType.VarChar).Value = ""
+                                updateCmd.Parameters.Add("@" & mFields, OleDb.OleDbType.VarChar).Value = ""
                         End Select
 
                         If CourtDocumentHub.UseSqlServer Then
@@ -316,24 +316,24 @@ Partial Public Class XtraForm1
                 ' The WHERE parameters are added after all SET parameters, in the order
                 ' CaseDisplayIdentifier, key, secondary key, so their positions match the
                 ' placeholders in the WHERE clause.
-                comm2.Parameters.Add("@CaseDisplayIdentifier", OleDb.OleDbType.VarChar).Value = mCaseDisplayIdentifier
+                updateCmd.Parameters.Add("@CaseDisplayIdentifier", OleDb.OleDbType.VarChar).Value = mCaseDisplayIdentifier
                 ' CurrPrimeID is still 0 here. Its real value is assigned below, after the
                 ' existence check.
-                comm2.Parameters.Add("@" & mPrimeColumn, OleDb.OleDbType.Integer).Value = CurrPrimeID
-                If mPrimeColumn_docs <> "" Then comm2.Parameters.Add("@" & mPrimeColumn_docs, OleDb.OleDbType.Integer).Value = CurrPrimeID_docs
+                updateCmd.Parameters.Add("@" & mPrimeColumn, OleDb.OleDbType.Integer).Value = CurrPrimeID
+                If mPrimeColumn_docs <> "" Then updateCmd.Parameters.Add("@" & mPrimeColumn_docs, OleDb.OleDbType.Integer).Value = CurrPrimeID_docs
 
-                comm2.Connection = CourtDocumentHub.NetDataConnection
+                updateCmd.Connection = CourtDocumentHub.NetDataConnection
                 If CourtDocumentHub.UseSqlServer Then
                     If mPrimeColumn_docs <> "" Then
-                        comm2.CommandText = "UPDATE [" & TblName & "] " & mUpdateChar & " WHERE [CaseDisplayIdentifier]=? AND [" & mPrimeColumn & "]=? AND [" & mPrimeColumn_docs & "]=?"
+                        updateCmd.CommandText = "UPDATE [" & TblName & "] " & mUpdateChar & " WHERE [CaseDisplayIdentifier]=? AND [" & mPrimeColumn & "]=? AND [" & mPrimeColumn_docs & "]=?"
                     Else
-                        comm2.CommandText = "UPDATE [" & TblName & "] " & mUpdateChar & " WHERE [CaseDisplayIdentifier]=? AND [" & mPrimeColumn & "]=?"
+                        updateCmd.CommandText = "UPDATE [" & TblName & "] " & mUpdateChar & " WHERE [CaseDisplayIdentifier]=? AND [" & mPrimeColumn & "]=?"
                     End If
                 Else
                     If mPrimeColumn_docs <> "" Then
-                        comm2.CommandText = "UPDATE [" & TblName & "] " & mUpdateChar & " WHERE [CaseDisplayIdentifier]=@CaseDisplayIdentifier AND [" & mPrimeColumn & "]=@" & mPrimeColumn & " AND [" & mPrimeColumn_docs & "]=@" & mPrimeColumn_docs
+                        updateCmd.CommandText = "UPDATE [" & TblName & "] " & mUpdateChar & " WHERE [CaseDisplayIdentifier]=@CaseDisplayIdentifier AND [" & mPrimeColumn & "]=@" & mPrimeColumn & " AND [" & mPrimeColumn_docs & "]=@" & mPrimeColumn_docs
                     Else
-                        comm2.CommandText = "UPDATE [" & TblName & "] " & mUpdateChar & " WHERE [CaseDisplayIdentifier]=@CaseDisplayIdentifier AND [" & mPrimeColumn & "]=@" & mPrimeColumn
+                        updateCmd.CommandText = "UPDATE [" & TblName & "] " & mUpdateChar & " WHERE [CaseDisplayIdentifier]=@CaseDisplayIdentifier AND [" & mPrimeColumn & "]=@" & mPrimeColumn
                     End If
 
                 End If
@@ -354,7 +354,7 @@ Partial Public Class XtraForm1
             ' Item throws if the dictionary has no entry for the key column. Numeric key types
             ' compare unquoted and others quoted. Example: DocumentID "1234" gives
             ' [DocumentID]=1234 or [DocumentID]='1234'.
-            Select Case Convert.ToInt16(mDictonaryKeys.Item(mPrimeColumn))
+            Select Case Convert.ToInt16(columnTypes.Item(mPrimeColumn))
                 Case VariableDatatypes.LOGICAL, VariableDatatypes.INTEGER, VariableDatatypes.DOUBLE
                     COMMS.CommandText = "SELECT * FROM [" & TblName & "] WHERE [CaseDisplayIdentifier]=? AND [" & mPrimeColumn & "]=" & CurrPrimeID & ""
                 Case Else
@@ -371,13 +371,13 @@ Partial Public Class XtraForm1
                         ' A missing parameter name here aborts the remaining assignments, and the
                         ' error is logged. The insert below still runs, with default values for
                         ' any field not yet set.
-                        comm.Parameters.Item("@DocumentDesc").Value = DocumentDesc
-                        comm.Parameters.Item("@DocumentType").Value = DocumentType
-                        comm.Parameters.Item("@IncludedDate").Value = IncludedDate
-                        comm.Parameters.Item("@FileURL").Value = DocFileURL
-                        comm.Parameters.Item("@isAttachment").Value = IsAttachment
-                        comm.Parameters.Item("@AttachmentOrdinalNumber").Value = AttachmentOrdinalNumber
-                        comm.Parameters.Item("@DocumentID").Value = CurrPrimeID
+                        insertCmd.Parameters.Item("@DocumentDesc").Value = DocumentDesc
+                        insertCmd.Parameters.Item("@DocumentType").Value = DocumentType
+                        insertCmd.Parameters.Item("@IncludedDate").Value = IncludedDate
+                        insertCmd.Parameters.Item("@FileURL").Value = DocFileURL
+                        insertCmd.Parameters.Item("@isAttachment").Value = IsAttachment
+                        insertCmd.Parameters.Item("@AttachmentOrdinalNumber").Value = AttachmentOrdinalNumber
+                        insertCmd.Parameters.Item("@DocumentID").Value = CurrPrimeID
                     Catch ex As Exception
                         CourtDocumentHub.LogError(ex, FileName & vbCrLf & TblName)
                     End Try
@@ -385,7 +385,7 @@ Partial Public Class XtraForm1
                     ' The insert runs on the same connection, so the reader is closed first.
                     CourtDocumentHub.CloseObject(READER)
                     Try
-                        comm.ExecuteNonQuery()
+                        insertCmd.ExecuteNonQuery()
 
                     Catch ex As Exception
                         CourtDocumentHub.LogError(ex, FileName & vbCrLf & TblName)
@@ -402,17 +402,17 @@ Partial Public Class XtraForm1
                         ' These lookups are not wrapped in their own Try. A missing name is logged
                         ' by the handler below, the update is skipped, and the function still
                         ' returns True.
-                        comm2.Parameters.Item("@DocumentDesc").Value = DocumentDesc
-                        comm2.Parameters.Item("@DocumentType").Value = DocumentType
-                        comm2.Parameters.Item("@IncludedDate").Value = IncludedDate
-                        comm2.Parameters.Item("@FileURL").Value = DocFileURL
-                        comm2.Parameters.Item("@isAttachment").Value = IsAttachment
-                        comm2.Parameters.Item("@AttachmentOrdinalNumber").Value = AttachmentOrdinalNumber
-                        comm2.Parameters.Item("@" & mPrimeColumn).Value = CurrPrimeID
+                        updateCmd.Parameters.Item("@DocumentDesc").Value = DocumentDesc
+                        updateCmd.Parameters.Item("@DocumentType").Value = DocumentType
+                        updateCmd.Parameters.Item("@IncludedDate").Value = IncludedDate
+                        updateCmd.Parameters.Item("@FileURL").Value = DocFileURL
+                        updateCmd.Parameters.Item("@isAttachment").Value = IsAttachment
+                        updateCmd.Parameters.Item("@AttachmentOrdinalNumber").Value = AttachmentOrdinalNumber
+                        updateCmd.Parameters.Item("@" & mPrimeColumn).Value = CurrPrimeID
 
 
                         Try
-                            Dim rowsaffected As Integer = comm2.ExecuteNonQuery()
+                            Dim rowsaffected As Integer = updateCmd.ExecuteNonQuery()
                         Catch ex As Exception
                             CourtDocumentHub.LogError(ex, FileName & vbCrLf & TblName)
                         End Try
@@ -426,19 +426,19 @@ Partial Public Class XtraForm1
             ' The reader is closed again in case an exception left it open.
             CourtDocumentHub.CloseObject(READER)
 
-            comm = Nothing
+            insertCmd = Nothing
             COMMS = Nothing
 
-            comm2 = Nothing
+            updateCmd = Nothing
 
             mColumns = Nothing
-            mDictonaryKeys = Nothing
+            columnTypes = Nothing
 
             Return True
 
         Catch ex As Exception
             CourtDocumentHub.LogError(ex, FileName & vbCrLf & TblName)
-            CourtDocumentHub.CloseObject(FileStream)
+            CourtDocumentHub.CloseObject(xmlStream)
             Return False
         End Try
     End Function

@@ -16,7 +16,7 @@ Partial Public Class XtraForm1
     ''' </summary>
     Function SaveTableXmlToDatabase(ByVal mCaseDisplayIdentifier As String, ByVal mRequestID As Long, ByVal mImportID As Long, ByVal FileName As String, ByVal TblName As String, ByVal IsOverwrite As Boolean, ByVal worker As BackgroundWorker, ByVal e As System.ComponentModel.DoWorkEventArgs) As Boolean
         Dim Keys As List(Of String) = Nothing
-        Dim flds As New Dictionary(Of String, Int32)
+        Dim columnTypes As New Dictionary(Of String, Int32)
         Dim j As Integer
         Dim rowcnt As Integer = 0
         Dim FlagCnt As Integer = 0
@@ -39,36 +39,36 @@ Partial Public Class XtraForm1
                 ' non-empty DocFieldName is what selects the composite-key path below.
                 Select Case TblName
                     Case "Activity"
-                        flds = CourtDocumentHub.ActivityTypes
+                        columnTypes = CourtDocumentHub.ActivityTypes
                         KeyFieldName = "SubmissionTaskID"
                         DocFieldName = "SubmissionTaskDocumentID"
                         msg = "מייבא ומעדכן פעילויות לצדדים בתיק"
                     Case "Decision"
-                        flds = CourtDocumentHub.DecisionTypes
+                        columnTypes = CourtDocumentHub.DecisionTypes
                         KeyFieldName = "DecisionID"
                         msg = "מייבא ומעדכן החלטות בתיק"
                     Case "Document"
-                        flds = CourtDocumentHub.DocumentTypes
+                        columnTypes = CourtDocumentHub.DocumentTypes
                         KeyFieldName = "DocumentID"
                         msg = "מייבא ומעדכן מסמך בתיק"
                     Case "Plea"
-                        flds = CourtDocumentHub.PleaTypes
+                        columnTypes = CourtDocumentHub.PleaTypes
                         KeyFieldName = "DocumentID"
                         msg = "מייבא ומעדכן כתבי טענות בתיק"
                     Case "Data"
-                        flds = CourtDocumentHub.DataTypes
+                        columnTypes = CourtDocumentHub.DataTypes
                         KeyFieldName = "CasePartyID"
                         msg = "מייבא ומעדכן גורמים בתיק"
                     Case "EntityData"
-                        flds = CourtDocumentHub.EntityDataTypes
+                        columnTypes = CourtDocumentHub.EntityDataTypes
                         KeyFieldName = "EntityID"
                         msg = "מייבא ומעדכן הליכים בתיק"
                     Case "Sitting"
-                        flds = CourtDocumentHub.SittingTypes
+                        columnTypes = CourtDocumentHub.SittingTypes
                         KeyFieldName = "SittingID"
                         msg = "מייבא ומעדכן מועדי דיונים בתיק"
                     Case "Protocol"
-                        flds = CourtDocumentHub.ProtocolTypes
+                        columnTypes = CourtDocumentHub.ProtocolTypes
                         KeyFieldName = "ProtocolID"
                         msg = "מייבא ומעדכן פרוטוקולים בתיק"
                     ' Unrecognized table names import nothing and return False.
@@ -80,7 +80,7 @@ Partial Public Class XtraForm1
 
                 ' An empty field map gives no columns to build commands from, so nothing is
                 ' imported.
-                If flds.Count = 0 Then
+                If columnTypes.Count = 0 Then
                     SaveTableXmlToDatabase = False
                     Exit Function
                 Else
@@ -158,11 +158,11 @@ Partial Public Class XtraForm1
                                 Else
                                     ParVals &= IIf(ParVals <> "", ",", "") & "@" & "RequestDate"
                                 End If
-                                ' flds.Keys(j) and flds.Values(j) come from the same dictionary
+                                ' columnTypes.Keys(j) and columnTypes.Values(j) come from the same dictionary
                                 ' enumeration order, so each name stays paired with its own type
                                 ' code.
-                                For j = 0 To flds.Count - 1
-                                    ParName = flds.Keys(j).ToString
+                                For j = 0 To columnTypes.Count - 1
+                                    ParName = columnTypes.Keys(j).ToString
                                     Select Case ParName.ToUpper
                                         ' These columns are compared case-insensitively and
                                         ' skipped. The four fixed ones were already added above
@@ -175,12 +175,12 @@ Partial Public Class XtraForm1
                                         Case Else
                                     End Select
 
-                                    ' The field's type code in flds picks the OleDb type. Codes 3
+                                    ' The field's type code in columnTypes picks the OleDb type. Codes 3
                                     ' and 4 become Integer, 7 Double, 8 Date, 1 Boolean and 9
                                     ' LongVarBinary; anything else becomes VarChar. The 0, False
                                     ' or "" values are only initial defaults; each row overwrites
                                     ' those it has data for.
-                                    Select Case Convert.ToInt16(flds.Values(j))
+                                    Select Case Convert.ToInt16(columnTypes.Values(j))
                                         Case VariableDatatypes.ENUMERATOR, VariableDatatypes.INTEGER
                                             OleDbInsCmd.Parameters.Add("@" & ParName, OleDbType.Integer).Value =
                                         0
@@ -249,8 +249,8 @@ nxtj:
                                 Else
                                     UpdVals = UpdVals & IIf(UpdVals <> "", ",", "") & "[" & "RequestDate" & "]" & "=" & "@" & "RequestDate"
                                 End If
-                                For j = 0 To flds.Count - 1
-                                    ParName = flds.Keys(j).ToString
+                                For j = 0 To columnTypes.Count - 1
+                                    ParName = columnTypes.Keys(j).ToString
                                     Select Case ParName.ToUpper
                                         Case "PrimeID".ToUpper, "CaseDisplayIdentifier".ToUpper, "RequestID".ToUpper, "ImportID".ToUpper
                                             GoTo nxtu
@@ -263,7 +263,7 @@ nxtj:
                                     ' out of SET. They are appended last so they bind to the WHERE
                                     ' placeholders in the same order the WHERE clause names them.
                                     If StrComp(ParName, KeyFieldName, vbTextCompare) <> 0 And StrComp(ParName, DocFieldName, vbTextCompare) <> 0 Then
-                                        Select Case Convert.ToInt16(flds.Values(j))
+                                        Select Case Convert.ToInt16(columnTypes.Values(j))
                                             Case VariableDatatypes.ENUMERATOR, VariableDatatypes.INTEGER
                                                 OleDbUpdCmd.Parameters.Add("@" & ParName, OleDbType.Integer).Value =
                                     0
@@ -345,7 +345,7 @@ nxtu:
                                         ' compare the key unquoted; any other code wraps it in
                                         ' single quotes. Only CaseDisplayIdentifier is a parameter
                                         ' here, bound to the single "?".
-                                        Select Case Convert.ToInt16(flds(KeyFieldName))
+                                        Select Case Convert.ToInt16(columnTypes(KeyFieldName))
                                             Case VariableDatatypes.LOGICAL, VariableDatatypes.INTEGER, VariableDatatypes.DOUBLE
                                                 OleDbTmpCmd.CommandText = "SELECT * FROM [" & TblName & "] WHERE [CaseDisplayIdentifier]=? AND [" & KeyFieldName & "]=" & KeyFieldValue & " AND [" & DocFieldName & "]=" & DocFieldValue & ""
                                             Case Else
@@ -365,8 +365,8 @@ nxtu:
                                             ' names must exist in ActivityTypes, otherwise the
                                             ' lookup throws outside the inner Try and the import
                                             ' stops with False.
-                                            CourtDocumentHub.SetParameterValue(OleDbInsCmd.Parameters("@SubmissionTaskTargetDate"), Convert.ToInt16(flds("SubmissionTaskTargetDate")), item.Elements("SubmissionTaskTargetDate").Value)
-                                            CourtDocumentHub.SetParameterValue(OleDbInsCmd.Parameters("@SubmissionTaskDesc"), Convert.ToInt16(flds("SubmissionTaskDesc")), item.Elements("SubmissionTaskDesc").Value)
+                                            CourtDocumentHub.SetParameterValue(OleDbInsCmd.Parameters("@SubmissionTaskTargetDate"), Convert.ToInt16(columnTypes("SubmissionTaskTargetDate")), item.Elements("SubmissionTaskTargetDate").Value)
+                                            CourtDocumentHub.SetParameterValue(OleDbInsCmd.Parameters("@SubmissionTaskDesc"), Convert.ToInt16(columnTypes("SubmissionTaskDesc")), item.Elements("SubmissionTaskDesc").Value)
                                             OleDbInsCmd.Parameters("@SubmissionDocumentDesc").Value = itemx.Elements("SubmissionDocumentDesc").Value
                                             ' CasePartyID is filled from the document's
                                             ' CasePartiesInCase element.
@@ -386,8 +386,8 @@ nxtu:
                                             CourtDocumentHub.CloseObject(OleDbDatareader1)
                                             If IsOverwrite Then
 
-                                                CourtDocumentHub.SetParameterValue(OleDbUpdCmd.Parameters("@SubmissionTaskTargetDate"), Convert.ToInt16(flds("SubmissionTaskTargetDate")), item.Elements("SubmissionTaskTargetDate").Value)
-                                                CourtDocumentHub.SetParameterValue(OleDbUpdCmd.Parameters("@SubmissionTaskDesc"), Convert.ToInt16(flds("SubmissionTaskDesc")), item.Elements("SubmissionTaskDesc").Value)
+                                                CourtDocumentHub.SetParameterValue(OleDbUpdCmd.Parameters("@SubmissionTaskTargetDate"), Convert.ToInt16(columnTypes("SubmissionTaskTargetDate")), item.Elements("SubmissionTaskTargetDate").Value)
+                                                CourtDocumentHub.SetParameterValue(OleDbUpdCmd.Parameters("@SubmissionTaskDesc"), Convert.ToInt16(columnTypes("SubmissionTaskDesc")), item.Elements("SubmissionTaskDesc").Value)
                                                 OleDbUpdCmd.Parameters("@SubmissionDocumentDesc").Value = itemx.Elements("SubmissionDocumentDesc").Value
                                                 OleDbUpdCmd.Parameters("@CasePartyID").Value = itemx.Elements("CasePartiesInCase").Value
                                                 OleDbUpdCmd.Parameters("@" & KeyFieldName).Value = KeyFieldValue
@@ -405,7 +405,7 @@ nxtu:
                                     Next
                                     DocsQ = Nothing
                                 Else
-                                    Select Case Convert.ToInt16(flds(KeyFieldName))
+                                    Select Case Convert.ToInt16(columnTypes(KeyFieldName))
                                         Case VariableDatatypes.LOGICAL, VariableDatatypes.INTEGER, VariableDatatypes.DOUBLE
                                             ' Only the case identifier is bound as a parameter;
                                             ' the key value is placed directly into the query
@@ -452,7 +452,7 @@ nxtu:
                                                         ' KeyFieldValue after the loop, so the value bound
                                                         ' is the one already converted to Integer.
                                                         If StrComp(fld, KeyFieldName, vbTextCompare) <> 0 And fld <> "" Then
-                                                            CourtDocumentHub.SetParameterValue(p, Convert.ToInt16(flds(fld)), v)
+                                                            CourtDocumentHub.SetParameterValue(p, Convert.ToInt16(columnTypes(fld)), v)
                                                         End If
                                                     End If
                                                 Next
@@ -493,7 +493,7 @@ nxtu:
                                                     If v Is Nothing AndAlso fld <> "" Then v = ""
                                                     If v IsNot Nothing Then
                                                         If StrComp(fld, KeyFieldName, vbTextCompare) <> 0 And fld <> "" Then
-                                                            CourtDocumentHub.SetParameterValue(p, Convert.ToInt16(flds(fld)), v)
+                                                            CourtDocumentHub.SetParameterValue(p, Convert.ToInt16(columnTypes(fld)), v)
                                                         End If
                                                     End If
                                                 Next
@@ -581,7 +581,7 @@ nxtu:
                                 CourtDocumentHub.CloseObject(OleDbDatareader1)
                             End If
                             Keys = Nothing
-                            flds = Nothing
+                            columnTypes = Nothing
                             OleDbInsCmd = Nothing
                             OleDbTmpCmd = Nothing
                             OleDbUpdCmd = Nothing

@@ -38,14 +38,14 @@ Public Class XtraForm4
             Exit Sub
         End If
         Try
-            Dim saveLocal As String = BuildCaseIdentifier()
-            If Not saveLocal = "" Then
-                If CreateNewCase(saveLocal) = 1 Then
+            Dim caseIdentifier As String = BuildCaseIdentifier()
+            If Not caseIdentifier = "" Then
+                If CreateNewCase(caseIdentifier) = 1 Then
                     ' Reloads the data source so the new case shows in the main grid.
                     CourtDocumentHub.MainForm.LoadCaseGrid()
                     CourtDocumentHub.MainForm.GridControl1.Refresh()
                     CourtDocumentHub.MainForm.GridView1.RefreshData()
-                    MessageBox.Show("נוסף תיק למערכת שמספרו : " & saveLocal)
+                    MessageBox.Show("נוסף תיק למערכת שמספרו : " & caseIdentifier)
                 Else
                     MessageBox.Show("לא נוסף תיק למערכת")
 

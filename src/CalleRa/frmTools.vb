@@ -32,13 +32,13 @@ Public Class frmTools
     End Sub
 
     Private Sub btnConvertDocToDocx_Click(sender As Object, e As EventArgs) Handles btnConvertDocToDocx.Click
-        Dim docx As String = String.Empty
-        CertificateBinding.LegacyDocConverter.ConvertFolder(docx)
+        Dim folder As String = String.Empty
+        CertificateBinding.LegacyDocConverter.ConvertFolder(folder)
     End Sub
 
     Private Sub btnFullCircle_Click(sender As Object, e As EventArgs) Handles btnFullCircle.Click
-        Dim docx As String = String.Empty
-        CertificateBinding.DocumentCommands.RunIniJob(docx)
+        Dim jobIniPath As String = String.Empty
+        CertificateBinding.DocumentCommands.RunIniJob(jobIniPath)
     End Sub
 
     Private Sub btnFindAllMarks_Click(sender As Object, e As EventArgs) Handles btnFindAllMarks.Click

@@ -61,7 +61,7 @@ Module CourtDocumentHub
     Public DocumentTypeNames As New Dictionary(Of Integer, String)
     Public SittingTypeNames As New Dictionary(Of Integer, String)
     Public SittingStatusNames As New Dictionary(Of Integer, String)
-    Public ColumnMap As New Dictionary(Of String, String)
+    Public CaseDocsDirs As New Dictionary(Of String, String)
 
     ''' <summary>
     ''' One executable, two modes. With any argument beyond the program path it runs a command in a
