@@ -57,7 +57,7 @@ Public Class ImportTests
         SaveSetting("BINGO32", "General", "CertificateFileName", "")
         CourtDocumentHub.CertificateFilePath = ""
         CertificateHelper.ActiveCertificate = Nothing
-        CourtDocumentHub.IsConfigLoaded = False
+        CourtDocumentHub.IsCertificateLoaded = False
     End Sub
 
     <Fact>

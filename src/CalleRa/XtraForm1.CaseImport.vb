@@ -46,24 +46,24 @@ Partial Public Class XtraForm1
 
 		If File.Exists(CourtDocumentHub.CertificateFilePath) Then
 			If CertificateHelper.LoadCertificateFile(CourtDocumentHub.CertificateFilePath) Then
-				CourtDocumentHub.IsConfigLoaded = True
+				CourtDocumentHub.IsCertificateLoaded = True
 			End If
 		End If
 		' A loaded certificate file takes precedence. Without one, a user id and a smart card
 		' number are both required before the certificate can be initialized.
-		If CourtDocumentHub.IsConfigLoaded = False Then
+		If CourtDocumentHub.IsCertificateLoaded = False Then
 			If CourtDocumentHub.UserId = "" Or CourtDocumentHub.SmartCardPin = "" Then
 				MessageBox.Show("לא מוגדרים פרטי כרטיס חכם, תעודת זהות וססמא")
 				Return False
 			End If
 		End If
-		If CourtDocumentHub.IsConfigLoaded = False Then
+		If CourtDocumentHub.IsCertificateLoaded = False Then
 			If Not CertificateHelper.TryInitializeCertificate(LastExcMessage) Then
 				worker.ReportProgress(10, LastExcMessage)
 				Return False
 			Else
 				worker.ReportProgress(11, "")
-				CourtDocumentHub.IsConfigLoaded = True
+				CourtDocumentHub.IsCertificateLoaded = True
 			End If
 		End If
 
@@ -131,13 +131,13 @@ Partial Public Class XtraForm1
 				doc1 &= requestHeader
 				doc1 &= "</GetSubbmissionsByCase>"
 				' The first reply also checks the session. If succeeded comes back
-				' False, IsConfigLoaded is cleared so the next call sets up the certificate again,
+				' False, IsCertificateLoaded is cleared so the next call sets up the certificate again,
 				' and none of the later six requests run. Later steps that get a False token only
 				' skip saving and processing their reply.
 				result = CertificateHelper.FetchCaseSubmission(SearchServiceUrl, doc1, succeeded)
 				If Not succeeded Then
 					worker.ReportProgress(12, result + "יתכן שהכרטיס החכם אינו בתוקף או אינו מורשה בתיק")
-					CourtDocumentHub.IsConfigLoaded = False
+					CourtDocumentHub.IsCertificateLoaded = False
 					Return False
 				End If
 				worker.ReportProgress(5, "")

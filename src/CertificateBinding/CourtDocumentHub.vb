@@ -33,7 +33,7 @@ Module CourtDocumentHub
     Public IniUserId As String
     Public IniPassword As String
 
-    Public IsConfigLoaded As Boolean = False
+    Public IsCertificateLoaded As Boolean = False
     Public IsStarted As Boolean = False
     ''' <summary>
     ''' Stands for a date with no value; AddDocToListByAddIn uses the same date for empty DateTime
